@@ -1,0 +1,14 @@
+using System.Diagnostics.CodeAnalysis;
+
+[assembly: SuppressMessage("Microsoft.Design", "CA1020:AvoidNamespacesWithFewTypes", Scope = "namespace", Target = "ALDEFEN.CBEEngine.CBEREF", Justification = "References both AS and PP runners")]
+[assembly: SuppressMessage("Microsoft.Design", "CA1020:AvoidNamespacesWithFewTypes", Scope = "namespace", Target = "ALDEFEN.CBEEngine.CBESPC", Justification = "References both AS and PP runners")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "int", Scope = "type", Target = "ALDEFEN.CBEEngine.CBEREF.CalcMethodEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "string", Scope = "type", Target = "ALDEFEN.CBEEngine.CBEREF.CalcMethodEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "int", Scope = "type", Target = "ALDEFEN.CBEEngine.CBEREF.CalcOptionEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "string", Scope = "type", Target = "ALDEFEN.CBEEngine.CBEREF.CalcOptionEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "int", Scope = "type", Target = "ALDEFEN.CBEEngine.CBESPC.CalcMethodEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "string", Scope = "type", Target = "ALDEFEN.CBEEngine.CBESPC.CalcMethodEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "int", Scope = "type", Target = "ALDEFEN.CBEEngine.CBESPC.CalcOptionEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "string", Scope = "type", Target = "ALDEFEN.CBEEngine.CBESPC.CalcOptionEnum", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "int", Scope = "type", Target = "ALDEFEN.CBEEngine.GENERAL.CoreWarningType", Justification = "Part of integration, no perf impact")]
+[assembly: SuppressMessage("Microsoft.Naming", "CA1720:IdentifiersShouldNotContainTypeNames", MessageId = "string", Scope = "type", Target = "ALDEFEN.CBEEngine.GENERAL.CoreWarningType", Justification = "Part of integration, no perf impact")]
