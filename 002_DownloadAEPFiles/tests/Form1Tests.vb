@@ -1,0 +1,51 @@
+Imports Ionic.Zip
+
+Public Class Form1Tests
+
+    <Fact>
+    Public Sub D1_LoadWithHiddenCredentialsBlankClosesTheForm()
+        Dim frm As New Form1()
+        frm.Show()
+        Assert.True(frm.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub D2_UnzipFileUnpacksAndSkipsEntriesOutsideTheFolder()
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim strZip As String = Path.Combine(strRoot, "AEP.zip")
+        Dim strTarget As String = Path.Combine(strRoot, "CommonFiles") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strTarget)
+        Using zip As New ZipFile()
+            zip.AddEntry("AEB001.pdf", "bulletin")
+            zip.AddEntry("../escaped.txt", "outside")
+            zip.Save(strZip)
+        End Using
+        Using frm As New Form1()
+            frm.UnzipFile(strZip, strTarget)
+        End Using
+        Assert.Equal("bulletin", File.ReadAllText(Path.Combine(strTarget, "AEB001.pdf")))
+        Assert.False(File.Exists(Path.Combine(strRoot, "escaped.txt")))
+        Directory.Delete(strRoot, True)
+    End Sub
+
+    <Fact>
+    Public Sub D3_DeleteZipfilesDeletesTheArchive()
+        Dim strZip As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "CommonFiles", "AEP.zip")
+        Directory.CreateDirectory(Path.GetDirectoryName(strZip))
+        File.WriteAllText(strZip, "archive")
+        Using frm As New Form1()
+            frm.DeleteZipfiles()
+        End Using
+        Assert.False(File.Exists(strZip))
+    End Sub
+
+    <Fact>
+    Public Sub D4_EncryptThenDecryptGivesTheStringBack()
+        Using frm As New Form1()
+            Dim strCipher As String = frm.Encrypt("Compressor R-404A")
+            Assert.NotEqual("Compressor R-404A", strCipher)
+            Assert.Equal("Compressor R-404A", frm.psDecrypt(strCipher))
+        End Using
+    End Sub
+
+End Class
