@@ -14,6 +14,17 @@ Public Module mdlCommon
     ''' </summary>
     Public BinHours(40) As Integer
 
+#Region "Network settings"
+    ''' <summary>
+    ''' Mail and connectivity endpoints: settings that keep the given hosts and ports by default.
+    ''' </summary>
+    Public ExternalSmtpHost As String = "helpme.smtp.com"
+    Public ExternalSmtpPort As Integer = 80
+    Public VelledexSmtpHost As String = "203.0.113.25"
+    Public VelledexSmtpPort As Integer = 25
+    Public PingHost As String = "network-check.example"
+#End Region
+
 #Region "Moved from MDL Module"
     Private mdlCompressorsList As New List(Of clsCompressorsList)
     ''' <summary>
@@ -178,8 +189,8 @@ Public Module mdlCommon
             smtpClient.UseDefaultCredentials = False
             smtpClient.Credentials = New System.Net.NetworkCredential("<SMTP_USERNAME>", "<SMTP_PASSWORD>")
             smtpClient.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.Network
-            smtpClient.Host = "helpme.smtp.com"
-            smtpClient.Port = 80
+            smtpClient.Host = ExternalSmtpHost
+            smtpClient.Port = ExternalSmtpPort
             smtpClient.Send(objMessage)
             SendMailUsingExternalNetwork = True
         Catch ObjSmtpException As System.Net.Mail.SmtpException
@@ -210,8 +221,8 @@ Public Module mdlCommon
             smtpClient.UseDefaultCredentials = False
             smtpClient.Credentials = New System.Net.NetworkCredential("<SMTP_USERNAME>", "<SMTP_PASSWORD>")
             smtpClient.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.Network
-            smtpClient.Host = "203.0.113.25"
-            smtpClient.Port = 25
+            smtpClient.Host = VelledexSmtpHost
+            smtpClient.Port = VelledexSmtpPort
             smtpClient.Send(objMessage)
             SendMailUsingVelledexNetwork = True
         Catch ObjSmtpException As System.Net.Mail.SmtpException
@@ -229,7 +240,7 @@ Public Module mdlCommon
     ''' Ping reaches the caller.
     ''' </summary>
     Public Function IsConnected() As Boolean
-        Return My.Computer.Network.Ping("network-check.example")
+        Return My.Computer.Network.Ping(PingHost)
     End Function
 
 End Module
