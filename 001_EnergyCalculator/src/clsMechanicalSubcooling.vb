@@ -227,6 +227,11 @@ Public Class clsMechanicalSubcooling
             dblH3Enthalpy_Hftsc = CDbl(Format(ComputeEnthpalyH3(strRefgri, dblL3LiquidTemp), "0.000"))
             dblComputeEnthalpyatEvapExit = CDbl(Format(ComputeEnthalpyatEvapExit, "0.000"))
             dblComputeEnthalpyatCompressorInlet = CDbl(Format(ComputeEnthalpyatCompressorInlet, "0.000"))
+            dblL4LiquidTemp = ComputeL4()
+            dblH4Enthalpy = CDbl(Format(ComputeEnthpalyH4(strRefgri, dblL4LiquidTemp), "0.000"))
+            dblTotalEnthalpyChangeFromNStoEvapExit = TotalEnthalpyChangeFromNStoEvapExit()
+            dblTotalEnthalpyChangeFromMStoEvapExit = TotalEnthalpyChangeFromMStoEvapExit()
+            dblTotalEnthalpyChangeFromCStoEvapExit = TotalEnthalpyChangeFromCStoEvapExit()
             If Unit = EnumUnit.Metric Then
                 objPerfDll.MetricUnits = True
             End If
@@ -327,6 +332,8 @@ Public Class clsMechanicalSubcooling
 
             CalculateTemperatures()
             CalculateRequiredThings()
+            dblMSLoad = ComputeQMsc()
+            dblNSLoad = ComputeQNsc()
 
             ' Recomputed runs take both primary loads as given and skip the flow-rate conversion.
             If ReComputed = True Then
