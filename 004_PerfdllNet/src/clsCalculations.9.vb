@@ -314,7 +314,7 @@ altboxstart:
 	''' TeTc², Tc³ by forming the normal equations and solving them by Gaussian elimination. The
 	''' input arrays are read from index 1 to Number; index 0 is ignored.
 	''' </summary>
-	Private Function CalcCoeff_(ByRef EvapTemp() As Double, ByRef CondTemp() As Double, ByRef Value() As Double, ByVal Number As Long) As Double()
+	Public Function CalcCoeff_(ByRef EvapTemp() As Double, ByRef CondTemp() As Double, ByRef Value() As Double, ByVal Number As Long) As Double()
 		Dim a(,) As Double
 		Dim B() As Double
 		Dim i As Long
