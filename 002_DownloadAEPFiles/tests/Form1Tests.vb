@@ -48,4 +48,24 @@ Public Class Form1Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub D5_AebDBCorrectionPointsTheBulletinFilesAtCommonFiles()
+        ' Form1 reads Data\P.mdb beside the program (under dotnet test: the test host's folder); it is rebuilt there
+        ' from the SQL text the build ships.
+        Dim strDb As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "Data", "P.mdb")
+        Directory.CreateDirectory(Path.GetDirectoryName(strDb))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "P.mdb.sql"), strDb & ".sql", True)
+        File.Delete(strDb)
+        Using frm As New Form1()
+            GetType(Form1).GetMethod("AebDB_Correction", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
+        End Using
+        Dim dt As New DataTable
+        Dim da As New OleDbDataAdapter("select BulletinNo, FileName from AEBulletinTitle_Portugues order by BulletinNo", "Data Source=" & strDb)
+        da.Fill(dt)
+        Assert.Equal(3, dt.Rows.Count)
+        For Each dr As DataRow In dt.Rows
+            Assert.Equal(AppDomain.CurrentDomain.BaseDirectory & "CommonFiles\" & dr("BulletinNo") & ".pdf", dr("FileName"))
+        Next
+    End Sub
+
 End Class
