@@ -65,13 +65,15 @@ Namespace Global.SqliteStandIn
 
         ''' <summary>
         ''' Jet / T-SQL text as SQLite takes it. Left( and Right( are join keywords in SQLite, so they call the
-        ''' registered Jet functions as [Left]( and [Right](. Text literals and parameters (? and @name) get COLLATE
-        ''' NOCASE, because Jet and SQL Server compare text without regard to case. SQLite takes [names] as they are,
+        ''' registered Jet functions as [Left]( and [Right](. Text literals, parameters (? and @name) and the results of
+        ''' Left/Right/Mid get COLLATE NOCASE, because Jet and SQL Server compare text without regard to case. SQLite takes [names] as they are,
         ''' and binds ? parameters in the order they were added.
         ''' </summary>
         Friend Function TranslateSql(ByVal strSql As String) As String
             If strSql Is Nothing Then Return Nothing
             Dim sbSql As New StringBuilder(strSql.Length + 64)
+            Dim stkJetCall As New Stack(Of Boolean)
+            Dim blnJetCallNext As Boolean
             Dim i As Integer = 0
             Do While i < strSql.Length
                 Dim chr As Char = strSql(i)
@@ -98,8 +100,9 @@ Namespace Global.SqliteStandIn
                     Do While k < strSql.Length AndAlso Char.IsWhiteSpace(strSql(k))
                         k += 1
                     Loop
-                    If k < strSql.Length AndAlso strSql(k) = "("c AndAlso (i = 0 OrElse strSql(i - 1) <> "."c) AndAlso
-                            (String.Equals(strWord, "Left", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(strWord, "Right", StringComparison.OrdinalIgnoreCase)) Then
+                    blnJetCallNext = k < strSql.Length AndAlso strSql(k) = "("c AndAlso (i = 0 OrElse strSql(i - 1) <> "."c) AndAlso
+                        Array.Exists({"Left", "Right", "Mid"}, Function(strName) String.Equals(strWord, strName, StringComparison.OrdinalIgnoreCase))
+                    If blnJetCallNext AndAlso Not String.Equals(strWord, "Mid", StringComparison.OrdinalIgnoreCase) Then
                         sbSql.Append("[").Append(strWord).Append("]")
                     Else
                         sbSql.Append(strWord)
@@ -114,6 +117,12 @@ Namespace Global.SqliteStandIn
                     i = j
                 Else
                     sbSql.Append(chr)
+                    If chr = "("c Then
+                        stkJetCall.Push(blnJetCallNext)
+                        blnJetCallNext = False
+                    ElseIf chr = ")"c AndAlso stkJetCall.Count > 0 AndAlso stkJetCall.Pop() Then
+                        sbSql.Append(" COLLATE NOCASE")
+                    End If
                     i += 1
                 End If
             Loop
