@@ -65,9 +65,9 @@ Namespace Global.SqliteStandIn
 
         ''' <summary>
         ''' Jet / T-SQL text as SQLite takes it. Left( and Right( are join keywords in SQLite, so they call the
-        ''' registered Jet functions as [Left]( and [Right](. Text literals, parameters (? and @name) and the results of
-        ''' Left/Right/Mid get COLLATE NOCASE, because Jet and SQL Server compare text without regard to case. SQLite takes [names] as they are,
-        ''' and binds ? parameters in the order they were added.
+        ''' registered Jet functions as [Left]( and [Right](. Text literals, parameters (? and @name) and the results
+        ''' of Left/Right/Mid get COLLATE NOCASE, because Jet and SQL Server compare text without regard to case.
+        ''' SQLite takes [names] as they are, and binds ? parameters in the order they were added.
         ''' </summary>
         Friend Function TranslateSql(ByVal strSql As String) As String
             If strSql Is Nothing Then Return Nothing
