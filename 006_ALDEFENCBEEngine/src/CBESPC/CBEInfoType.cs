@@ -10,7 +10,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
 	/// Geometry and limits of one exchanger model, built from separate values or from one data
 	/// table row. Only Information2 and Dual can change after construction.
 	/// </summary>
-	public class CBEInfoType
+	public partial class CBEInfoType
 	{
 		#region Variables
 		private ChannelInfoType[] channelobjects;
@@ -240,7 +240,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
             this.dual = System.Boolean.Parse(dr["Dual"].ToString());
             // In this constructor the calculation method and wall conductivity come from the
             // caller, not from the row.
-            this.calcmethod = calcmethod;
+            this.calcmethod = (CalcMethodEnum)calcmethod;
             this.wallthermalconductivity = wallthermalconductivity;
         }
 

@@ -6,7 +6,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
     /// <summary>
     /// Klasse für die Rückgabeparameter der SPC-Berechnung
     /// </summary>
-    public class OutputSPCType:ICalcOutput<MessageType>
+    public partial class OutputSPCType:ICalcOutput<MessageType>
     {
         /// <summary>
         /// The message, fluid properties and extra data are the ICalcOutput members, typed to

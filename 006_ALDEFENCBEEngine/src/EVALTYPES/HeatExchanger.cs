@@ -12,7 +12,7 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
     /// In the complex situation it describes the topology of the heat exchanger based on
     /// loaded CBECNL tables.
     /// </summary>
-    internal class HeatExchanger
+    internal partial class HeatExchanger
     {
         /// <summary>
         /// The class is internal, so its public members are reachable only inside this assembly.

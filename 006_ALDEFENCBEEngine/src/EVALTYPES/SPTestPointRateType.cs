@@ -122,6 +122,7 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
             OutputPrimary.Add("ColdEnthalpyIn", FluidObjects[1].Enthalpy + output.Channel[1].HeatRate / output.Channel[1].MassRate);
 
 
+            OutputPrimary.Add("ColdQMean", output.Channel[1].HeatRate);
             OutputPrimary.Add("QMEAN", Convert.ToDouble(OutputPrimary["HotQMean"]));
 
             if ((output.Channel[1].FlowRegime == General.FlowRegimesType.TwoPhase) && (Convert.ToInt32(m_ThermalInput["ColdOutPosition"]) > 0))

@@ -6,18 +6,18 @@ namespace ALDEFEN.CBEEngine.GENERAL
     /// Holds one design warning: a text body that callers may replace, a fixed message, and a
     /// warning type.
     /// </summary>
-    public class Warning
+    public partial class Warning
     {
         #region --CONSTRUCTOR--
 
         /// <summary>
-        /// Without a type argument the warning gets a newly constructed default CoreWarningType.
+        /// Without a type argument the warning gets the type Warning.
         /// </summary>
         public Warning(String warningtextbody, String warningmessage)
         {
             _warningtextbody = warningtextbody;
             _warningmessage = warningmessage;
-            _warningtype = new CoreWarningType();
+            _warningtype = CoreWarningType.Warning;
         }
 
         public Warning(String warningtextbody, String warningmessage, CoreWarningType warningtype)

@@ -191,7 +191,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
 	}
 
     // Cascade input.
-    public class CascadeInputType
+    public partial class CascadeInputType
     {
         # region Variables
 

@@ -77,9 +77,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         [MethodImpl(MethodImplOptions.NoInlining)]
         public void CalculateRating()
         {
-            // ContinueCalculation starts out false and nothing shown sets it, so this guard
-            // returns before any step is evaluated until another member sets it.
-            if (ContinueCalculation == false)
+            // ContinueCalculation starts out false; the set-up (InitializeRating) sets it, so this
+            // guard runs the set-up first and returns when the inputs cannot describe a cascade.
+            if (ContinueCalculation == false && this.InitializeRating() == false)
                 return;
 
             // The thermal pass must run before the fouling resistance below, because it fills
@@ -104,19 +104,17 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             // LocalPressureDrop values those updates produced.
             this.ObtainThermalSolution();
             this.UpdateChannelSteps();
+            this.SumStepResults();
             this.ObtainPressureDistribution();
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
         private void ObtainThermalSolution()
         {
-            // The per-section load is the running total split evenly over the steps. The total is
-            // then reset, so a second call in the same pass divides zero. UpdateChannelSteps
-            // repeats this, so its own per-section load is 0 unless TotalHeatLoad is set again in
-            // between.
+            // The per-section load is the total split evenly over the steps. UpdateChannelSteps
+            // repeats this with the same total.
             int n = Topology.ChannelSteps.Length;
             this.HeatLoadPerSection = this.TotalHeatLoad / n;
-            this.TotalHeatLoad = 0;
             for (int i = 0; i < n; i++)
             {
                 FluidElement fluidprimary = Topology.ChannelSteps[i].FluidElements[0];
@@ -124,7 +122,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
 
                 OutputCascade["Primary_AvgHTC_Step_" + (i + 1)] = fluidprimary.Alpha;
                 OutputCascade["Primary_AvgReynolds_Step_" + (i + 1)] = fluidprimary.ReynoldsNumber;
-                OutputCascade["Primary_AvgPrandtl_Step_" + (i + 1)] = fluidprimary.FP;
+                OutputCascade["Primary_AvgPrandtl_Step_" + (i + 1)] = fluidprimary.FluidProp.PrandtlNumber;
                 // The Nusselt entry is the ratio of the forced coefficient to the AlphaIS
                 // coefficient, not a dimensionless group computed from properties. It is infinite
                 // or NaN when AlphaIS is 0.
@@ -138,7 +136,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
 
                 OutputCascade["Secondary_AvgHTC_Step_" + (i + 1)] = fluidsecondary.Alpha;
                 OutputCascade["Secondary_AvgReynolds_Step_" + (i + 1)] = fluidsecondary.ReynoldsNumber;
-                OutputCascade["Secondary_AvgPrandtl_Step_" + (i + 1)] = fluidsecondary.FP;
+                OutputCascade["Secondary_AvgPrandtl_Step_" + (i + 1)] = fluidsecondary.FluidProp.PrandtlNumber;
                 OutputCascade["Secondary_AvgNusselt_Step_" + (i + 1)] = fluidsecondary.Alpha / fluidsecondary.AlphaIS;
                 OutputCascade["Secondary_AvgFriction_Step_" + (i + 1)] = fluidsecondary.FluidProp.Density * fluidsecondary.DPStatic * fluidsecondary.FlowVelocity / (2 * 9.80665 * fluidsecondary.MassFlow);
                 OutputCascade["Secondary_Step_" + (i + 1) + "_FlowVelocity"] = fluidsecondary.FlowVelocity;
@@ -168,7 +166,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
 
             int n = Topology.ChannelSteps.Length;
             this.HeatLoadPerSection = this.TotalHeatLoad / n;
-            this.TotalHeatLoad = 0;
             for (int i = 0; i < n; i++)
             {
                 FluidElement fluidprimary = Topology.ChannelSteps[i].FluidElements[0];
@@ -440,12 +437,12 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         private double WallTemperatureResidue()
         {
 
-            // The wall temperatures are copied and then compared with the same unchanged nodes, so
-            // the residue returned is always 0.
+            // The previous wall temperatures are compared with the current ones, so the residue is
+            // the change of the wall temperatures since the previous pass.
             double[] temperatureres = new double[Topology.ChannelSteps.Length];
             for (int i = 0; i < Topology.ChannelSteps.Length; i++)
             {
-                temperatureres[i] = Topology.ChannelSteps[i].Wall.NodeLeft.Temperature;
+                temperatureres[i] = Topology.ChannelSteps[i].Wall.NodeLeft.TemperaturePrev;
             }
 
             int NodeCount = Topology.ChannelSteps.Length;
@@ -492,9 +489,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             F1.TQ(this.InputCascade.PrimaryInletTemperature, 0);
             TwoPhaseFluid twoPhaseFluid = F1.TwoPhaseKit.StabilizedTwoPhaseFluid();
             double dynViscosityTInlet1 = twoPhaseFluid.DynamicViscosity;
-            // Re uses the mean of the port diameter and 0.0154 m: 4 * m / (pi * mu * (D + 0.0154)
-            // / 2). A viscosity of 0 makes it infinite.
-            double Re = 4 * PrimaryTotalFlow / Math.PI / dynViscosityTInlet1 / (CBEInfo.PortDiameterIn + 0.0154) / 2;
+            // Re uses the mean of the port diameter and 0.0154 m: 4 * m / (pi * mu * ((D + 0.0154)
+            // / 2)). A viscosity of 0 makes it infinite.
+            double Re = 4 * PrimaryTotalFlow / Math.PI / dynViscosityTInlet1 / ((CBEInfo.PortDiameterIn + 0.0154) / 2);
             double f = this.f_CBE(Re);
             double ADJUSTINLET = 1.0;
             if (CBEInfo.FullConfig)
@@ -617,7 +614,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             double dynViscosityTInlet1 = twoPhaseFluid.DynamicViscosity;
             // This is the same form as the evaporator side but uses the outlet port diameter and
             // only the 3.4 + 1.44 loss terms. It is zero when PortDiameterOut is 0.050 m.
-            double Re = 4 * PrimaryTotalFlow / Math.PI / dynViscosityTInlet1 / (CBEInfo.PortDiameterOut + 0.0154) / 2;
+            double Re = 4 * PrimaryTotalFlow / Math.PI / dynViscosityTInlet1 / ((CBEInfo.PortDiameterOut + 0.0154) / 2);
             double f = this.f_CBE(Re);
 
             double ADJUSTOUTLET = 1.0;
@@ -714,12 +711,11 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             double v;
             for (int i = 0; i < Sections; i++)
             {
-                // Reads the "_Section_" keys, while ObtainThermalSolution writes "_Step_" keys. A
-                // missing key makes the Dictionary indexer throw KeyNotFoundException.
-                v = OutputCascade["Primary_AvgFriction_Section_" + (i + 1)];
+                // Reads the "_Step_" keys that ObtainThermalSolution writes.
+                v = OutputCascade["Primary_AvgFriction_Step_" + (i + 1)];
                 if ((v / InputCascade.PlateEffectiveArea) > CBEInfo.Max_Avg_Friction && InputCascade.COMCalc != true)
                     CascadeWarnings.Add(new Warning(WarningEnum.HTFrictionRatio, Convert.ToString(i + 1)));
-                v = OutputCascade["Secondary_AvgFriction_Section_" + (i + 1)];
+                v = OutputCascade["Secondary_AvgFriction_Step_" + (i + 1)];
                 if ((v / InputCascade.PlateEffectiveArea) > CBEInfo.Max_Avg_Friction && InputCascade.COMCalc != true)
                     CascadeWarnings.Add(new Warning(WarningEnum.CTFrictionRatio, Convert.ToString(i + 1)));
             }

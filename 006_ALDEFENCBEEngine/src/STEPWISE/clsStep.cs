@@ -159,7 +159,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                 // Each step pairs the primary and secondary elements of its section with that
                 // section's wall. Both sides share the same node arrays, so a temperature set on a
                 // node is seen by the neighbouring element.
-                this.Channelsteps[j] = new ChannelStep(this.FEMatrix[j, 0], this.FEMatrix[j, 1], this.WEMatrix[j]);
+                this.Channelsteps[j] = new ChannelStep(this.FEMatrix[j, 0], this.FEMatrix[j, 1], this.WEMatrix[j], this.countercurrent);
             }
         }
     }
@@ -282,8 +282,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             double DT1;
             double DT2;
             double mtd;
-            // The countercurrent passed here is not a field or local shown on ChannelStep in this
-            // part of the class.
+            // countercurrent is the flow direction the topology gave this step.
             DT1 = this.DT1(countercurrent);
             DT2 = this.DT2(countercurrent);
             if (DT1 != DT2)
@@ -361,9 +360,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             double hf = F.HL();
             double hvap = F.HVAP();
 
-            // This log-mean of the node temperatures is 0/0 when they are equal, and the log fails
-            // when a temperature is 0 or the signs are opposite.
-            meantemperature = (outnode.Temperature - innode.Temperature) / Math.Log(Math.Abs(outnode.Temperature / innode.Temperature));
+            // Log-mean of the node temperatures; equal temperatures give that temperature. The log
+            // fails when a temperature is 0 or the signs are opposite.
+            meantemperature = outnode.Temperature == innode.Temperature ? innode.Temperature : (outnode.Temperature - innode.Temperature) / Math.Log(Math.Abs(outnode.Temperature / innode.Temperature));
             F.hpmdot(meanenthalpy, meanpressure, massflow);
 
             if (CBEObject.DimpleDepth > 0)
@@ -460,9 +459,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             lengthrequired = 0.127;
             reynoldsnumber = F.ReynoldsNumber;
             nu = F.GenGrid[GPropConstants.PROP_NU];
-            // The velocity is MassFlow / (pi * rho) with no area term. MassFlow is not set by the
-            // cascade updates, so it keeps whatever value was assigned before.
-            flowvelocity = this.MassFlow/ (Math.PI * F.GenGrid[GPropConstants.PROP_RHO]);
+            // Velocity in the fixed 0.0254 m bore, as in UpdateSPCFluidProperties. MassFlow is not
+            // set by the cascade updates, so it keeps whatever value was assigned before.
+            flowvelocity = 4 * this.MassFlow / (Math.PI * 0.0254 * 0.0254 * F.GenGrid[GPropConstants.PROP_RHO]);
             
             this.chargefactor = F.ChargeFactor;
             return true;
@@ -557,7 +556,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             lengthrequired = 0.127;
             reynoldsnumber = F.ReynoldsNumber;
             nu = F.GenGrid[GPropConstants.PROP_NU];
-            flowvelocity = this.MassFlow/ (Math.PI * F.GenGrid[GPropConstants.PROP_RHO]);
+            flowvelocity = 4 * this.MassFlow / (Math.PI * 0.0254 * 0.0254 * F.GenGrid[GPropConstants.PROP_RHO]);
             this.chargefactor = F.ChargeFactor;
 
             return true;
@@ -612,7 +611,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             reynoldsnumber = F.ReynoldsNumber;
             nu = F.GenGrid[GPropConstants.PROP_NU];
 
-            flowvelocity = this.MassFlow/ (Math.PI * F.GenGrid[GPropConstants.PROP_RHO]);
+            flowvelocity = 4 * this.MassFlow / (Math.PI * 0.0254 * 0.0254 * F.GenGrid[GPropConstants.PROP_RHO]);
             this.chargefactor = F.ChargeFactor;
             return true;
         }
