@@ -10,7 +10,7 @@ Imports CommonUtility.clsCommonUtility
 Imports ErrorManager
 Imports DataAccessLayer
 Imports PerfdllNet
-Imports PerformanceData
+Imports EnergyCalculator.PerformanceData
 Imports System.Runtime
 
 

@@ -1,6 +1,6 @@
 Imports System.Math
 Imports ADODB
-Imports Interop.PERFDLLLib
+Imports PerfdllNet
 Imports clsCommonUtility
 ''' <summary>
 ''' Holds per-bin arrays for the temperature bins and helpers that round each step. Every helper
