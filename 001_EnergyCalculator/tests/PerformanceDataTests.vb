@@ -1,0 +1,28 @@
+Imports CommonUtility
+Imports DataAccessLayer
+
+Public Class PerformanceDataTests
+
+    ''' <summary>
+    ''' E1: a shipped MT scroll (ZQ26M-TFD, R-404A) rated at Te 20 F / Tc 120 F with the rating's own
+    ''' return gas and subcooling, so capacity, power and EER are those of its coefficient polynomials.
+    ''' </summary>
+    <Fact>
+    Public Sub E1_GetCapacity_EER_RatesAShippedCompressorAtTeTc()
+        clsCommonUtility.objPerfDll.InitializeRefProps()
+        clsCommonUtility.Unit = EnumUnit.English
+        Dim dtInput As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text,
+            "SELECT * FROM CompressorList INNER JOIN dbo_Rating ON CompressorList.FC_RatingRefNo = dbo_Rating.RT_RatingRefNo WHERE FC_Model = 'ZQ26M-TFD'")
+        PerformanceData.GlobalPerfConditions.SuctionCondition = PerformanceData.enumSuctionCondition.DefaultSettings
+        Dim objConditions As New PerformanceData.PerformanceConditions With {.Te = 20, .Tc = 120}
+
+        Dim strResult() As String = New PerformanceData().GetCapacity_EER(dtInput, Nothing, Nothing, Nothing, Nothing, objConditions, False)
+
+        ' Coefficient polynomials at 20/120: 14223 Btu/h, 2305.8 W, EER 6.17; the engine rounds
+        ' capacity to 100 Btu/h, power to 10 W and EER to 0.1.
+        Assert.Equal(14223.0, CDbl(strResult(2)), 50.0)   ' capacity, Btu/h
+        Assert.Equal(2305.8, CDbl(strResult(3)), 5.0)     ' power, W
+        Assert.Equal(6.17, CDbl(strResult(6)), 0.05)      ' EER, Btu/Wh
+    End Sub
+
+End Class
