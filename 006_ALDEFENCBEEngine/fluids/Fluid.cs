@@ -277,7 +277,8 @@ namespace ALDEFEN.Fluids
                 double x = quality;
                 rho = 1 / (x / sp.RhoV + (1 - x) / sp.RhoL);
                 mu = 1 / (x / sp.MuV + (1 - x) / sp.MuL);
-                cp = sp.CpL; lam = sp.LamL;
+                cp = (1 - x) * sp.CpL + x * sp.CpV;
+                lam = (1 - x) * sp.LamL + x * sp.LamV;
                 return;
             }
             bool liq = phase == FluidPhaseEnum.SubcooledLiquid || (phase == FluidPhaseEnum.Supercritical && temperature < model.Tcrit);
@@ -287,7 +288,7 @@ namespace ALDEFEN.Fluids
             lam = model.Lambda(temperature, pressure, liq);
         }
 
-        internal struct SatProps { public double P, TB, TD, HL, HV, RhoL, RhoV, MuL, MuV, CpL, LamL; }
+        internal struct SatProps { public double P, TB, TD, HL, HV, RhoL, RhoV, MuL, MuV, CpL, LamL, CpV, LamV; }
 
         internal SatProps Saturation(double p)
         {
@@ -298,6 +299,8 @@ namespace ALDEFEN.Fluids
             s.RhoL = model.Rho(s.TB, p, true); s.RhoV = model.Rho(s.TD, p, false);
             s.MuL = model.Mu(s.TB, p, true); s.MuV = model.Mu(s.TD, p, false);
             s.CpL = model.Cp(s.TB, p, true); s.LamL = model.Lambda(s.TB, p, true);
+            if (model.CanBoil) { s.CpV = model.Cp(s.TD, p, false); s.LamV = model.Lambda(s.TD, p, false); }
+            else { s.CpV = s.CpL; s.LamV = s.LamL; }
             return s;
         }
         #endregion

@@ -138,6 +138,8 @@ namespace ALDEFEN.CBEEngine.CBESPC
                 r.MassRate = dblM[i];
                 r.VelocityMean = dblPortVelocity;
                 objOut.Channel[i] = r;
+                // The channel calculation ran at the mean temperature; the fluid ends at its outlet state.
+                fluids[i].HP(dblHout, r.PressureOut);
             }
             objOut.THERMALCALC_Primary = new SPCThermalCalcResult
             {

@@ -222,7 +222,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             double dblWidth = CBEInfo.W > 0 ? CBEInfo.W : 0.11;
             ChannelGeometry g = ChannelGeometry.Plate(dblDh, dblWidth, CBEInfo.PlateProjectedLength / Sections);
             if (CBEInfo.HPRatio > 0) g.HPRatio = CBEInfo.HPRatio;
-            if (channel.Pitch > 0) g.CorrugationPitch = channel.Pitch;
             F.Geometry = g;
             F.MassFlow = channel.PerChannelFlow;
             F.HeatFlux = heatflux;
