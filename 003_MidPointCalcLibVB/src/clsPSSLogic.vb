@@ -886,7 +886,7 @@ Public Class clsPSSLogic
             If strSysParam(20) = "" Then
                 dblTeMT = 0
             Else
-                dblTeMT = Convert.ToDouble(strSysParam(19))
+                dblTeMT = Convert.ToDouble(strSysParam(20))
             End If
 
             If strSysParam(21) = "" Then

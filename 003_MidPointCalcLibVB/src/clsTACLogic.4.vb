@@ -74,7 +74,7 @@ Partial Public Class clsTACLogic
             Next
 
             ' RT_M coefficients feed only the LT mass-flow fit below, so they are not read for MT.
-            If Me.strSystem.ToLower <> "Booster" And Me.strAppTempType.ToLower <> "mt" Then
+            If Me.strSystem.ToLower <> "booster" And Me.strAppTempType.ToLower <> "mt" Then
                 For k = 0 To 9
                     If Not (dtModels Is Nothing) Then
                         If dtModels.Rows.Count > 0 Then
