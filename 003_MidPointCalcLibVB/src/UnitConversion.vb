@@ -4,8 +4,9 @@ Option Explicit On
 ''' <summary>
 ''' Unit conversions keyed by the UConversion enum, called by clsRefProp8, clsRefProp8_64 and
 ''' clsTACLogic.flowcf as UnitConversion.UnitConvert(value, UConversion.X, decimals).
-''' The factors are those of the sibling engine's clsRefrigProps.Cnvrt; the few kinds Cnvrt lacks
-''' (transport and surface properties) use the standard factors their names describe.
+''' The factors are those of the sibling engine's clsRefrigProps.Cnvrt. The kinds Cnvrt lacks serve the
+''' transport and surface properties of clsRefProp8, whose callers pass SI base units: viscosity in Pa·s
+''' (they divide µPa·s by 1e6 first) and, for CM2_to_FT2, the area of 1 cm² as 0.0001 m².
 ''' </summary>
 Public Class UnitConversion
 
@@ -55,14 +56,14 @@ Public Class UnitConversion
                 ' 1 W/(m·K) is 0.5777893 Btu/(h·ft·°F).
                 dblResult = value * 0.5777893
             Case UConversion.UPAS_To_LBMFTS
-                ' 1 µPa·s is 6.719689E-7 lbm/(ft·s).
-                dblResult = value * 0.0000006719689
+                ' 1 Pa·s is 0.6719689 lbm/(ft·s).
+                dblResult = value * 0.6719689
             Case UConversion.N_To_LBFFT
                 ' 1 N/m is 0.06852177 lbf/ft.
                 dblResult = value * 0.06852177
             Case UConversion.CM2_to_FT2
-                ' 1 cm² is 0.001076391 ft².
-                dblResult = value * 0.001076391
+                ' 0.0001 m² (1 cm²) is 0.001076391 ft².
+                dblResult = value * 10.76391
             Case Else
                 Return -1
         End Select
