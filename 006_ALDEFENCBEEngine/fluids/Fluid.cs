@@ -101,6 +101,8 @@ namespace ALDEFEN.Fluids
         public void TQ(double t, double x)
         {
             if (!model.CanBoil) { temperature = t; SetSingle(true); return; }
+            // Above the critical temperature there is no dome: the state stays supercritical.
+            if (t >= model.Tcrit) { TP(t, Math.Max(pressure, model.Pcrit)); return; }
             x = Math.Max(0.0, Math.Min(1.0, x));
             double p = (1 - x) * model.BubbleP(t) + x * model.DewP(t);
             for (int i = 0; i < 20; i++)
@@ -110,7 +112,7 @@ namespace ALDEFEN.Fluids
                 double dp = p * 1e-4;
                 double df = (TwoPhaseT(p + dp, x) - TwoPhaseT(p, x)) / dp;
                 if (df <= 0) break;
-                p -= f / df;
+                p = Math.Max(0.5 * p, Math.Min(2.0 * p, p - f / df));
             }
             SetTwoPhase(p, x);
         }
@@ -119,6 +121,7 @@ namespace ALDEFEN.Fluids
         public void PQ(double p, double x)
         {
             if (!model.CanBoil) { pressure = p; SetSingle(true); return; }
+            if (p >= model.Pcrit) { TP(Math.Max(temperature, model.Tcrit), p); return; }
             SetTwoPhase(p, Math.Max(0.0, Math.Min(1.0, x)));
         }
 

@@ -316,10 +316,13 @@ namespace ALDEFEN.Fluids
         {
             long key = ((long)kind << 60) ^ BitConverter.DoubleToInt64Bits(Math.Round(v, 6));
             double r;
-            if (cache.TryGetValue(key, out r)) return r;
+            lock (cache) { if (cache.TryGetValue(key, out r)) return r; }
             r = f(v);
-            if (cache.Count > 20000) cache.Clear();
-            cache[key] = r;
+            lock (cache)
+            {
+                if (cache.Count > 20000) cache.Clear();
+                cache[key] = r;
+            }
             return r;
         }
 

@@ -41,6 +41,15 @@ namespace ALDEFEN.CBEEngine.Tests
                 Assert.InRange(step.LMTD, 0.1, 40.0);
         }
 
+        [Fact]
+        public void C5_CascadeWithoutLoadOrFlow_IsNotRatedAndSaysWhy()
+        {
+            clsCascade cascade = ExampleData.Cascade(0.0);
+            cascade.CalculateRating();
+            Assert.Empty(cascade.OutputCascade);
+            Assert.Contains("heat load", cascade.CMessage.DetailedInformation);
+        }
+
         // C8: single-phase test point of a water/water plate exchanger from the model tables.
         [Fact]
         public void C8_SinglePhaseTestPoint_HotLossEqualsColdGainAndOutletsBetweenInlets()

@@ -239,9 +239,9 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
         public bool ForceStock
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return true; }
+            get { return m_ForceStock; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { m_ForceStock = value; }
         }
 
         /// <value>Use stock evaluation</value>
@@ -251,9 +251,9 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
         public bool UseStock
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return true; }
+            get { return m_UseStock; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { m_UseStock = value; }
         }
 
         /// <value>CBE Details</value>
