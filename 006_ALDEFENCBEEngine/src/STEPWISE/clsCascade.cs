@@ -190,8 +190,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                     if(InputCascade.VChannelOption==VChannelOptionType.AssignFlowFractions)
                     LMTDEngine.AnnularTubeML1(HTCLM1, wall.WallProp.Thickness, wall.WallProp.ThermalConductivity, wall.WallProp.SlitResistance, -1,true);
                 // The flow fraction is the current MassFlow over the MassFlux[i] stored on the
-                // previous pass. On the first pass MassFlux[i] may still be 0, which makes the
-                // ratio infinite or NaN.
+                // previous pass; the set-up stores the primary flow, so the first ratio is 1.
                 if(InputCascade.VChannelOption==VChannelOptionType.VaryFlowFractions)
                     LMTDEngine.AnnularTubeML1(HTCLM1, wall.WallProp.Thickness, wall.WallProp.ThermalConductivity, wall.WallProp.SlitResistance, fluidprimary.MassFlow/MassFlux[i],true);
 
