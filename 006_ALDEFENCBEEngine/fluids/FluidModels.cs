@@ -129,6 +129,7 @@ namespace ALDEFEN.Fluids
         public string Name;
         public double Tc, Pc, Omega, M;          // K, Pa, -, kg/mol
         public double Cp300, dCp;                // ideal-gas cp = Cp300 + dCp (T - 300), J/(mol K)
+        public double Zra = double.NaN;          // Rackett parameter where the acentric-factor estimate is poor
 
         public Component(string name, double tc, double pcMPa, double omega, double mgmol, double cp300, double dcp)
         {
@@ -171,8 +172,8 @@ namespace ALDEFEN.Fluids
                 kappa[i] = 0.37464 + 1.54226 * w - 0.26992 * w * w;
                 MolarMass += z[i] * comp[i].M;
                 tcm += z[i] * comp[i].Tc; pcm += z[i] * comp[i].Pc; omm += z[i] * comp[i].Omega;
+                zra += z[i] * (double.IsNaN(comp[i].Zra) ? 0.29056 - 0.08775 * comp[i].Omega : comp[i].Zra);
             }
-            zra = 0.29056 - 0.08775 * omm;
             tb = BubbleT(101325.0);
             hoffset = 0;
             hoffset = 200000.0 - H(273.15, BubbleP(273.15) * 1.0000001, true);
@@ -438,7 +439,7 @@ namespace ALDEFEN.Fluids
             { "R143A",   new Component("R143A",   345.86, 3.7610, 0.2615,  84.04, 79.0, 0.19) },
             { "R22",     new Component("R22",     369.30, 4.9900, 0.2208,  86.47, 57.0, 0.12) },
             { "R744",    new Component("R744",    304.13, 7.3773, 0.2239,  44.01, 37.1, 0.040) },
-            { "R717",    new Component("R717",    405.40, 11.333, 0.2560,  17.03, 35.6, 0.035) },
+            { "R717",    new Component("R717",    405.40, 11.333, 0.2560,  17.03, 35.6, 0.035) { Zra = 0.2465 } },
             { "R290",    new Component("R290",    369.89, 4.2512, 0.1521,  44.10, 73.6, 0.21) },
             { "R1234YF", new Component("R1234YF", 367.85, 3.3822, 0.2760, 114.04, 99.0, 0.20) },
             { "R1234ZE", new Component("R1234ZE", 382.51, 3.6349, 0.3130, 114.04, 98.0, 0.20) },
