@@ -268,7 +268,7 @@ static double wilson(int k, double T, double P)
 /* mixture bubble (kph 1: z is the liquid) or dew (kph 2: z is the vapour) pressure at T.
    K holds K-values in and out (K[0] <= 0: start from Wilson). */
 static int satTm(const Sys *s, const double *z, double T, int kph, double *P, double *xl, double *xv,
-                 double *vl, double *vv, double *K)
+                 double *vl, double *vv, double *K, double f0)
 {
     int n = s->n;
     double p = 0, lpl[NCX], lpv[NCX];
@@ -279,10 +279,10 @@ static int satTm(const Sys *s, const double *z, double T, int kph, double *P, do
             double ps = wilson(s->id[i], T, 1.0);
             sum += kph == 1 ? z[i] * ps : z[i] / ps;
         }
-        p = kph == 1 ? sum : 1 / sum;
+        p = (kph == 1 ? sum : 1 / sum) * f0;
         for (int i = 0; i < n; i++) K[i] = wilson(s->id[i], T, p);
     } else p = *P;
-    for (int it = 0; it < 500; it++) {
+    for (int it = 0; it < 300; it++) {
         double S = 0, err = 0, kmax = 0;
         for (int i = 0; i < n; i++) {
             if (kph == 1) { xl[i] = z[i]; xv[i] = K[i] * z[i]; S += xv[i]; }
@@ -319,13 +319,40 @@ static int satTm(const Sys *s, const double *z, double T, int kph, double *P, do
     return 2;
 }
 
+static double tcmix(const Sys *s, const double *z, double *pc)
+{
+    double t = 0, p = 0;
+    for (int i = 0; i < s->n; i++) { t += z[i] * FL[s->id[i]].Tc; p += z[i] * FL[s->id[i]].Pc; }
+    if (pc) *pc = p;
+    return t;
+}
+
 /* saturation at T for any system; xl/xv/vl/vv of the two coexisting phases */
 static int satT(const Sys *s, const double *z, double T, int kph, double *P, double *xl, double *xv,
                 double *vl, double *vv, double *K)
 {
     double Kl[NCX] = {0};
     if (s->n == 1) { xl[0] = xv[0] = 1; return satT1(s, T, P, vl, vv); }
-    return satTm(s, z, T, kph, P, xl, xv, vl, vv, K ? K : Kl);
+    double tmax = 0, tc = tcmix(s, z, 0);
+    for (int i = 0; i < s->n; i++) if (FL[s->id[i]].Tc > tmax) tmax = FL[s->id[i]].Tc;
+    if (T >= tmax || T > tc + 8) return 1; /* well above the critical region: no saturation */
+    if (!K) K = Kl;
+    int r = satTm(s, z, T, kph, P, xl, xv, vl, vv, K, 1);
+    /* near the critical region a poor start slides to the trivial solution: solve at a lower
+       temperature and follow the line up in small steps from there */
+    for (double dT = 3; r && dT < 10 && T > 0.8 * tc; dT *= 3) {
+        double p = 0, pp = 0, T0 = T - dT;
+        K[0] = 0;
+        if (satTm(s, z, T0, kph, &p, xl, xv, vl, vv, K, 1)) continue;
+        for (int i = 1; i <= 10 && !(r = 0); i++) {
+            double q = p;
+            p = pp > 0 ? p * p / pp : p; /* extrapolated in ln p */
+            pp = q;
+            if ((r = satTm(s, z, T0 + dT * i / 10, kph, &p, xl, xv, vl, vv, K, 1))) break;
+        }
+        if (!r) *P = p;
+    }
+    return r;
 }
 
 /* saturation at P: secant on 1/T for ln p_sat(T) = ln P */
@@ -342,7 +369,7 @@ static int satP(const Sys *s, const double *z, double P, int kph, double *T, dou
         if (r) { /* step back toward the last good point (lower T) */
             if (ug < 0) u *= 1.02; else u = (u + ug) / 2;
             K[0] = 0;
-            if (it > 60) return 2;
+            if (it > 20) return 2;
             continue;
         }
         double g = log(p / P);
@@ -359,14 +386,6 @@ static int satP(const Sys *s, const double *z, double P, int kph, double *T, dou
 
 /* ------------------------------------------------------------- flashes */
 typedef struct { St st; double q, vl, vv, xl[NCX], xv[NCX]; } Fl;
-
-static double tcmix(const Sys *s, const double *z, double *pc)
-{
-    double t = 0, p = 0;
-    for (int i = 0; i < s->n; i++) { t += z[i] * FL[s->id[i]].Tc; p += z[i] * FL[s->id[i]].Pc; }
-    if (pc) *pc = p;
-    return t;
-}
 
 /* one phase at T,P with the composition z; kind as in vol() */
 static int single(const Sys *s, const double *z, double T, double P, int kind, Fl *o)
@@ -400,7 +419,7 @@ static void combine(const Sys *s, double T, double P, double q, Fl *o)
 }
 
 /* two-phase flash at T,P (Rachford-Rice, successive substitution); K in/out */
-static int rrflash(const Sys *s, const double *z, double T, double P, double *K, Fl *o)
+static int rrflash(const Sys *s, const double *z, double T, double P, double *K, Fl *o, int strict)
 {
     int n = s->n;
     double beta = 0.5, lpl[NCX], lpv[NCX];
@@ -443,6 +462,7 @@ static int rrflash(const Sys *s, const double *z, double T, double P, double *K,
         }
         if (err < 1e-11) break;
     }
+    if (strict && (beta <= 0 || beta >= 1)) return 4;
     if (beta < 0) beta = 0;
     if (beta > 1) beta = 1;
     combine(s, T, P, beta, o);
@@ -456,19 +476,23 @@ static int tpflash(const Sys *s, const double *z, double T, double P, int force,
     if (force == 1 || force == 2 || force == 4) return single(s, z, T, P, force == 4 ? 0 : force, o);
     if (s->n == 1) return single(s, z, T, P, 0, o);
     double Kb[NCX] = {0}, Kd[NCX] = {0}, pb = 0, pd = 0, xl[NCX], xv[NCX], vl, vv, K[NCX];
-    if (force == 3 && Kw && Kw[0] > 0) return rrflash(s, z, T, P, Kw, o);
-    int rb = satTm(s, z, T, 1, &pb, xl, xv, &vl, &vv, Kb);
-    int rd = satTm(s, z, T, 2, &pd, xl, xv, &vl, &vv, Kd);
+    if (force == 3 && Kw && Kw[0] > 0) return rrflash(s, z, T, P, Kw, o, 0);
+    int rb = satT(s, z, T, 1, &pb, xl, xv, &vl, &vv, Kb);
+    int rd = satT(s, z, T, 2, &pd, xl, xv, &vl, &vv, Kd);
     if (force == 0) {
         if (!rb && P >= pb) return single(s, z, T, P, 1, o);
         if (!rd && P <= pd) return single(s, z, T, P, 2, o);
+        if (rb != rd) { /* beyond the end of one saturation line (near critical): try two phases */
+            memcpy(K, rb ? Kd : Kb, sizeof K);
+            if ((rb ? P > pd : P < pb) && !rrflash(s, z, T, P, K, o, 1)) return 0;
+        }
         if (rb || rd) return single(s, z, T, P, 0, o);
     } else if (rb || rd) return 2;
     if (P > pb) P = pb;
     if (P < pd) P = pd;
     double f = pb > pd ? log(P / pb) / log(pd / pb) : 0;
     for (int i = 0; i < s->n; i++) K[i] = exp(log(Kb[i]) + f * (log(Kd[i]) - log(Kb[i])));
-    int r = rrflash(s, z, T, P, K, o);
+    int r = rrflash(s, z, T, P, K, o, 0);
     if (!r && Kw) memcpy(Kw, K, sizeof K);
     return r;
 }
@@ -525,7 +549,7 @@ static int solve(Fn f, Ctx *c, double a, double b, double tol, double *x)
 /* P with h (which 0) or s (which 1) given */
 static int flashP(const Sys *s, const double *z, double P, int which, double tgt, Fl *o)
 {
-    Ctx c = {.s = s, .z = z, .fix = P, .tgt = tgt, .force = 4, .which = which};
+    Ctx c = {.s = s, .z = z, .fix = P, .tgt = tgt, .force = s->n > 1 ? 0 : 4, .which = which};
     double tb, td, xl[NCX], xv[NCX], vl, vv, lo = 0.3 * tcmix(s, z, 0), hi = 1200, T;
     int sat = !satP(s, z, P, 1, &tb, xl, xv, &vl, &vv);
     St L1, V1;
@@ -552,7 +576,7 @@ static int flashP(const Sys *s, const double *z, double P, int which, double tgt
 /* T with s given (TSFLSH, kr = 1: the lower-density root where there are two) */
 static int flashTS(const Sys *s, const double *z, double T, double tgt, Fl *o)
 {
-    Ctx c = {.s = s, .z = z, .fix = T, .tgt = tgt, .force = 4, .which = 1};
+    Ctx c = {.s = s, .z = z, .fix = T, .tgt = tgt, .force = s->n > 1 ? 0 : 4, .which = 1};
     double pb = 0, pd = 0, xl[NCX], xv[NCX], vl, vv, lo = log(1e-3), hi = log(2e5), lp, K[NCX] = {0};
     int sat = !satT(s, z, T, 1, &pb, xl, xv, &vl, &vv, K);
     St L1, V1;
@@ -912,4 +936,80 @@ void TSFLSHdll(double *t, double *s, double *x, int *kr, double *p, double *D, d
     if (!rc) *p = o.st.P; /* before e: 004 passes the same variable for p and e */
     flash_out(rc, &r, &o, D, Dl, Dv, xliq, xvap, q, e, cv, cp, w, ierr, herr);
     if (!rc) *h = o.st.h;
+}
+
+/* ------------------------------------------ fluid information and limits */
+static int comp(int *icomp) { return *icomp >= 1 && *icomp <= L.n ? L.id[*icomp - 1] : L.n ? L.id[0] : 0; }
+
+void INFOdll(int *icomp, double *wmm, double *ttrp, double *tnbpt, double *tc, double *pc, double *dc, double *zc,
+             double *acf, double *dip, double *rgas)
+{
+    int k = comp(icomp);
+    Sys p = {1, {k}, 0, 0};
+    double one = 1, T = 0, xl, xv, vl, vv;
+    *wmm = FL[k].M; *ttrp = FL[k].ttrp; *tc = FL[k].Tc; *pc = FL[k].Pc; *acf = FL[k].w; *dip = FL[k].dip; *rgas = RG;
+    *dc = 1 / (3.9514 * fb(k) - fc(k));
+    *zc = *pc / (*dc * RG * *tc);
+    *tnbpt = satP(&p, &one, PREF, 1, &T, &xl, &xv, &vl, &vv) ? 0 : T;
+}
+
+void LIMITKdll(char *htyp, int *icomp, double *t, double *D, double *p, double *tmin, double *tmax, double *dmax,
+               double *pmax, int *ierr, char *herr, void *l1, void *l2)
+{
+    int k = comp(icomp);
+    (void)htyp; (void)l1; (void)l2;
+    *tmin = FL[k].ttrp; *tmax = 1000; *pmax = 10 * FL[k].Pc;
+    *dmax = 1 / (fb(k) * 1.05 - fc(k)); /* close to the covolume of the cubic */
+    *ierr = 0;
+    if (*t < *tmin || *t > *tmax) { *ierr = -1; msg(herr, "[LIMITK warning -1] temperature out of range"); }
+    else if (*D > *dmax) { *ierr = -2; msg(herr, "[LIMITK warning -2] density above limit"); }
+    else if (*p > *pmax) { *ierr = -4; msg(herr, "[LIMITK warning -4] pressure above limit"); }
+}
+
+/* ------------------------------------------------- transport properties */
+/* corresponding states on a pseudo-pure fluid (molar averages): dilute-gas viscosity after Chung
+   et al., dense-fluid excess after Jossi-Stiel-Thodos; conductivity by the modified Eucken rule
+   plus the Stiel-Thodos density excess. eta in uPa s, tcx in W/(m K). */
+void TRNPRPdll(double *t, double *D, double *x, double *eta, double *tcx, int *ierr, char *herr, void *ln)
+{
+    Red r;
+    double Tc = 0, Pc = 0, M = 0, w = 0, dip = 0, cp0 = 0, T = *t;
+    (void)ln;
+    if (reduce(x, &r) || T <= 0) { *ierr = 1; msg(herr, "no fluid loaded"); return; }
+    for (int i = 0; i < r.s.n; i++) {
+        const Fluid *F = &FL[r.s.id[i]];
+        Tc += r.z[i] * F->Tc; Pc += r.z[i] * F->Pc; M += r.z[i] * F->M; w += r.z[i] * F->w; dip += r.z[i] * F->dip;
+        cp0 += r.z[i] * (F->cp300 + F->cp1 * (T - 300));
+    }
+    double zc = 0.29056 - 0.08775 * w, vc = zc * RG * Tc / Pc, ts = 1.2593 * T / Tc;
+    double om = 1.16145 * pow(ts, -0.14874) + 0.52487 * exp(-0.77320 * ts) + 2.16178 * exp(-2.43787 * ts);
+    double mur = 131.3 * dip / sqrt(vc * 1000 * Tc), fcr = 1 - 0.2756 * w + 0.059035 * pow(mur, 4);
+    double eta0 = 4.0785 * fcr * sqrt(M * T) / (pow(vc * 1000, 2.0 / 3) * om); /* uPa s */
+    double rr = *D > 0 ? *D * vc : 0, xi = pow(Tc, 1.0 / 6) / sqrt(M) * pow(Pc / 101.325, -2.0 / 3);
+    double pl = 0.1023 + rr * (0.023364 + rr * (0.058533 + rr * (-0.040758 + rr * 0.0093324)));
+    *eta = eta0 + 1000 * (pow(pl, 4) - 1e-4) / xi;
+    double lam0 = eta0 * 1e-6 * (1.32 * (cp0 - RG) + 1.77 * RG) / (M / 1000);
+    double gam = 210 * pow(Tc * M * M * M / pow(Pc / 100, 4), 1.0 / 6), ex;
+    if (rr < 0.5) ex = 1.22e-2 * (exp(0.535 * rr) - 1);
+    else if (rr < 2) ex = 1.14e-2 * (exp(0.67 * rr) - 1.069);
+    else ex = 2.60e-3 * (exp(1.155 * rr) + 2.016);
+    *tcx = lam0 + ex / (gam * pow(zc, 5));
+    *ierr = 0;
+}
+
+/* surface tension (N/m) by the Brock-Bird / Curl-Pitzer corresponding-states rule, mole-averaged */
+void SURFTdll(double *t, double *D, double *x, double *sigma, int *ierr, char *herr, void *ln)
+{
+    Red r;
+    (void)D; (void)ln;
+    if (reduce(x, &r) || *t <= 0) { *ierr = 1; msg(herr, "no fluid loaded"); return; }
+    *sigma = 0;
+    for (int i = 0; i < r.s.n; i++) {
+        const Fluid *F = &FL[r.s.id[i]];
+        double tr = *t / F->Tc, pc = F->Pc / 100;
+        if (tr >= 1) continue;
+        *sigma += r.z[i] * 1e-3 * pow(pc, 2.0 / 3) * cbrt(F->Tc) * (1.86 + 1.18 * F->w) / 19.05 *
+                  pow((3.75 + 0.91 * F->w) / (0.291 - 0.08 * F->w), 2.0 / 3) * pow(1 - tr, 11.0 / 9);
+    }
+    *ierr = 0;
 }
