@@ -166,7 +166,7 @@ Partial Public Class clsPSSTACCalculation
             If strBaseInputSysDataArr(6) = "" Then dblLiqPump = 0 Else dblLiqPump = Convert.ToDouble(strBaseInputSysDataArr(6))    'LiquidPump
             If strBaseInputSysDataArr(7) = "" Then dblSprHeat = 0 Else dblSprHeat = Convert.ToDouble(strBaseInputSysDataArr(7))    'SuctionPiping
 
-            If strBaseInputSysDataArr(9) = "" Then dblPipe = 0 Else dblPipe = Convert.ToDouble(strBaseInputSysDataArr(9)) 'PipeLoss
+            If strBaseInputSysDataArr(11) = "" Then dblPipe = 0 Else dblPipe = Convert.ToDouble(strBaseInputSysDataArr(11)) 'PipeLoss
 
             If strBaseInputSysDataArr(8) = "" Then dblNonUsefulSH = 0 Else dblNonUsefulSH = Convert.ToDouble(strBaseInputSysDataArr(8)) 'Unuseful SH
 

@@ -8,8 +8,8 @@ Imports ErrorManager
 ''' declares: LT compressors (Fill_BoosterCalLTPower), MT compressors (Fill_BoosterCalMTh2a and
 ''' Fill_BoosterCalMTh2a_tmp), parallel compression (CalcGraphParameters_BoosterPSS_PC) and the gas
 ''' cooler outlet enthalpy. They follow the same-named passes of the booster logic of the web library
-''' (003 clsPSSLogic) on this class's own fit helpers and the shared engine with R744 in English units
-''' (F, psia, Btu/lb, lb/h, W). Annual results are MWh over the weather bins.
+''' (003 clsPSSLogic, clsTACLogic) on this class's own fit helpers and the shared engine with R744 in
+''' English units (F, psia, Btu/lb, lb/h, W). Annual results are MWh over the weather bins.
 ''' </summary>
 Partial Public Class clsPSSTACCalculation
 
@@ -44,10 +44,18 @@ Partial Public Class clsPSSTACCalculation
             tmpSubCriticalSH = RG_desired - dblTe
             EvapCapLT = tmpAdjMdot * (hSuperHeat - hLiquid)
 
-            Dim hRG As Double = objPerfDll.E_tp(RG_desired, dblPLT, "R744")
-            tmpLTWtDLT = CalculateDLTEst(dblTe, dblTe_MT, RG_desired, 0, tmpAdjMdot * (hRG - hFlash), tmpSubPower, 11)
-            h_lt_wt_dis_adj = objPerfDll.E_tp(tmpLTWtDLT, objPerfDll.P_Dew_("R744", dblTe_MT), "R744")
+            ' Discharge line estimate at the MT suction pressure; the capacity handed over makes
+            ' CalculateDLTEst's flow (capacity over RG enthalpy less liquid at dblTe_MT) tmpAdjMdot.
+            Dim dblPMT As Double = objPerfDll.P_Dew_("R744", dblTe_MT)
+            Dim hRG As Double = Math.Round(objPerfDll.E_tp(RG_desired, dblPLT, "R744"), 2)
+            Dim hLiquidMT As Double = Math.Round(objPerfDll.Enthalpy_L_("R744", objPerfDll.T_Dew_("R744", dblPMT)), 2)
+            tmpLTWtDLT = CalculateDLTEst(dblTe, dblTe_MT, RG_desired, 0, tmpAdjMdot * (hRG - hLiquidMT), tmpSubPower, 11)
+            h_lt_wt_dis_adj = objPerfDll.E_tp(tmpLTWtDLT, dblPMT, "R744")
 
+            lsth4a_Booster.Clear()
+            lsthESH_Booster.Clear()
+            lstMeLT_Booster.Clear()
+            lstLTPower_Booster.Clear()
             For intBin As Integer = 0 To lstIntBinHours.Count - 1
                 lsth4a_Booster.Add(hLiquid)
                 lsthESH_Booster.Add(hSuperHeat)
@@ -55,6 +63,7 @@ Partial Public Class clsPSSTACCalculation
                 ' Power scaled by the share of the compressor flow the load needs, e.g. 100 of 125 lb/h
                 ' at 10000 W gives 8000 W.
                 Dim dblBinPower As Double = Math.Round(tmpMeLT / tmpAdjMdot * tmpSubPower)
+                lstLTPower_Booster.Add(dblBinPower)
                 tmpPeakPwr_Booster = dblBinPower / 1000
                 dblTotal += dblBinPower * lstIntBinHours(intBin)
             Next
@@ -105,61 +114,53 @@ Partial Public Class clsPSSTACCalculation
     End Function
 
     ''' <summary>
-    ''' Second MT step. From the flash tank and LT results it sets the MT suction (tmpNewRG,
-    ''' tmpMTSuperheat), the flows (Mlte, Mmte, Mbp, dblBiPassRatio) and tmpTransLoaded; per bin it
-    ''' takes the gas cooler outlet (bin plus approach, not below dblMinCond), the optimal pressure and
-    ''' the MT mass flow and power. Returns the annual MT power. functionType names the run; the
-    ''' callers make the standard one ("std").
+    ''' Second MT step: the annual power of the compressors that discharge to the gas cooler. Per bin
+    ''' the gas cooler outlet is the bin temperature plus its approach (not below dblMinCond), the
+    ''' pressure the optimum of the first MT row (or the given one), and the MT compressors - with
+    ''' parallel compression on, also the PC compressors - cycle to the flow the loads need
+    ''' (CalcBoosterPoint). The gas cooler fans take dblCondPwrPercent of that power
+    ''' (tmpAnnualCondFanPower). The reported state (suction, flows, loading, discharge, heat
+    ''' rejection) is then that of the design gas cooler outlet at dblOptimumPressure. functionType
+    ''' names the run ("std" from PerformTACCalculations_PSS); the passes are the same for every name.
     ''' </summary>
     Public Function Fill_BoosterCalMTh2a_tmp(ByVal functionType As String) As Double
         Dim dblTotal As Double = 0
         Try
+            Dim dblMTPower, dblPCPower As Double
+            ' MT evaporators: fed with flash tank liquid, leaving at dblTe_MT plus the superheat.
             Dim dblPFlash As Double = dblFlashTankP * 14.5
-            Dim dblTFlash As Double = Math.Round(objPerfDll.T_Dew_("R744", dblPFlash), 3)
-            Dim hFlash As Double = Math.Round(objPerfDll.Enthalpy_L_("R744", dblTFlash), 2)
-            ' Saturated vapour at the flash tank pressure (the engine holds R744).
-            Dim hHP As Double = Math.Round(objPerfDll.E_P_Dew(dblPFlash), 2)
-            Dim dblTSuctionMT As Double = dblTe_MT + EvapSuperHeat
-            Dim dblPLT As Double = objPerfDll.P_Dew_("R744", dblTe)
+            Dim hFlash As Double = Math.Round(objPerfDll.Enthalpy_L_("R744", objPerfDll.T_Dew_("R744", dblPFlash)), 2)
             Dim dblPMT As Double = objPerfDll.P_Dew_("R744", dblTe_MT)
-
-            ' Mass balance of the flash tank: MT load flow, LT flow and the flash gas that
-            ' expanding the gas cooler outlet (h2a) to the tank leaves.
-            Dim hLineMT As Double = objPerfDll.E_tp(dblTSuctionMT, dblPMT, "R744")
-            Dim dblMledr As Double = dblDesignLoad / (hLineMT - hFlash)
-            Dim dblMTotal As Double = (dblMledr + tmpMeLT) * (hFlash - hHP) / (lstMTh2a_Booster(0) - hHP)
-            Dim dblMFlashGas As Double = dblMTotal - tmpMeLT - dblMledr
-            Dim hLTDischarge As Double = objPerfDll.E_tp(tmpLTWtDLT, dblPMT, "R744")
-            Dim hMix As Double = (dblMFlashGas * hHP + dblMledr * hLineMT + tmpMeLT * hLTDischarge) / dblMTotal
-            tmpNewRG = objPerfDll.T_pe(dblPMT, hMix, "R744") + dblNonUsefulSH_MT
-            tmpMTSuperheat = tmpNewRG - dblTe_MT
+            Dim hLineMT As Double = objPerfDll.E_tp(dblTe_MT + EvapSuperHeat, dblPMT, "R744")
+            Mmte = dblDesignLoad / (hLineMT - hFlash)
             Mlte = tmpMeLT
-            Mmte = dblMledr
-            Mbp = dblMFlashGas
-            dblBiPassRatio = Math.Round(dblMFlashGas / dblMTotal, 3)
 
+            tmpAnnualCondFanPower = 0
+            HeatReclaimAnlPumpPower = 0
             lstOptimumPressure.Clear()
             lstMTGasCooler_Booster.Clear()
-            lstT2a_Booster.Clear()
-            lstTransMdot_Booster.Clear()
             lstTransPower_Booster.Clear()
+            lstTransPower_Booster_PC.Clear()
             For intBin As Integer = 0 To lstIntBinHours.Count - 1
                 ' Gas cooler outlet: bin temperature plus its approach, floored at dblMinCond.
                 tmpMTGasCooler = Math.Max(lstIntMidPtCondTemp(intBin) + lstCondDeltaT(intBin), dblMinCond)
                 lstMTGasCooler_Booster.Add(tmpMTGasCooler)
-                lstT2a_Booster.Add(tmpNewRG)
-                tmpOptimumPressure = If(OptimumPressureAsInput, dblOptimumPressure, CalculateOptimalP(dblTe_MT, tmpMTGasCooler, dblTSuctionMT, lstdblCompPow_BoosterMT, lstDblMassFlow_BoosterMT))
+                tmpOptimumPressure = If(OptimumPressureAsInput, dblOptimumPressure, CalculateOptimalP(dblTe_MT, tmpMTGasCooler, dblTe_MT + EvapSuperHeat, lstdblCompPow_BoosterMT, lstDblMassFlow_BoosterMT))
                 lstOptimumPressure.Add(tmpOptimumPressure)
-                lstTransMdot_Booster.Add(CalculateTransMdot(dblTe_MT, tmpMTGasCooler, 18 + dblTe_MT, tmpNewRG))
-                Dim dblBinPower As Double = CalculateTransPower(dblTe_MT, tmpMTGasCooler, tmpOptimumPressure)
-                lstTransPower_Booster.Add(dblBinPower)
-                dblTotal += dblBinPower * lstIntBinHours(intBin)
-            Next
 
-            ' Loading: compressor flow at the design gas cooler temperature against the flow needed.
-            tmpMTGasCooler = dblGasCooler
-            tmpTransLoaded = CalculateTransLoaded(dblTe_MT, dblGasCooler, 18 + dblTe_MT, tmpNewRG, dblMledr / dblMTotal, hLineMT - hFlash)
-            tmpTransLoaded = (tmpTransLoaded - dblMTotal) / dblMTotal * 100
+                CalcBoosterPoint(tmpMTGasCooler, tmpOptimumPressure, hLineMT, dblPMT, dblMTPower, dblPCPower)
+                lstTransPower_Booster.Add(dblMTPower)
+                lstTransPower_Booster_PC.Add(dblPCPower)
+                dblTotal += (dblMTPower + dblPCPower) * lstIntBinHours(intBin)
+                tmpAnnualCondFanPower += (dblMTPower + dblPCPower) * dblCondPwrPercent * lstIntBinHours(intBin)
+                If clsHeatReclaimInputsFromBL.pumpPower <> 0 Then HeatReclaimAnlPumpPower += clsHeatReclaimInputsFromBL.pumpPower * lstIntBinHours(intBin)
+            Next
+            tmpAnnualCondFanPower = tmpAnnualCondFanPower / 1000 / 1000
+            HeatReclaimAnlPumpPower = HeatReclaimAnlPumpPower / 1000 / 1000
+
+            ' Reported state: the design gas cooler outlet at the reported optimal pressure.
+            CalcBoosterPoint(dblGasCooler, dblOptimumPressure, hLineMT, dblPMT, dblMTPower, dblPCPower)
+            tmpPeakPwr_Booster = (dblMTPower + dblPCPower) / 1000
             Return Math.Round(dblTotal / 1000 / 1000, 3)
         Catch ex As Exception
             clsErrorHandler.LogError(ex)
@@ -168,14 +169,15 @@ Partial Public Class clsPSSTACCalculation
 
     ''' <summary>
     ''' Parallel-compression twin of CalcGraphParameters_BoosterPSS: copies the arguments into the
-    ''' fields as that function does for MT, keeps the PC rows in PC_BaseCompressorCoeffData, runs the
-    ''' MT passes and adds the annual power of the parallel compressors, which take the flash gas
-    ''' from the flash tank (suction dblTeForPCComp) to the gas cooler pressure. Returns the MT plus
-    ''' PC annual power rounded to 1 decimal, or Nothing when a step throws.
+    ''' fields as that function does for MT, keeps the PC rows in PC_BaseCompressorCoeffData and runs
+    ''' the MT passes, which with parallel compression on add the PC compressors (suction at the
+    ''' flash tank, dblTeForPCComp). Returns the MT plus PC annual power rounded to 1 decimal; on an
+    ''' exception the result is never assigned, so the call returns Nothing.
     ''' </summary>
     Public Function CalcGraphParameters_BoosterPSS_PC(ByVal _dblDesignLoad As Double, ByVal _strSystem As String, ByVal _strRef As String, ByVal _strAppTemp As String, ByVal _Te As Double, ByVal _MinCondTemp As Double, ByVal _dblDeltaT As Double, ByVal _Subcooling As Double,
                                                       ByVal _sprHeat As Double, ByVal _usrevapSuperHeat As Double, ByVal _leakRate As Double, ByVal _refCharge As Double, ByVal _egf As Double,
                                                       ByVal _condFanPwr As Double, ByVal _pumpPwr As Double, ByVal _NonUsefulSH As Double, ByVal _SubCritical As Double, ByVal _TransCritical As Double, ByVal _GasCooler As Double, ByVal _FlashTankP As Double, ByVal ArrBinHrs() As String, ByVal ArrBaseCompressorCoeffData() As String) As String
+        Dim dblCurrKW As Double
         Try
             dblDesignLoad = _dblDesignLoad
             strSystem = _strSystem
@@ -187,49 +189,114 @@ Partial Public Class clsPSSTACCalculation
             dblGasCooler = _GasCooler
             dblFlashTankP = _FlashTankP
             dblTe_MT = EvapTempMT
-            dblNonUsefulSH_PC = _NonUsefulSH
+            If strSystem.ToLower() = "booster" Then
+                dblAmbTD = 0
+                dblNonUsefulSH_PC = _NonUsefulSH
+            Else
+                dblTe = _Te
+                dblAmbTD = _dblDeltaT
+            End If
             dblSC = _Subcooling
             CompSuperHeat = _sprHeat
-            EvapSuperHeat = _usrevapSuperHeat
+            If strSystem.ToLower() = "dx" Or strSystem.ToLower() = "cascadedx" Then
+                DesiredRG = _sprHeat
+            Else
+                DesiredRG = dblTe + CompSuperHeat
+            End If
             dblRG = 65
+            EvapSuperHeat = _usrevapSuperHeat
             PC_BaseCompressorCoeffData = ArrBaseCompressorCoeffData
 
             Fill_BoosterCalMTh2a()
-            Dim dblMTPower As Double = Fill_BoosterCalMTh2a_tmp("pc")
-            tmpNewRGForPC = tmpNewRG
+            dblCurrKW = Fill_BoosterCalMTh2a_tmp("std")
 
-            Dim dblPCTotal As Double = 0
-            lstTransPower_Booster_PC.Clear()
-            lstOptimumPressurePC.Clear()
-            For intBin As Integer = 0 To lstIntBinHours.Count - 1
-                tmpOptimumPressurePC = lstOptimumPressure(intBin)
-                lstOptimumPressurePC.Add(tmpOptimumPressurePC)
-                Dim dblBinPower As Double = CalculateTransPower(dblTeForPCComp, lstMTGasCooler_Booster(intBin), tmpOptimumPressurePC, True)
-                lstTransPower_Booster_PC.Add(dblBinPower)
-                dblPCTotal += dblBinPower * lstIntBinHours(intBin)
-            Next
-            dblOptimumPressurePC = tmpOptimumPressurePC
-            Return Math.Round(dblMTPower + dblPCTotal / 1000 / 1000, 1).ToString()
+            CalcGraphParameters_BoosterPSS_PC = Math.Round(dblCurrKW, 1)
         Catch ex As Exception
             clsErrorHandler.LogError(ex)
-            Return Nothing
         End Try
     End Function
 
     ''' <summary>
     ''' CO2 enthalpy at the gas cooler outlet (tmpMTGasCooler) at the given pressure: saturated liquid
-    ''' when both are subcritical, otherwise the enthalpy at that temperature and pressure.
+    ''' when both are subcritical, otherwise the enthalpy at that temperature and pressure. Kept in
+    ''' gasCoolerVaporEnthalpy with its pressure.
     ''' </summary>
     Public Function GetGasCoolerOutletEnthalpy(ByVal Pressure As Double) As Double
+        gasCoolerOptimumPressureAtGivenGasCoolerExitTemp = Pressure
         If tmpMTGasCooler < co2CriticalTemperature AndAlso Pressure < co2CriticalPressure Then
-            Return objPerfDll.Enthalpy_L_("R744", tmpMTGasCooler)
+            gasCoolerVaporEnthalpy = objPerfDll.Enthalpy_L_("R744", tmpMTGasCooler)
+        Else
+            gasCoolerVaporEnthalpy = objPerfDll.E_tp(tmpMTGasCooler, Pressure, "R744")
         End If
-        Return objPerfDll.E_tp(tmpMTGasCooler, Pressure, "R744")
+        Return gasCoolerVaporEnthalpy
     End Function
 
 #End Region
 
 #Region "Helpers"
+
+    ''' <summary>
+    ''' One operating point of the compressors on the gas cooler: outlet dblTgas at pressure dblPgc.
+    ''' Expanding the outlet into the flash tank leaves the vapour share x_ft (percent); the gas cooler
+    ''' flow is what the MT (Mmte) and LT (Mlte) evaporators need over the liquid share. Without
+    ''' parallel compression the flash gas is bypassed to the MT suction (Mbp, dblBiPassRatio) and the
+    ''' MT compressors take the whole flow; with it the PC compressors take the flash gas at the flash
+    ''' tank (interstageFlashGasRatioPercentage = their loading) and the MT compressors only the
+    ''' evaporator flows. The MT suction (tmpNewRG) mixes those streams with the LT discharge
+    ''' (h_lt_wt_dis_adj). Each compressor set draws its full-capacity power times the share of its
+    ''' flow that is needed. Also sets the loading, discharge and heat-rejection fields.
+    ''' </summary>
+    Private Sub CalcBoosterPoint(ByVal dblTgas As Double, ByVal dblPgc As Double, ByVal hLineMT As Double, ByVal dblPMT As Double, ByRef dblMTPower As Double, ByRef dblPCPower As Double)
+        Dim dblPFlash As Double = dblFlashTankP * 14.5
+        Dim dblTFlash As Double = objPerfDll.T_Dew_("R744", dblPFlash)
+        Dim hFlash As Double = Math.Round(objPerfDll.Enthalpy_L_("R744", dblTFlash), 2)
+        Dim hFlashVapour As Double = Math.Round(objPerfDll.E_P_Dew(dblPFlash), 2)
+
+        tmpMTGasCooler = dblTgas
+        Dim hGasCoolerOut As Double = GetGasCoolerOutletEnthalpy(dblPgc)
+        x_ft = Math.Max(0, (hGasCoolerOut - hFlash) / (hFlashVapour - hFlash)) * 100
+        MgcForHeatReclaim = (Mmte + Mlte) / (1 - x_ft / 100)
+        Dim dblFlashGas As Double = MgcForHeatReclaim - Mmte - Mlte
+
+        Dim dblMTNeeded, hMix As Double
+        If isParallelCompressionEnabled Then
+            dblMTNeeded = Mmte + Mlte
+            hMix = (Mmte * hLineMT + Mlte * h_lt_wt_dis_adj) / dblMTNeeded
+        Else
+            dblMTNeeded = MgcForHeatReclaim
+            hMix = (dblFlashGas * hFlashVapour + Mmte * hLineMT + Mlte * h_lt_wt_dis_adj) / dblMTNeeded
+        End If
+        tmpNewRG = objPerfDll.T_pe(dblPMT, hMix, "R744") + dblNonUsefulSH_MT
+        tmpMTSuperheat = tmpNewRG - dblTe_MT
+
+        dblPCPower = 0
+        TotalFlowRatePC = 0
+        If isParallelCompressionEnabled Then
+            tmpNewRGForPC = tmpNewRG
+            Dim dblTPCSuction As Double = dblTeForPCComp + ByPassCompSH
+            Dim hPCSuction As Double = If(ByPassCompSH > 0, objPerfDll.E_tp(dblTPCSuction, dblPFlash, "R744"), objPerfDll.E_P_Dew(dblPFlash))
+            Dim dblVolRated As Double = objPerfDll.SuperHeatVolume(dblTeForPCComp + 18, dblPFlash)
+            Dim dblVolSuction As Double = objPerfDll.SuperHeatVolume(dblTPCSuction, dblPFlash)
+            ' First at full capacity, then at the share of it that the flash gas needs.
+            interstageFlashGasRatioPercentage = 100
+            Dim dblPCCapacity As Double = CalculateTransLoadedForPC(dblTe_MT, dblTgas, dblTe_MT + 18, tmpNewRG, hLineMT - hFlash, dblPgc, dblVolRated, dblVolSuction, dblTeForPCComp, hPCSuction, dblTPCSuction)
+            interstageFlashGasRatioPercentage = dblFlashGas / dblPCCapacity * 100
+            TotalFlowRatePC = CalculateTransLoadedForPC(dblTe_MT, dblTgas, dblTe_MT + 18, tmpNewRG, hLineMT - hFlash, dblPgc, dblVolRated, dblVolSuction, dblTeForPCComp, hPCSuction, dblTPCSuction)
+            For Each strDetails As String In PC_ModelDetails
+                dblPCPower += CDbl(strDetails.Split("|")(2))
+            Next
+            tmpOptimumPressurePC = dblPgc
+            dblOptimumPressurePC = dblPgc
+            Q_gc_PC = TotalFlowRatePC * (h_pc_wt_dis_adj - hGasCoolerOut)
+        End If
+
+        Dim dblMTCapacity As Double = CalculateTransLoaded_Revised(dblTe_MT, dblTgas, dblTe_MT + 18, tmpNewRG, hLineMT - hFlash, True, dblPgc, isParallelCompressionEnabled)
+        dblMTPower = dblMTNeeded / dblMTCapacity * MTCompPowerTotal
+        tmpTransLoaded = (dblMTCapacity - dblMTNeeded) / dblMTNeeded * 100
+        Mbp = If(isParallelCompressionEnabled, 0, dblFlashGas)
+        dblBiPassRatio = Mbp / MgcForHeatReclaim
+        Q_gc = dblMTNeeded * (h_mt_wt_dis_adj - hGasCoolerOut)
+    End Sub
 
     ''' <summary>
     ''' LT compressor mass flow at Te/Tc for suction TRGNew: each LT row's capacity fit (fields 3-12)
