@@ -15,7 +15,14 @@
  * Reference state "ASH" (the default): h = 0 and s = 0 for the saturated liquid at -40 C
  * ("IIR": h = 200 kJ/kg, s = 1 kJ/(kg K) at 0 C; "NBP": h = s = 0 at the normal boiling point).
  * Fluid files need not exist: names are matched case-insensitively, with or without folder or
- * extension. Build: gcc -shared -fPIC -O2 -o REFPROP.DLL refprop.c -lm
+ * extension. A single loaded fluid is pure whatever x holds; a blend's x is normalised (all zero:
+ * its nominal composition). SETMIXTURE writes the blend's mole fractions into x.
+ * Limits: a cubic model (saturation pressures within a few per cent, liquid densities within
+ * about 5 %, the near-critical region less well); blends have no binary interaction parameters;
+ * within a few kelvin of a blend's critical point saturation and flashes may fail (ierr <> 0);
+ * CRITP gives a mole-averaged pseudo-critical point for blends; two-phase cv, cp and w are
+ * returned as -9999980 ("undefined"); transport properties are rough estimates.
+ * Build: gcc -shared -fPIC -O2 -o REFPROP.DLL refprop.c -lm (stubs/refprop/refprop.targets)
  */
 #include <ctype.h>
 #include <math.h>
@@ -343,12 +350,12 @@ static int satT(const Sys *s, const double *z, double T, int kph, double *P, dou
     for (double dT = 3; r && dT < 10 && T > 0.8 * tc; dT *= 3) {
         double p = 0, pp = 0, T0 = T - dT;
         K[0] = 0;
-        if (satTm(s, z, T0, kph, &p, xl, xv, vl, vv, K, 1)) continue;
-        for (int i = 1; i <= 10 && !(r = 0); i++) {
+        r = satTm(s, z, T0, kph, &p, xl, xv, vl, vv, K, 1);
+        for (int i = 1; i <= 10 && !r; i++) {
             double q = p;
-            p = pp > 0 ? p * p / pp : p; /* extrapolated in ln p */
+            if (pp > 0) p = p * p / pp; /* extrapolated in ln p */
             pp = q;
-            if ((r = satTm(s, z, T0 + dT * i / 10, kph, &p, xl, xv, vl, vv, K, 1))) break;
+            r = satTm(s, z, T0 + dT * i / 10, kph, &p, xl, xv, vl, vv, K, 1);
         }
         if (!r) *P = p;
     }
@@ -797,10 +804,10 @@ static void sat_out(int rc, const Red *r, const double *xl, const double *xv, do
 {
     Mp m;
     if (rc) {
-        *ierr = rc == 1 ? 121 : 248;
-        msg(herr, rc == 1 ? (what[0] == 'T' ? "[SATT error 121] T above critical" : "[SATP error 141] P above critical")
-                          : "[SAT error 248] saturation iteration did not converge");
-        if (rc == 1 && what[0] == 'P') *ierr = 141;
+        *ierr = rc != 1 ? 248 : what[0] == 'T' ? 121 : 141;
+        msg(herr, rc != 1 ? "[SAT error 248] saturation iteration did not converge"
+                  : what[0] == 'T' ? "[SATT error 121] temperature above the critical point (or not positive)"
+                                   : "[SATP error 141] pressure above the critical point (or not positive)");
         return;
     }
     *ierr = 0;
