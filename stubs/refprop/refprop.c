@@ -6,7 +6,7 @@
  * and computes every property from a small model of its own:
  *   - Peng-Robinson cubic equation of state with van der Waals mixing rules (kij = 0) and a
  *     Peneloux volume shift (from the Rackett factor estimated from the acentric factor);
- *   - ideal-gas heat capacity cp0(T) = c300 + c1 (T - 300 K) per fluid;
+ *   - ideal-gas heat capacity cp0(T) = c300 + c1 (T - 300 K) per fluid (rounded estimates);
  *   - fluid data: molar mass, critical temperature and pressure, acentric factor (general
  *     physical data); blends at their nominal mass compositions, converted to mole fractions;
  *   - bubble and dew points from equal fugacities (successive substitution on K-values),
