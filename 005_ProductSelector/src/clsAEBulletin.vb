@@ -171,7 +171,7 @@ Public Class clsAEBulletin
         For intSearchCounter = 0 To strKeyWords.Split(Convert.ToChar(",")).Length - 1
             If strKeyWords.Split(Convert.ToChar(","))(intSearchCounter) <> "" Then
 
-                If intSearchCounter = 0 Then
+                If sbSearch.Length = 0 Then
                     ' Single quotes are doubled so a keyword like O'Ring stays inside the SQL
                     ' string literal.
                     sbSearch.Append("(ABI.IndexText LIKE '%" & strKeyWords.Split(Convert.ToChar(","))(intSearchCounter).Replace("'", "''") & "%')")

@@ -20,24 +20,6 @@ Partial Public Class clsCompressorSelector
 
 #Region "Class Variables and Properties"
 
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _structCompressorSearchCriteria As StructCompressorSearchCriteria
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _dtCompressorList As DataTable
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _dtEnvelopeRestrictionNotes As DataTable
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _dtEnvelopeRestriction As DataTable
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _dtNormalEnvelope As DataTable
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _dtNormalEnvelope_Table As DataTable
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _intNoOfCompressorsFound As Integer
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _strCompressorTemplate As String
-    <System.Xml.Serialization.XmlIgnore()>
-    Private _perfConditions As PerformanceConditions
 
 #End Region
 
@@ -67,7 +49,7 @@ Partial Public Class clsCompressorSelector
             dblEvapEER = 0.0
             ' The result table is created before the loop and filled one row per kept compressor.
             CreateCompressorListTable()
-            _totalRecords = FullSearchResult.Rows.Count
+            _totalRecords = FullSearchResult.Rows.Count : _recordCounter = 0
             ' The unit system is set once on the shared performance object and applies to every
             ' row in this search.
             If clsCommonUtility.Unit = EnumUnit.SI Then
@@ -199,12 +181,12 @@ Partial Public Class clsCompressorSelector
                                     mdblCalculatedEvapCapacity = ECONORestriction(11)
                                 End If
 
-                                If ECONORestriction(11) = ECONORestriction(2) Then
+                                If mdblCalculatedEvapCapacity = CDbl(ECONORestriction(2)) Then
                                     mdblCalculatedEvapEER = mdblCalculatedEER
                                 Else
                                     If clsCommonUtility.UUnitCapacity = "kcal/hr" Then   ''Added for Bug 44713
                                         Dim DblCurrValue As String
-                                        DblCurrValue = FormatNumber(UnitConvert(CDbl(ECONORestriction(11)), UConversion.Capacity, 1) / CDbl(ECONORestriction(3)), 2)
+                                        DblCurrValue = FormatNumber(UnitConvert(mdblCalculatedEvapCapacity, UConversion.Capacity, 1) / CDbl(ECONORestriction(3)), 2)
                                         mdblCalculatedEvapEER = UnitConvert(CDbl(DblCurrValue), UConversion.EER, 1)
                                     Else
                                         If dr.Item("FC_Application").ToString().ToUpper() = "TC" Then

@@ -16,15 +16,6 @@ Partial Public Class clsCompressorSelector
 #Region "Search By Model"
 
 
-    <XmlIgnore()> Private _dtCompressorList As DataTable
-    <XmlIgnore()> Private _dtEnvelopeRestrictionNotes As DataTable
-    <XmlIgnore()> Private _dtEnvelopeRestriction As DataTable
-    <XmlIgnore()> Private _dtNormalEnvelope As DataTable
-    <XmlIgnore()> Private _dtNormalEnvelope_Table As DataTable
-    <XmlIgnore()> Private _intNoOfCompressorsFound As Integer
-    <XmlIgnore()> Private _strCompressorTemplate As String
-    <XmlIgnore()> Private _perfConditions As PerformanceData.PerformanceConditions
-    <XmlIgnore()> Private _blnConstantLiquidTemp As Boolean
 
 
     Public Function FilterSearchResults_SearchByModel(ByVal FullSearchResult As DataTable) As DataTable
@@ -45,7 +36,7 @@ Partial Public Class clsCompressorSelector
             workingPerformanceData = New PerformanceData
             GetEnvelopeRestriction()
             CreateCompressorListTable()    'create a DataTable that will contain the selector result full details (keeping /adding columns to same table)
-            _totalRecords = FullSearchResult.Rows.Count
+            _totalRecords = FullSearchResult.Rows.Count : _recordCounter = 0
             For Each row In FullSearchResult.Rows
                 ' On cancellation the loop stops and the compressors found so far are still
                 ' returned.

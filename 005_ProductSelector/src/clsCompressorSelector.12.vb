@@ -1007,7 +1007,7 @@ Partial Public Class clsCompressorSelector
             ' Replace is applied, the two halves are identical and the result equals the single
             ' query.
             If CompressorSearchCriteria.Modulated.ToLower() = "digital & std." Then
-                DigStdQuery = szQuery
+                DigStdQuery = szQuery.Substring(0, szQuery.LastIndexOf("  ORDER BY "))
                 DigStdQueryUnion = "  UNION  " + szQuery
 
                 Select Case LCase(_structCompressorSearchCriteria.ProductType)

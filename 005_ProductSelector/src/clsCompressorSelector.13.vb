@@ -12,11 +12,6 @@ Partial Public Class clsCompressorSelector
 #Region " Fields "
 
 
-    ''' <summary>
-    ''' Stores structCompressorSearchCriteria class objects, which contains user input parameters
-    ''' </summary>
-    ''' <remarks></remarks>
-    <XmlIgnore()> Private _structCompressorSearchCriteria As StructCompressorSearchCriteria
 
 
 #End Region
@@ -182,9 +177,7 @@ Partial Public Class clsCompressorSelector
 
                     If Mid(strModelName.ToLower(), 4, 1) = "n" Then
                         GetDiscusModel_III = True
-                    ElseIf Not (strModelName.ToLower().StartsWith("4de") Or strModelName.ToLower().StartsWith("4dc") Or strModelName.ToLower().StartsWith("4dk") Or strModelName.ToLower().StartsWith("4dr") Or strModelName.ToLower().StartsWith("6dk") Or strModelName.ToLower().StartsWith("6dw") Or strModelName.ToLower().StartsWith("6dm") Or strModelName.ToLower().StartsWith("6dr") Or strModelName.ToLower().StartsWith("6dc") Or strModelName.ToLower().StartsWith("6de") Or strModelName.ToLower().StartsWith("4dn") Or strModelName.ToLower().StartsWith("4dp") Or strModelName.ToLower().StartsWith("4ds") Or strModelName.ToLower().StartsWith("3de") Or strModelName.ToLower().StartsWith("3dp") Or strModelName.ToLower().StartsWith("3dk") Or strModelName.ToLower().StartsWith("3dt") Or strModelName.ToLower().StartsWith("3dh") Or strModelName.ToLower().StartsWith("3dj") Or strModelName.ToLower().StartsWith("3dg") Or strModelName.ToLower().StartsWith("3dr")) And Mid(strModelName.ToLower(), 4, 1) = "9" Then
-                        GetDiscusModel_III = True
-                    ElseIf Not (strModelName.ToLower().StartsWith("6dp") Or strModelName.ToLower().StartsWith("6dy") Or strModelName.ToLower().StartsWith("6dn") Or strModelName.ToLower().StartsWith("6ds") Or strModelName.ToLower().StartsWith("6dd") Or strModelName.ToLower().StartsWith("6df")) And Mid(strModelName.ToLower(), 4, 1) = "9" Then
+                    ElseIf Not (strModelName.ToLower().StartsWith("4de") Or strModelName.ToLower().StartsWith("4dc") Or strModelName.ToLower().StartsWith("4dk") Or strModelName.ToLower().StartsWith("4dr") Or strModelName.ToLower().StartsWith("6dk") Or strModelName.ToLower().StartsWith("6dw") Or strModelName.ToLower().StartsWith("6dm") Or strModelName.ToLower().StartsWith("6dr") Or strModelName.ToLower().StartsWith("6dc") Or strModelName.ToLower().StartsWith("6de") Or strModelName.ToLower().StartsWith("4dn") Or strModelName.ToLower().StartsWith("4dp") Or strModelName.ToLower().StartsWith("4ds") Or strModelName.ToLower().StartsWith("3de") Or strModelName.ToLower().StartsWith("3dp") Or strModelName.ToLower().StartsWith("3dk") Or strModelName.ToLower().StartsWith("3dt") Or strModelName.ToLower().StartsWith("3dh") Or strModelName.ToLower().StartsWith("3dj") Or strModelName.ToLower().StartsWith("3dg") Or strModelName.ToLower().StartsWith("3dr")) And Not (strModelName.ToLower().StartsWith("6dp") Or strModelName.ToLower().StartsWith("6dy") Or strModelName.ToLower().StartsWith("6dn") Or strModelName.ToLower().StartsWith("6ds") Or strModelName.ToLower().StartsWith("6dd") Or strModelName.ToLower().StartsWith("6df")) And Mid(strModelName.ToLower(), 4, 1) = "9" Then
                         GetDiscusModel_III = True
                     End If
 
@@ -219,9 +212,7 @@ Partial Public Class clsCompressorSelector
                     End If
 
                 Case "non modulated"
-                    If Not (strModelName.ToLower().StartsWith("4de") Or strModelName.ToLower().StartsWith("4dc") Or strModelName.ToLower().StartsWith("4dk") Or strModelName.ToLower().StartsWith("4dr") Or strModelName.ToLower().StartsWith("6dk") Or strModelName.ToLower().StartsWith("6dw") Or strModelName.ToLower().StartsWith("6dm") Or strModelName.ToLower().StartsWith("6dr") Or strModelName.ToLower().StartsWith("6dc") Or strModelName.ToLower().StartsWith("6de") Or strModelName.ToLower().StartsWith("4dn") Or strModelName.ToLower().StartsWith("4dp") Or strModelName.ToLower().StartsWith("4ds") Or strModelName.ToLower().StartsWith("3de") Or strModelName.ToLower().StartsWith("3dp") Or strModelName.ToLower().StartsWith("3dk") Or strModelName.ToLower().StartsWith("3dt") Or strModelName.ToLower().StartsWith("3dh") Or strModelName.ToLower().StartsWith("3dj") Or strModelName.ToLower().StartsWith("3dg") Or strModelName.ToLower().StartsWith("3dr")) Then
-                        GetDiscusModel_II = True
-                    ElseIf Not (strModelName.ToLower().StartsWith("6dp") Or strModelName.ToLower().StartsWith("6dy") Or strModelName.ToLower().StartsWith("6dn") Or strModelName.ToLower().StartsWith("6ds") Or strModelName.ToLower().StartsWith("6dd") Or strModelName.ToLower().StartsWith("6df")) Then
+                    If Not (strModelName.ToLower().StartsWith("4de") Or strModelName.ToLower().StartsWith("4dc") Or strModelName.ToLower().StartsWith("4dk") Or strModelName.ToLower().StartsWith("4dr") Or strModelName.ToLower().StartsWith("6dk") Or strModelName.ToLower().StartsWith("6dw") Or strModelName.ToLower().StartsWith("6dm") Or strModelName.ToLower().StartsWith("6dr") Or strModelName.ToLower().StartsWith("6dc") Or strModelName.ToLower().StartsWith("6de") Or strModelName.ToLower().StartsWith("4dn") Or strModelName.ToLower().StartsWith("4dp") Or strModelName.ToLower().StartsWith("4ds") Or strModelName.ToLower().StartsWith("3de") Or strModelName.ToLower().StartsWith("3dp") Or strModelName.ToLower().StartsWith("3dk") Or strModelName.ToLower().StartsWith("3dt") Or strModelName.ToLower().StartsWith("3dh") Or strModelName.ToLower().StartsWith("3dj") Or strModelName.ToLower().StartsWith("3dg") Or strModelName.ToLower().StartsWith("3dr")) And Not (strModelName.ToLower().StartsWith("6dp") Or strModelName.ToLower().StartsWith("6dy") Or strModelName.ToLower().StartsWith("6dn") Or strModelName.ToLower().StartsWith("6ds") Or strModelName.ToLower().StartsWith("6dd") Or strModelName.ToLower().StartsWith("6df")) Then
                         GetDiscusModel_II = True
                     End If
 

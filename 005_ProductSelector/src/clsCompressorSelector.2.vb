@@ -7,21 +7,8 @@ Imports CommonUtility.clsCommonUtility
 
 Partial Public Class clsCompressorSelector
 
-    ''' <summary>
-    ''' Envelope points read by GetMinCondensingFromEnvelope. It must be loaded with Template,
-    ''' Metric, Te_Tc, Temp and DataOrder columns before that call, and it is excluded from XML
-    ''' serialization.
-    ''' </summary>
-    <System.Xml.Serialization.XmlIgnore>
-    Private _dtNormalEnvelope_Table As DataTable
 
 #Region "Private Variables"
-    ''' <summary>
-    ''' Template name produced by GetTemplate. It holds only the field after the first '|' of the
-    ''' library result, and it is excluded from XML serialization.
-    ''' </summary>
-    <System.Xml.Serialization.XmlIgnore>
-    Private _strCompressorTemplate As String
     'set as class variable instead of stack to prevent overflow
 
 #End Region
@@ -115,31 +102,31 @@ Partial Public Class clsCompressorSelector
                     ' template raises InvalidCastException.
                     strCompressorTemplate1 = colQuery.Rows(0)("RT_Template")
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_ApprVoltageCodes")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_ApprVoltageCodes")) Then
                         strVolts = Convert.ToString(colQuery.Rows(0)("RT_ApprVoltageCodes"))
                     Else
                         strVolts = strCompressorVoltsLetterCode 'added for plot application 10th phase
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_Booster")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_Booster")) Then
                         strbooster = Convert.ToString(colQuery.Rows(0)("RT_Booster"))
                     Else
                         strbooster = strNO
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_DemCool")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_DemCool")) Then
                         strDemCool = Convert.ToString(colQuery.Rows(0)("RT_DemCool"))
                     Else
                         strDemCool = strNO
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_TwoStgwSC")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_TwoStgwSC")) Then
                         strTwoStgSep = Convert.ToString(colQuery.Rows(0)("RT_TwoStgwSC"))
                     Else
                         strTwoStgSep = strNO
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_TwoStg")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_TwoStg")) Then
                         strTwoStg = Convert.ToString(colQuery.Rows(0)("RT_TwoStg"))
                     Else
                         strTwoStg = strNO
@@ -169,8 +156,8 @@ Partial Public Class clsCompressorSelector
 
                 ' The library returns a pipe-delimited string, and the template name is the field
                 ' after the first '|'. For example, "|ABC|1|2|" yields "ABC". A result with no '|'
-                ' has no second field and throws here.
-                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 0 Then
+                ' has no second field and is kept as it is.
+                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 1 Then
                     _strCompressorTemplate = _strCompressorTemplate.Split(Convert.ToChar("|"))(1)
                 End If
 
@@ -202,31 +189,31 @@ Partial Public Class clsCompressorSelector
 
                     strCompressorTemplate1 = colQuery.Rows(0)("RT_Template")
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_ApprVoltageCodes")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_ApprVoltageCodes")) Then
                         strVolts = Convert.ToString(colQuery.Rows(0)("RT_ApprVoltageCodes"))
                     Else
                         strVolts = strCompressorVoltsLetterCode 'added for plot application 10th phase
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_Booster")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_Booster")) Then
                         strbooster = Convert.ToString(colQuery.Rows(0)("RT_Booster"))
                     Else
                         strbooster = strNO
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_DemCool")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_DemCool")) Then
                         strDemCool = Convert.ToString(colQuery.Rows(0)("RT_DemCool"))
                     Else
                         strDemCool = strNO
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_TwoStgwSC")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_TwoStgwSC")) Then
                         strTwoStgSep = Convert.ToString(colQuery.Rows(0)("RT_TwoStgwSC"))
                     Else
                         strTwoStgSep = strNO
                     End If
 
-                    If Not IsNothing(colQuery.Rows(0)("RT_TwoStg")) Then
+                    If Not IsDBNull(colQuery.Rows(0)("RT_TwoStg")) Then
                         strTwoStg = Convert.ToString(colQuery.Rows(0)("RT_TwoStg"))
                     Else
                         strTwoStg = strNO
@@ -248,7 +235,7 @@ Partial Public Class clsCompressorSelector
                     _strCompressorTemplate = objPerfDll.SelectTemplate(strCompressorApplication, strCompressorProductType, strCompressorRefrigerant, strCompressorModel, strbooster, strDemCool, strTwoStgSep, strTwoStg, strVolts, Convert.ToString(intPhase), introomVolt, Convert.ToString(intFrequency), strCompressorVoltsLetterCode, "")
                 End If
 
-                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 0 Then
+                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 1 Then
                     _strCompressorTemplate = _strCompressorTemplate.Split(Convert.ToChar("|"))(1)
                 End If
 
@@ -364,31 +351,31 @@ Partial Public Class clsCompressorSelector
 
                     strCompressorTemplate1 = mdrRow.Item("RT_Template")
 
-                    If Not IsNothing(mdrRow("RT_ApprVoltageCodes")) Then
+                    If Not IsDBNull(mdrRow("RT_ApprVoltageCodes")) Then
                         strVolts = Convert.ToString(mdrRow("RT_ApprVoltageCodes"))
                     Else
                         strVolts = strCompressorVoltsLetterCode 'added for plot application 10th phase
                     End If
 
-                    If Not IsNothing(mdrRow("RT_Booster")) Then
+                    If Not IsDBNull(mdrRow("RT_Booster")) Then
                         strbooster = Convert.ToString(mdrRow("RT_Booster"))
                     Else
                         strbooster = strNO
                     End If
 
-                    If Not IsNothing(mdrRow("RT_DemCool")) Then
+                    If Not IsDBNull(mdrRow("RT_DemCool")) Then
                         strDemCool = Convert.ToString(mdrRow("RT_DemCool"))
                     Else
                         strDemCool = strNO
                     End If
 
-                    If Not IsNothing(mdrRow("RT_TwoStgwSC")) Then
+                    If Not IsDBNull(mdrRow("RT_TwoStgwSC")) Then
                         strTwoStgSep = Convert.ToString(mdrRow("RT_TwoStgwSC"))
                     Else
                         strTwoStgSep = strNO
                     End If
 
-                    If Not IsNothing(mdrRow("RT_TwoStg")) Then
+                    If Not IsDBNull(mdrRow("RT_TwoStg")) Then
                         strTwoStg = Convert.ToString(mdrRow("RT_TwoStg"))
                     Else
                         strTwoStg = strNO
@@ -411,7 +398,7 @@ Partial Public Class clsCompressorSelector
                     _strCompressorTemplate = objPerfDll.SelectTemplate(strCompressorApplication, strCompressorProductType, strCompressorRefrigerant.Split("-").GetValue(1).ToString(), strCompressorModel, strbooster, strDemCool, strTwoStgSep, strTwoStg, strVolts, intPhase.ToString(), introomVolt, intFrequency, strCompressorVoltsLetterCode, "")
                 End If
 
-                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 0 Then
+                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 1 Then
                     _strCompressorTemplate = _strCompressorTemplate.Split(Convert.ToChar("|"))(1)
                 End If
 
@@ -445,31 +432,31 @@ Partial Public Class clsCompressorSelector
 
                     strCompressorTemplate1 = mdrRow("RT_Template")
 
-                    If Not IsNothing(mdrRow("RT_ApprVoltageCodes")) Then
+                    If Not IsDBNull(mdrRow("RT_ApprVoltageCodes")) Then
                         strVolts = Convert.ToString(mdrRow("RT_ApprVoltageCodes"))
                     Else
                         strVolts = strCompressorVoltsLetterCode 'added for plot application 10th phase
                     End If
 
-                    If Not IsNothing(mdrRow("RT_Booster")) Then
+                    If Not IsDBNull(mdrRow("RT_Booster")) Then
                         strbooster = Convert.ToString(mdrRow("RT_Booster"))
                     Else
                         strbooster = strNO
                     End If
 
-                    If Not IsNothing(mdrRow("RT_DemCool")) Then
+                    If Not IsDBNull(mdrRow("RT_DemCool")) Then
                         strDemCool = Convert.ToString(mdrRow("RT_DemCool"))
                     Else
                         strDemCool = strNO
                     End If
 
-                    If Not IsNothing(mdrRow("RT_TwoStgwSC")) Then
+                    If Not IsDBNull(mdrRow("RT_TwoStgwSC")) Then
                         strTwoStgSep = Convert.ToString(mdrRow("RT_TwoStgwSC"))
                     Else
                         strTwoStgSep = strNO
                     End If
 
-                    If Not IsNothing(mdrRow("RT_TwoStg")) Then
+                    If Not IsDBNull(mdrRow("RT_TwoStg")) Then
                         strTwoStg = Convert.ToString(mdrRow("RT_TwoStg"))
                     Else
                         strTwoStg = strNO
@@ -490,7 +477,7 @@ Partial Public Class clsCompressorSelector
                     _strCompressorTemplate = objPerfDll.SelectTemplate(strCompressorApplication, strCompressorProductType, strCompressorRefrigerant, strCompressorModel, strbooster, strDemCool, strTwoStgSep, strTwoStg, strVolts, Convert.ToString(intPhase), introomVolt, Convert.ToString(intFrequency), strCompressorVoltsLetterCode, "")
                 End If
 
-                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 0 Then
+                If _strCompressorTemplate.Split(Convert.ToChar("|")).Length > 1 Then
                     _strCompressorTemplate = _strCompressorTemplate.Split(Convert.ToChar("|"))(1)
                 End If
 

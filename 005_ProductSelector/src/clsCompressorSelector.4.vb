@@ -4,12 +4,6 @@ Imports System.Xml.Serialization
 Partial Public Class clsCompressorSelector
 
 #Region " Private Variables "
-    ''' <summary>
-    ''' The table is not part of this class's XML-serialized state, so it has to be rebuilt by
-    ''' calling CreateCompressorListTable rather than restored from XML.
-    ''' </summary>
-    <XmlIgnore()> _
-    Private _dtCompressorList As DataTable
 #End Region
 
     ''' <summary>

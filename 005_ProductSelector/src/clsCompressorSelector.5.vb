@@ -125,8 +125,8 @@ Partial Public Class clsCompressorSelector
 						_structCompressorList(mintRecordCounter).Subcooling = clsCommonUtility.AutomaticSubcooling
 					End If
 				ElseIf PerformanceData.GlobalPerfConditions.SuctionCondition = PerformanceData.enumSuctionCondition.S0 Then
-					_structCompressorList(mintRecordCounter).Superheat = PerfConditions.ReturnGasTemp
-					_structCompressorList(mintRecordCounter).ReturnGas = PerfConditions.ReturnGasTemp - PerfConditions.Te
+					_structCompressorList(mintRecordCounter).ReturnGas = PerfConditions.ReturnGasTemp
+					_structCompressorList(mintRecordCounter).Superheat = PerfConditions.ReturnGasTemp - PerfConditions.Te
 					If Not PerformanceData.InputData.EVIFlag Then
 						If clsCommonUtility.AutomaticSubcooling <> "NA" Then
 							_structCompressorList(mintRecordCounter).Subcooling = CType(clsCommonUtility.AutomaticSubcooling, Double)
@@ -192,7 +192,7 @@ Partial Public Class clsCompressorSelector
 			End If
 			' An empty Unloader becomes 0. Non-numeric text makes CInt throw, and that ends the
 			' fill at this point.
-			_structCompressorList(mintRecordCounter).Unloader = IIf(mdrRow("Unloader").ToString() = "", 0, CInt(mdrRow("Unloader").ToString()))
+			_structCompressorList(mintRecordCounter).Unloader = If(mdrRow("Unloader").ToString() = "", 0, CInt(mdrRow("Unloader").ToString()))
 
 			' A desired capacity of 0 means no target was given. Setting 100 here also avoids
 			' dividing by zero.

@@ -11,11 +11,6 @@ Imports ProductSelector.clsProductSelectorEngineInterface
 
 
 Partial Public Class clsCompressorSelector
-    ''' <summary>
-    ''' Excluded from XML serialization. Holds the requested VoltageRange that GetPlateVoltage
-    ''' reads.
-    ''' </summary>
-    <System.Xml.Serialization.XmlIgnore()> Private _structCompressorSearchCriteria As StructCompressorSearchCriteria
 
     ''' <summary>
     ''' Get Plate Voltage for voltage Range

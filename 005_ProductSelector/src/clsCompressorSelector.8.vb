@@ -19,7 +19,7 @@ Partial Public Class clsCompressorSelector
         Dim progress As Integer
 
         ' Clone copies only the schema of _dtCompressorList, not its rows. The returned table
-        ' therefore holds at most this one row, and the caller must merge it into the full list.
+        ' therefore holds at most this one row; the row is also added to the full list below.
         dtCloneTable = _dtCompressorList.Clone
         drNewRow = dtCloneTable.NewRow
 
@@ -442,6 +442,15 @@ Partial Public Class clsCompressorSelector
             End If
 
             drNewRow("FCFamily") = _structCompressorList(mintRecordCounter).FC_Family
+            drNewRow("FCUnloader1") = _structCompressorList(mintRecordCounter).FCUnloader1
+            drNewRow("FCUnloader2") = _structCompressorList(mintRecordCounter).FCUnloader2
+            drNewRow("FCTandem") = _structCompressorList(mintRecordCounter).FCTandems
+            drNewRow("CompNumber_Left_KW") = _structCompressorList(mintRecordCounter).CompNumber_Left_KW
+            drNewRow("SuctionGroup_Left_KW") = _structCompressorList(mintRecordCounter).SuctionGroup_Left_KW
+            drNewRow("EvapSuperheat_Left_KW") = _structCompressorList(mintRecordCounter).EvapSuperheat_Left_KW
+            drNewRow("LiqTemp_Left_KW") = _structCompressorList(mintRecordCounter).LiqTemp_Left_KW
+            drNewRow("NaturalSubcooling_Left_KW") = _structCompressorList(mintRecordCounter).NaturalSubcooling_Left_KW
+            drNewRow("CurrentlyUnused_Left_KW") = _structCompressorList(mintRecordCounter).CurrentlyUnused_Left_KW
             drNewRow("OilCooler") = _structCompressorList(mintRecordCounter).OilCooler
 
             ' This is the last label rule, so a type "Z" model with "H" as third character always
@@ -490,6 +499,7 @@ Partial Public Class clsCompressorSelector
             ' the returned table therefore reports nothing pending.
             dtCloneTable.Rows.Add(drNewRow)
             dtCloneTable.AcceptChanges()
+            _dtCompressorList.ImportRow(drNewRow)
 
             ' This uses the _recordCounter field, not the mintRecordCounter argument. VB "/" is
             ' floating division and CInt rounds half to even. For example, 37 * 100 / 200 = 18.5

@@ -15,26 +15,6 @@ Imports System.Xml.Serialization
 Partial Public Class clsCompressorSelector
 
 #Region "Private Variables"
-    <XmlIgnore()>
-    Private _structCompressorEnvelopepoint As StructCompressorEnvelopePoint
-    <XmlIgnore()>
-    Private _dtEnvelopeRestrictionNotes As DataTable
-    <XmlIgnore()>
-    Private _dtEnvelopeRestriction As DataTable
-    <XmlIgnore()>
-    Private _dtNormalEnvelope As DataTable
-    <XmlIgnore()>
-    Private _strCompressorTemplate As String
-    <XmlIgnore()>
-    Private _dblEvaporatorTempMin As Double
-    <XmlIgnore()>
-    Private _dblEvaporatorTempMax As Double
-    <XmlIgnore()>
-    Private _dblCondensingTempMin As Double
-    <XmlIgnore()>
-    Private _dblCondensingTempMax As Double
-    <XmlIgnore()>
-    Private _blnConstantLiquidTemp As Boolean
 #End Region
 
 #Region "Function"
@@ -70,7 +50,7 @@ Partial Public Class clsCompressorSelector
                 ReDim Preserve _structCompressorEnvelopePoint.EvaporatorPoint(j)
                 ReDim Preserve _structCompressorEnvelopePoint.EnvelopeType(j)
                 _structCompressorEnvelopePoint.CondensingPoint(j) = Convert.ToSingle(drData("Tc"))
-                _structCompressorEnvelopePoint.EvaporatorPoint(j) = Convert.ToInt16(drData("Te"))
+                _structCompressorEnvelopePoint.EvaporatorPoint(j) = Convert.ToSingle(drData("Te"))
                 _structCompressorEnvelopePoint.EnvelopeType(j) = Convert.ToInt16(drData("EnvType"))
                 j = Convert.ToByte(j + 1)
             Next

@@ -5,7 +5,7 @@ Imports System.IO
 ''' suite's databases, the one shared performance engine, the unit system and the flags the host
 ''' screens set before a calculation.
 ''' </summary>
-Public Class clsCommonUtility
+Partial Public Class clsCommonUtility
 
 #Region "Connection strings"
     ''' <summary>Folder of the suite's databases: Data beside the application.</summary>
