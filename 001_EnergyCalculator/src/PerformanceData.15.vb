@@ -102,6 +102,11 @@ Partial Public Class PerformanceData
         ConstantReturnGas = 0
         ConstantSuperHeat = 1
         DefaultSettings = 2
+        RtrnGasTmp = ConstantReturnGas
+        S0 = 3
+        S20 = 4
+        TeplusForReturnGasDuringRating = 5
+        Pre2002Method = 6
     End Enum
 
     Private Sub FillInputData_NonValrerix(ByVal dtRatings As DataTable, Optional ByVal _dtEnvelope As DataTable = Nothing, Optional ByVal _dtEnvelopeRestriction As DataTable = Nothing, Optional ByVal _dtEnvelopeRestrictionNotes As DataTable = Nothing)
