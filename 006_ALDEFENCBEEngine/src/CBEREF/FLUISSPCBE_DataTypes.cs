@@ -32,12 +32,53 @@ namespace ALDEFEN.CBEEngine.CBEREF {
 
         public CBEInfoType(double cocurrhtcfactor, double platethickness, double enlargement, double flowwidth, double dh,
             double platearea, double flowlength, double dtmin, double maxpressuredropvring, double minpressuredropvring,
-            double cnucorrvap, double xnucorrvap, int maxnumberofplates, bool dual, string information, string information2, VRingType vring) { }
+            double cnucorrvap, double xnucorrvap, int maxnumberofplates, bool dual, string information, string information2, VRingType vring) {
+            // The public members are auto-properties; the arguments go there.
+            CoCurrHTCFactor = cocurrhtcfactor;
+            PlateThickness = platethickness;
+            Enlargement = enlargement;
+            FlowWidth = flowwidth;
+            Dh = dh;
+            PlateArea = platearea;
+            FlowLength = flowlength;
+            DTMin = dtmin;
+            MaxPressureDropVRing = maxpressuredropvring;
+            MinPressureDropVRing = minpressuredropvring;
+            CNuCorrVAP = cnucorrvap;
+            xNuCorrVAP = xnucorrvap;
+            MaxNoOfPlates = maxnumberofplates;
+            Dual = dual;
+            Information = information;
+            Information2 = information2;
+            Vring = vring;
+        }
 
         /// <summary>
         /// The ring is passed in separately because it is not taken from this same row.
         /// </summary>
-        public CBEInfoType(DataRow dr, VRingType vring) { }
+        public CBEInfoType(DataRow dr, VRingType vring) {
+            // Same column names as the CBESPC model row; the ring-limit and vapour-correction
+            // columns are optional and read 0 when the table lacks them.
+            System.Func<string, double> d = c => dr.Table.Columns.Contains(c) && dr[c] != System.DBNull.Value
+                ? System.Convert.ToDouble(dr[c], System.Globalization.CultureInfo.InvariantCulture) : 0;
+            CoCurrHTCFactor = d("COCurrHTCFactor");
+            PlateThickness = d("PlateThickness");
+            Enlargement = d("Enlargement");
+            FlowWidth = d("FlowWidth");
+            Dh = d("Dh");
+            PlateArea = d("PlateArea");
+            FlowLength = d("FlowLength");
+            DTMin = d("MinDT");
+            MaxPressureDropVRing = d("MaxPressureDropVRing");
+            MinPressureDropVRing = d("MinPressureDropVRing");
+            CNuCorrVAP = d("CNuCorrVAP");
+            xNuCorrVAP = d("xNuCorrVAP");
+            MaxNoOfPlates = (int)d("MaxPlates");
+            Dual = dr.Table.Columns.Contains("Dual") && System.Convert.ToBoolean(dr["Dual"]);
+            Information = dr.Table.Columns.Contains("Header") ? dr["Header"].ToString() : null;
+            Information2 = dr.Table.Columns.Contains("Specification") ? dr["Specification"].ToString() : null;
+            Vring = vring;
+        }
 
         public double FlowWidth { get; set; }
 
@@ -101,9 +142,49 @@ namespace ALDEFEN.CBEEngine.CBEREF {
 
         public Ref_ChannelInfoType(int channelid, int nupr_no, int fp_no, string channelname, double slitresistance, double portdiadown,
             double portdiaup, double nupr_C, double fp_C, double[] nupr_crit, double[] nupr_exp,
-            double[] fp_crit, double[] fp_exp, bool extrachannel) { }
+            double[] fp_crit, double[] fp_exp, bool extrachannel) {
+            // The get-only auto-properties can only be filled here.
+            ChannelNo = channelid;
+            NuPr_no = nupr_no;
+            Fp_no = fp_no;
+            ChannelName = channelname;
+            SlitResistance = slitresistance;
+            PortDiameterDown = portdiadown;
+            PortDiameterUp = portdiaup;
+            NuPr_C = nupr_C;
+            Fp_C = fp_C;
+            NuPr_crit = nupr_crit;
+            NuPr_exp = nupr_exp;
+            Fp_crit = fp_crit;
+            Fp_exp = fp_exp;
+            ExtraChannel = extrachannel;
+        }
 
-        public Ref_ChannelInfoType(DataRow dr) { }
+        /// <summary>
+        /// Columns: ID, ChannelName, SlitResistance, PortDiaDown, PortDiaUp, NuPr_no, Fp_no, NuPr_C,
+        /// Fp_C, ExtraChannel and the numbered correlation columns NuPr_crit1.., NuPr_exp1..,
+        /// Fp_crit1.., Fp_exp1.. (one per correlation range).
+        /// </summary>
+        public Ref_ChannelInfoType(DataRow dr) {
+            System.Func<string, double> d = c => dr.Table.Columns.Contains(c) && dr[c] != System.DBNull.Value
+                ? System.Convert.ToDouble(dr[c], System.Globalization.CultureInfo.InvariantCulture) : 0;
+            ChannelNo = (int)d("ID");
+            NuPr_no = (int)d("NuPr_no");
+            Fp_no = (int)d("Fp_no");
+            ChannelName = dr.Table.Columns.Contains("ChannelName") ? dr["ChannelName"].ToString() : null;
+            SlitResistance = d("SlitResistance");
+            PortDiameterDown = d("PortDiaDown");
+            PortDiameterUp = d("PortDiaUp");
+            NuPr_C = d("NuPr_C");
+            Fp_C = d("Fp_C");
+            NuPr_crit = new double[NuPr_no];
+            NuPr_exp = new double[NuPr_no];
+            for (int i = 0; i < NuPr_no; i++) { NuPr_crit[i] = d("NuPr_crit" + (i + 1)); NuPr_exp[i] = d("NuPr_exp" + (i + 1)); }
+            Fp_crit = new double[Fp_no];
+            Fp_exp = new double[Fp_no];
+            for (int i = 0; i < Fp_no; i++) { Fp_crit[i] = d("Fp_crit" + (i + 1)); Fp_exp[i] = d("Fp_exp" + (i + 1)); }
+            ExtraChannel = dr.Table.Columns.Contains("ExtraChannel") && System.Convert.ToBoolean(dr["ExtraChannel"]);
+        }
 
         /// <summary>
         /// Most properties are get-only, so their values are fixed when the object is built.

@@ -414,8 +414,19 @@ namespace ALDEFEN.CBEEngine.CBEREF
             string calcoption, bool countercurrent, CBEInfoType cbeinfo, PortInfoType portinfo, Ref_ChannelInfoType[] channelinfo,
             Fluid[] fluidobject, double wallthermalconductivity, StockInfoType stockinfo, ChannelFluidFactorsType channelfluidfactors)
         {
-
-
+            // The public members are auto-properties, so the arguments go there (the private
+            // fields above are not read by anything).
+            VAPTempProgram = vaptempprogram;
+            VAPTempProgramTrueDual = vaptempprogramtruedual;
+            CalcOption = calcoption;
+            CounterCurrent = countercurrent;
+            CBEInfo = cbeinfo;
+            PortInfo = portinfo;
+            ChannelInfo = channelinfo;
+            FluidObject = fluidobject;
+            WallThermalConductivity = wallthermalconductivity;
+            StockInfo = stockinfo;
+            ChannelFluidFactors = channelfluidfactors;
         }
         #endregion
 

@@ -173,7 +173,9 @@ namespace ALDEFEN.CBEEngine.CBEREF
         internal double CPmean(double Tc1, double Tc2)
         {
             // determines a the average specific heat to calculate capacitance ratio to determine counterflow or parallel flow
-            return 0;
+            // Mean specific heat of the secondary (side 1) between Tc1 and Tc2 from its enthalpies, J/(kg K).
+            if (System.Math.Abs(Tc1 - Tc2) < 1e-6) return CPf(1, Tc1);
+            return (ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], Tc1).H - ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], Tc2).H) / (Tc1 - Tc2);
         }
 
         /// <summary>
@@ -203,143 +205,197 @@ namespace ALDEFEN.CBEEngine.CBEREF
 
         internal double CP(double f)
         {
-            return 0;
+            // Secondary (side 1) liquid at f °C.
+            return CPf(1, f);
         }
 
         internal double CPf(int iSide, double f)
         {
-            return 0;
+            // Liquid specific heat of side iSide at f °C, J/(kg K): bubble liquid for a refrigerant.
+            return LiquidProps(iSide, f).Cp;
         }
 
         internal double CPg(int iSide, double TC, double P)
         {
-            return 0;
+            // Vapour specific heat at TC °C and P Pa, J/(kg K).
+            return ALDEFEN.CBEEngine.GENERAL.FluidAccess.SinglePhase(myFluid[iSide], System.Math.Max(TC, Tdew_P(iSide, P) + 0.05), P).Cp;
         }
 
         internal double LAM(double f)
         {
-            return 0;
+            return LAMf(1, f);
         }
 
         internal double LAMf(int iSide, double TC)
         {
-            return 0;
+            // Liquid conductivity, W/(m K).
+            return LiquidProps(iSide, TC).Lam;
         }
 
         internal double LAMg(int iSide, double TC)
         {
-            return 0;
+            // Saturated-vapour conductivity at the dew pressure of TC °C, W/(m K).
+            return ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatVapour(myFluid[iSide], Pdew(iSide, TC)).Lam;
         }
 
         internal double MU(double f)
         {
-            return 0;
+            return MUf(1, f, 0);
         }
 
         internal double MUf(int iSide, double TC, int Wall)
         {
-            return 0;
+            // Liquid viscosity at TC °C, Pa s (Wall only names the temperature the caller passes).
+            return LiquidProps(iSide, TC).Mu;
         }
 
         internal double MUg(int iSide, double TC)
         {
-            return 0;
+            // Saturated-vapour viscosity at the dew pressure of TC °C, Pa s.
+            return ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatVapour(myFluid[iSide], Pdew(iSide, TC)).Mu;
         }
 
         internal double RHO(double f)
         {
-            return 0;
+            return RHOf(1, f);
         }
 
         internal double RHOf(int iSide, double f)
         {
-            return 0;
+            // Liquid density at f °C, kg/m³.
+            return LiquidProps(iSide, f).Rho;
         }
 
         internal double RHOg(int iSide, double TC, double P)
         {
-            return 0;
+            // Vapour density at TC °C (not below the dew point) and P Pa, kg/m³.
+            return ALDEFEN.CBEEngine.GENERAL.FluidAccess.SinglePhase(myFluid[iSide], System.Math.Max(TC, Tdew_P(iSide, P) + 0.05), P).Rho;
         }
 
         internal double Pcr(int iSide)
         {
-            return 0;
+            // Critical pressure, Pa.
+            return myFluid[iSide].CriticalPressure;
         }
 
         internal double Tcr(int iSide)
         {
-            return 0;
+            // Critical temperature, °C.
+            return myFluid[iSide].CriticalTemperature - Kelvin;
         }
 
         internal double Pdew(int iSide, double TC)
         {
-            return 0;
+            // Dew pressure at TC °C, Pa.
+            return myFluid[iSide].DewPressure(TC + Kelvin);
         }
 
         internal double fGlide(double X)
         {
-            return 0;
+            // Share of the glide passed at quality X (the layer's saturation temperature is linear in X).
+            return System.Math.Max(0.0, System.Math.Min(1.0, X));
         }
 
         internal double Glide_Pdew(int iSide, double P)
         {
-            return 0;
+            // Glide (dew minus bubble temperature) at P Pa, K.
+            return myFluid[iSide].Glide(P);
         }
 
         internal double Hfg(int iSide, double TC)
         {
-            return 0;
+            // Latent heat at the dew pressure of TC °C, J/kg.
+            return myFluid[iSide].LatentHeat(Pdew(iSide, TC));
         }
 
         internal double Tbub_P(int iSide, double P)
         {
-            return 0;
+            return myFluid[iSide].BubbleTemperature(P) - Kelvin;
         }
 
         internal double Tdew_P(int iSide, double P)
         {
-            return 0;
+            return myFluid[iSide].DewTemperature(P) - Kelvin;
         }
 
         internal double Tmax(int iSide)
         {
-            return 0;
+            return myFluid[iSide].MaximumTemperature - Kelvin;
         }
 
         internal double Tmin(int iSide)
         {
-            return 0;
+            return myFluid[iSide].MinimumTemperature - Kelvin;
         }
 
         internal double Tsat_X(int iSide, double Tdew, double X)
         {
-            return 0;
+            // Saturation temperature at quality X on the isobar of dew temperature Tdew, °C.
+            double P = Pdew(iSide, Tdew);
+            return Tbub_P(iSide, P) + fGlide(X) * Glide_Pdew(iSide, P);
         }
 
         internal double dHfg(int iSide, double P, double X)
         {
-            return 0;
+            // Enthalpy above the bubble liquid at quality X and P Pa, J/kg.
+            return fGlide(X) * myFluid[iSide].LatentHeat(P);
         }
 
         internal double dTsat(int iSide, double P, double X)
         {
-            return 0;
+            // Temperature rise above the bubble point at quality X and P Pa, K.
+            return fGlide(X) * Glide_Pdew(iSide, P);
         }
     
     // Private Functions
 
         internal void SetCBEdata_channel(ChannelFluidFactorsType ChannelFluidFactors, Ref_ChannelInfoType[] ChannelInfo)
         {
+            // Correlation tables by range k (rows) and channel type CT (columns): Nu/Pr^(1/3) and the
+            // friction factor follow C·Re^x[k] from the critical Reynolds number cr[k] on. The
+            // fluid factors scale the Nusselt constant of every channel.
+            double cNuCorr = ChannelFluidFactors != null && ChannelFluidFactors.cNuCorr > 0 ? ChannelFluidFactors.cNuCorr : 1.0;
+            for (int ct = 0; ct < 3 && ct < ChannelInfo.Length; ct++)
+            {
+                Ref_ChannelInfoType ch = ChannelInfo[ct];
+                ChannelName[ct] = ch.ChannelName;
+                for (int k = 0; k < 7; k++)
+                {
+                    cNu[k, ct] = ch.NuPr_C * cNuCorr;
+                    crNu[k, ct] = ch.NuPr_crit != null && k < ch.NuPr_crit.Length ? ch.NuPr_crit[k] : double.PositiveInfinity;
+                    xNu[k, ct] = ch.NuPr_exp != null && k < ch.NuPr_exp.Length ? ch.NuPr_exp[k] : double.NaN;
+                    cFp[k, ct] = ch.Fp_C;
+                    crFp[k, ct] = ch.Fp_crit != null && k < ch.Fp_crit.Length ? ch.Fp_crit[k] : double.PositiveInfinity;
+                    xFp[k, ct] = ch.Fp_exp != null && k < ch.Fp_exp.Length ? ch.Fp_exp[k] : double.NaN;
+                }
+            }
             return;
         }
 
         internal void SetCBEdata_CBE(CBEInfoType CBEInfo, Ref_ChannelInfoType[] ChannelInfo)
         {
+            // Plate geometry (m, m²) and the port diameters of the channels (m).
+            Wp = CBEInfo.FlowWidth;
+            Dh = CBEInfo.Dh;
+            Lp = CBEInfo.FlowLength;
+            Ap = CBEInfo.PlateArea;
+            THp = CBEInfo.PlateThickness;
+            Ep = CBEInfo.Enlargement > 0 ? CBEInfo.Enlargement : 1.0;
+            Ah = Wp * Dh * Ep / 2.0;
+            NoPmax = CBEInfo.MaxNoOfPlates > 0 ? CBEInfo.MaxNoOfPlates : 300;
+            Dpo = new double[ChannelInfo.Length];
+            for (int i = 0; i < ChannelInfo.Length; i++)
+                Dpo[i] = System.Math.Max(ChannelInfo[i].PortDiameterUp, ChannelInfo[i].PortDiameterDown);
             return;
         }
 
         internal void SetCBEdata(CBEInfoType CBEInfo, ChannelFluidFactorsType ChannelFluidFactors, double WallThermalCond, Ref_ChannelInfoType[] ChannelInfo)
         {
+            SetCBEdata_CBE(CBEInfo, ChannelInfo);
+            SetCBEdata_channel(ChannelFluidFactors, ChannelInfo);
+            // Wall resistance (m² K/W): plate conduction plus the slit resistances of the channels.
+            Rt = WallThermalCond > 0 ? THp / WallThermalCond : 0;
+            for (int i = 0; i < ChannelInfo.Length && i < 2; i++) Rt += ChannelInfo[i].SlitResistance;
             return;
         }
 
@@ -365,22 +421,30 @@ namespace ALDEFEN.CBEEngine.CBEREF
 
         internal double Fp(double Re, int CT)
         {
-            return 0;
+            // Friction factor of channel type CT: ξ with Δp = ξ·(L/Dh)·G²/(2ρ).
+            return Correlation(cFp, crFp, xFp, CT, Re);
         }
 
         internal double LMTD(double Tv1, double Tv2, double Tc1, double Tc2)
         {
-            return 0;
+            // Log-mean of the end differences Tv1-Tc1 and Tv2-Tc2 (the caller pairs the temperatures
+            // met at each end of the zone).
+            double dt1 = System.Math.Abs(Tv1 - Tc1), dt2 = System.Math.Abs(Tv2 - Tc2);
+            if (dt1 <= 0 || dt2 <= 0) return 0;
+            if (System.Math.Abs(dt1 - dt2) < 1e-9 * System.Math.Max(dt1, 1.0)) return dt1;
+            return (dt1 - dt2) / System.Math.Log(dt1 / dt2);
         }
 
         internal double Nu(double Re, double Pr, int CT)
         {
-            return 0;
+            // Nusselt number of channel type CT.
+            return Correlation(cNu, crNu, xNu, CT, Re) * PrY(Pr);
         }
 
         internal double PHIis(double MUbulk, double MUwall, double Re)
         {
-            return 0;
+            // Viscosity correction of heat transfer (bulk over wall viscosity).
+            return MUwall > 0 ? System.Math.Pow(MUbulk / MUwall, 0.17) : 1.0;
         }
 
         internal double PSIis(double MUbulk, double MUwall, double Re)
@@ -390,7 +454,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
 
         internal double PrY(double Pr)
         {
-            return 0;
+            return System.Math.Pow(Pr, 1.0 / 3.0);
         }
 
         internal double FrictionFactor(double Re, double Diameter, double Roughness_mm)
@@ -493,7 +557,24 @@ namespace ALDEFEN.CBEEngine.CBEREF
 
         internal double f_HTCsp(int iSide, int i, bool isdual)
         {
-            return 0;
+            // Single-phase film coefficient (W/(m² K)) of side iSide for zone i: the refrigerant
+            // (side 0) with the zone properties CPv/CPl.., the secondary (side 1) with CPsh/CPsc..
+            // and the zone's wall viscosity MUw. Mtot holds the side's mass flow (kg/s) and NOch
+            // its channels; isdual gives each refrigerant circuit half the refrigerant channels.
+            double cp, lam, mu, rho;
+            if (iSide == 0)
+            {
+                cp = Vtype ? CPv[i] : CPl[i]; lam = Vtype ? LAMv[i] : LAMl[i]; mu = Vtype ? MUv[i] : MUl[i]; rho = Vtype ? RHOv[i] : RHOl[i];
+            }
+            else
+            {
+                cp = Vtype ? CPsh : CPsc; lam = Vtype ? LAMsh : LAMsc; mu = Vtype ? MUsh : MUsc; rho = Vtype ? RHOsh : RHOsc;
+            }
+            double channels = System.Math.Max(1.0, NOch[iSide] / (isdual && iSide == 0 ? 2.0 : 1.0));
+            double G = Mtot[iSide] / channels / Ah;
+            double Re = f_Re(G / rho, Dh, mu, rho);
+            double Pr = mu * cp / lam;
+            return Nu(Re, Pr, iSide) * PHIis(mu, MUw[i] > 0 ? MUw[i] : mu, Re) * lam / Dh;
         }
 
         internal double f_MUtph(int i, int j)
@@ -546,13 +627,10 @@ namespace ALDEFEN.CBEEngine.CBEREF
             return 0;
         }
 
-        /// <summary>
-        /// Returns 0 for any velocity, diameter, viscosity or density.
-        /// </summary>
         internal double f_Re(double Velocity, double Dh, double Viscosity, double Density)
         {
             // calculates the Reynolds Number
-            return 0;
+            return Density * Velocity * Dh / Viscosity;
         }
 
         internal double ARCCOS(double X)
@@ -560,37 +638,43 @@ namespace ALDEFEN.CBEEngine.CBEREF
             return 0;
         }
 
-        /// <summary>
-        /// Returns 0 for any limit and array, null included.
-        /// </summary>
         internal double INTEGRAL(double UpperLimit, double[] Fx)
         {
             // calculates the Integral from Simpson's Method
-            return 0;
+            // Fx holds values at equal steps from 0 to UpperLimit (an odd count for Simpson's rule).
+            int n = Fx.Length - 1;
+            if (n < 1) return 0;
+            double h = UpperLimit / n;
+            if (n % 2 == 1)
+            {
+                double t = 0;
+                for (int k = 0; k < n; k++) t += (Fx[k] + Fx[k + 1]) * h / 2.0;
+                return t;
+            }
+            double sum = Fx[0] + Fx[n];
+            for (int k = 1; k < n; k++) sum += (k % 2 == 1 ? 4 : 2) * Fx[k];
+            return sum * h / 3.0;
         }
 
         internal double MEAN(double[] Fx, double[] Gx)
         {
             // calculates the mean value of the integral interval
-            return 0;
+            // Mean of Fx over the (equally spaced) abscissae Gx.
+            double span = Gx[Gx.Length - 1] - Gx[0];
+            if (System.Math.Abs(span) < 1e-12) return Fx[0];
+            return INTEGRAL(span, Fx) / span;
         }
 
-        /// <summary>
-        /// Returns 0, not the larger argument; MAX(2, 5) gives 0.
-        /// </summary>
         internal double MAX(double X, double Y)
         {
             // Maximum of [X, Y]
-            return 0;
+            return X > Y ? X : Y;
         }
 
-        /// <summary>
-        /// Returns 0, not the smaller argument.
-        /// </summary>
         internal double MIN(double X, double Y)
         {
             // Minimum of [X, Y]
-            return 0;
+            return X < Y ? X : Y;
         }
 
         /// <summary>
@@ -609,6 +693,28 @@ namespace ALDEFEN.CBEEngine.CBEREF
         {
             // sign of U
             return 0;
+        }
+
+        /// <summary>
+        /// Piecewise power law of channel type CT from a 7×3 table: C·Re^x[0], continued with
+        /// exponent x[k] from cr[k] on (unused ranges hold NaN exponents).
+        /// </summary>
+        internal double Correlation(double[,] c, double[,] cr, double[,] x, int CT, double Re)
+        {
+            int n = 0;
+            while (n < 7 && !double.IsNaN(x[n, CT])) n++;
+            double[] crk = new double[n], xk = new double[n];
+            for (int k = 0; k < n; k++) { crk[k] = cr[k, CT]; xk[k] = x[k, CT]; }
+            return ALDEFEN.CBEEngine.CBESPC.ChannelInfoType.CorrelationValue(c[0, CT], crk, xk, n, Re);
+        }
+
+        /// <summary>Liquid of side iSide at TC °C: a secondary liquid at 1 atm, a refrigerant as bubble liquid of that temperature.</summary>
+        internal ALDEFEN.CBEEngine.GENERAL.FluidProps LiquidProps(int iSide, double TC)
+        {
+            Fluids.Fluid f = myFluid[iSide];
+            if (!f.CanBoil) return ALDEFEN.CBEEngine.GENERAL.FluidAccess.SinglePhase(f, TC, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
+            f.TQ(TC + Kelvin, 0.0);
+            return ALDEFEN.CBEEngine.GENERAL.FluidAccess.Read(f);
         }
     }
 }

@@ -30,48 +30,156 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		private double[] InitPressure; 
 		private double[] InitConc;
 		private bool[] InitIsGas;
+		private TPCircuit Circuit;	// refrigerant circuit against the cooling water
+		private double EWT, LWT, M2;
 		
 		
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private int CheckInputCON(CONTempProgramType TP)
 		{
+            // 2 no condensing temperature, 3 duty or flows not determined, 4 cooling water not
+            // colder than the condensing temperature.
+            if (!TP.CondTempSet) return 2;
+            bool mref = TP.MassFlowSet != null && TP.MassFlowSet.Length > 0 && TP.MassFlowSet[0];
+            bool m2 = TP.MassFlowSet != null && TP.MassFlowSet.Length > 1 && TP.MassFlowSet[1];
+            int known = (TP.EWTSet ? 1 : 0) + (TP.LWTSet ? 1 : 0) + (m2 ? 1 : 0);
+            if (!(TP.HeatLoadSet || mref) && known < 3) return 3;
+            if (known < 2) return 3;
+            if ((TP.EWTSet && TP.EWT >= TP.CondTemp) || (TP.LWTSet && TP.LWT >= TP.CondTemp)) return 4;
             return 0;
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private int CheckInputParametersCON(CONTempProgramType TP)
 		{
-            return 0;
+            // 1: program, geometry, two channels or two fluids missing.
+            if (TP == null || InCON.CBEInfo == null || InCON.ChannelInfo == null || InCON.ChannelInfo.Length < 2
+                || InCON.FluidObject == null || InCON.FluidObject.Length < 2 || InCON.FluidObject[0] == null || InCON.FluidObject[1] == null)
+                return 1;
+            return CheckInputCON(TP);
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void InitCalcData(InputCONType InCON)
 		{
-
+            CONTempProgramType TP = InCON.ConTempProgram;
+            myFluid = new ALDEFEN.Fluids.Fluid[] { InCON.FluidObject[0], InCON.FluidObject[1],
+                InCON.FluidObject.Length > 2 && InCON.FluidObject[2] != null ? InCON.FluidObject[2] : InCON.FluidObject[1] };
+            for (int i = 0; i < 3; i++) FluidName[i] = myFluid[i].Name;
+            Vtype = false;
+            SetCBEdata(InCON.CBEInfo, InCON.ChannelFluidFactors, InCON.WallThermalConductivity, InCON.ChannelInfo);
+            OptionCoCurrent = !InCON.CounterCurrent;
+            Tcon = TP.CondTemp;
+            dTsc = TP.SubCoolingSet ? TP.SubCooling : 0.0;
+            Rf = TP.FoulingFactorSet ? TP.FoulingFactor / 1000.0 : 0.0;
+            HetRec = TP.HeatRecovery;
+            DPmax = new double[2];
+            for (int i = 0; i < 2; i++)
+                DPmax[i] = TP.MaxPressureDropSet != null && TP.MaxPressureDropSet.Length > i && TP.MaxPressureDropSet[i] ? TP.MaxPressureDrop[i] * 1000.0 : double.PositiveInfinity;
+            Pin = Pdew(0, Tcon);
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private string CondenserWarning()
 		{
-            return null;
+            switch (OutputErrorNumber)
+            {
+                case 0: return "OK";
+                case 1: return "Input incomplete: program, geometry, two channels and two fluids are needed";
+                case 2: return "Condensing temperature not given";
+                case 3: return "Duty and flows cannot be determined from the temperature program";
+                case 4: return "Cooling water not colder than the condensing temperature";
+                default: return "No plate pack within the maximum number of plates meets duty and pressure drops";
+            }
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void CondenserXtra()
 		{
-
+            // Fluid data at the condensing pressure and the water mean temperature, film
+            // coefficients, Reynolds numbers and port data.
+            TPCircuit k = Circuit;
+            double t2m = (EWT + LWT) / 2.0;
+            FluidInfoType fi = new FluidInfoType();
+            fi.ReferenceTemp = new double[] { Tcon, t2m };
+            FluidProps l = FluidAccess.SatLiquid(myFluid[0], k.P);
+            FluidProps v = FluidAccess.SatVapour(myFluid[0], k.P);
+            FluidProps s2 = FluidAccess.Liquid(myFluid[1], t2m);
+            fi.Viscosity = new SideType { RefLiquid = l.Mu, RefVapor = v.Mu, Side2 = s2.Mu };
+            fi.Density = new SideType { RefLiquid = l.Rho, RefVapor = v.Rho, Side2 = s2.Rho };
+            fi.SpecificHeat = new SideType { RefLiquid = l.Cp, RefVapor = v.Cp, Side2 = s2.Cp };
+            fi.Conductivity = new SideType { RefLiquid = l.Lam, RefVapor = v.Lam, Side2 = s2.Lam };
+            fi.LatentHeat = myFluid[0].LatentHeat(k.P);
+            OutCON.FluidInfo = fi;
+            ExtraInfoType x = new ExtraInfoType();
+            double alpharef = 0;
+            foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
+            x.ReferenceTemp = new double[] { Tcon, t2m };
+            x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
+            x.ReynoldsNumber = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah * Dh / l.Mu, k.ReSec };
+            x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
+            x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
+            x.ChannelVelocity = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah / v.Rho, M2 / System.Math.Max(1.0, k.ChSec) / Ah / s2.Rho };
+            x.MeanWallTemp = new double[] { (Tcon + t2m) / 2.0, (Tcon + t2m) / 2.0 };
+            x.MinWallTempSecondary = (EWT * k.AlphaSecMean + Tcon * alpharef) / (k.AlphaSecMean + alpharef);
+            OutCON.ExtraInfo = x;
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		internal override void CheckOutput(OutputCONType item)
 		{
-
+            // Cooling water at or below its freezing point; refrigerant outlet not subcooled as asked.
+            double freeze = myFluid[1].FreezingTemperature - Kelvin;
+            if (!double.IsNaN(freeze) && item.InletTemp[1] <= freeze)
+                item.Warnings.Add(new SecondarySideFreezingWarningCON("Cooling water at or below its freezing point", "SecondarySideFreezing"));
+            if (Circuit.PortVelocityRef > 20.0)
+                item.Warnings.Add(new PrimaryInletPortVelocityWarningCON("Refrigerant port velocity above 20 m/s", "PrimaryInletPortVelocity"));
+            item.WarningExist = item.Warnings.Count > 0;
+            item.Warning = item.WarningExist ? item.Warnings[0].WarningTextBody : null;
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void CreateOutputCON()
 		{
-
+            // Units out: °C, kg/h, kPa, kW, kW/(m² K), m², m²K/kW, %.
+            CONTempProgramType TP = InCON.ConTempProgram;
+            TPCircuit k = Circuit;
+            OutCON.InletTemp = new double[] { k.TRefIn, EWT };
+            OutCON.OutletTemp = new double[] { k.TRefOut, LWT };
+            OutCON.MassFlow = new double[] { k.MRef * 3600.0, M2 * 3600.0 };
+            OutCON.PressureDrop = new double[] { k.DPRef / 1000.0, k.DPSec / 1000.0 };
+            OutCON.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
+            OutCON.MaxPressureDrop = TP.MaxPressureDrop;
+            OutCON.ConnectionDiameter = (double[])Dpo.Clone();
+            OutCON.PortDiameterUp = new double[InCON.ChannelInfo.Length]; OutCON.PortDiameterDown = new double[InCON.ChannelInfo.Length];
+            for (int i = 0; i < InCON.ChannelInfo.Length; i++)
+            {
+                OutCON.PortDiameterUp[i] = InCON.ChannelInfo[i].PortDiameterUp; OutCON.PortDiameterDown[i] = InCON.ChannelInfo[i].PortDiameterDown;
+            }
+            OutCON.CondensingPressureOut = (k.P - k.DPRef - k.PortDPRef) / 1000.0;
+            OutCON.CondensingTemp = Tcon;
+            OutCON.SubCooling = k.XOut < 0 ? Tbub_P(0, k.P) - k.TRefOut : 0.0;
+            OutCON.MassFlowCondensed = k.MRef * (System.Math.Min(1.0, k.XIn) - System.Math.Max(0.0, k.XOut)) * 3600.0;
+            OutCON.HeatLoad = k.Q / 1000.0;
+            DTeff = k.DTeff;
+            OutCON.DeltaTempEffective = DTeff;
+            OutCON.U_clean = k.UClean / 1000.0;
+            OutCON.U_Required = k.URequired / 1000.0;
+            OutCON.HeatTransferArea = Atot;
+            OutCON.TotalNumberOfPlates = NoPtot;
+            Atot_req = k.Areq;
+            AreaRatio = Atot_req / Atot;
+            OutCON.AreaRatio = AreaRatio;
+            OutCON.OverSurface = (Atot / Atot_req - 1.0) * 100.0;
+            OutCON.FoulingFactor = Rf * 1000.0;
+            OutCON.ParallelUnits = 1;
+            OutCON.SerialUnits = TP.SerialUnits > 0 ? TP.SerialUnits : 1;
+            OutCON.ErrorNumber = 0;
+            OutCON.Message.ErrorNumber = 0;
+            OutCON.Message.Info = "OK";
+            OutCON.Exist = true;
+            ObtainTemperatureProfiles();
+            CondenserXtra();
 		}
 
 
@@ -84,7 +192,23 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void ObtainTemperatureProfiles()
 		{
-           
+            // Condensation graph: local quality (X), condensing film coefficient (Y1) and clean
+            // overall coefficient (Y2), W/(m² K), along the two-phase zone.
+            foreach (TPZone z in Circuit.Zones)
+            {
+                if (!z.TwoPhase || z.X == null) continue;
+                OutCON.X = (double[])z.X.Clone();
+                OutCON.Y1 = (double[])z.Alpha.Clone();
+                OutCON.Y2 = new double[z.X.Length];
+                for (int i = 0; i < z.X.Length; i++) OutCON.Y2[i] = 1.0 / (1.0 / z.Alpha[i] + 1.0 / z.AlphaSec + Rt);
+                Qsh = 0; Qsc = 0;
+            }
+            foreach (TPZone z in Circuit.Zones)
+            {
+                if (z.TwoPhase) continue;
+                if (z.HIn > Circuit.Ref.VapourEnthalpy(Circuit.P) - 1e-6) { Qsh = z.Q / 1000.0; Ash_clean = z.Aclean; Ash_req = z.Areq; }
+                else { Qsc = z.Q / 1000.0; Asc_clean = z.Aclean; Asc_req = z.Areq; }
+            }
 		}
 
 		/// <summary>
@@ -95,7 +219,35 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		public override OutputCONType Calculate()
 		{
-            return null;
+            OutCON = new OutputCONType();
+            OutCON.Message = new TwoPhaseErrorMessageType();
+            OutCON.Warnings = new System.Collections.Generic.List<Warning>();
+            OutputErrorNumber = InCON == null ? 1 : CheckInputParametersCON(InCON.ConTempProgram);
+            if (OutputErrorNumber == 0)
+            {
+                CopyStateofFluidObjects(InCON);
+                try
+                {
+                    InitCalcData(InCON);
+                    HeatLC(0);
+                    if (OutputErrorNumber == 0) CondenserPerformance();
+                    if (OutputErrorNumber == 0) CreateOutputCON();
+                }
+                finally
+                {
+                    ResetFluidObjects(InCON);
+                }
+            }
+            if (OutputErrorNumber != 0)
+            {
+                OutCON.Exist = false;
+                OutCON.ErrorNumber = OutputErrorNumber;
+                OutCON.Message.ErrorNumber = OutputErrorNumber;
+                OutCON.Message.Info = CondenserWarning();
+                return OutCON;
+            }
+            CheckOutput(OutCON);
+            return OutCON;
 		}
 
 		/// <summary>
@@ -106,13 +258,26 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void CopyStateofFluidObjects(InputCONType InData)
 		{
-
+            int n = InData.FluidObject.Length;
+            InitPressure = new double[n]; InitConc = new double[n]; InitIsGas = new bool[n];
+            for (int i = 0; i < n; i++)
+            {
+                if (InData.FluidObject[i] == null) continue;
+                InitPressure[i] = InData.FluidObject[i].Pressure;
+                InitConc[i] = InData.FluidObject[i].Concentration;
+                InitIsGas[i] = InData.FluidObject[i].PhaseID == ALDEFEN.Fluids.FluidPhaseEnum.SuperheatedVapour;
+            }
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void ResetFluidObjects(InputCONType InData)
 		{
-
+            // The water goes back to its initial pressure at its outlet temperature; the refrigerant
+            // is left at its outlet state.
+            if (InitPressure != null && InitPressure[1] > 0)
+                InData.FluidObject[1].TP((OutputErrorNumber == 0 && Circuit != null ? LWT + Kelvin : InData.FluidObject[1].Temperature), InitPressure[1]);
+            if (OutputErrorNumber == 0 && Circuit != null)
+                InData.FluidObject[0].HP(Circuit.HRefOut, Circuit.P);
 		}
 
 		/// <summary>
@@ -123,14 +288,30 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		public OutputCONType CalculateCON(InputCONType InData)
 		{
-            return null;
+            InCON = InData;
+            return Calculate();
 		}
 
 		
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void CondenserPerformance()
 		{
-
+            // Rating with the given number of plates, else the smallest pack (4 plates up to the
+            // model's maximum) covering the duty with the asked over-surface within the pressure drops.
+            CONTempProgramType TP = InCON.ConTempProgram;
+            double over = TP.OverSurfaceSet ? TP.OverSurface / 100.0 : 0.0;
+            if (TP.NoOfPlatesSet && TP.NoOfPlates > 2)
+            {
+                HeatLC(TP.NoOfPlates);
+                return;
+            }
+            for (int n = 4; n <= NoPmax; n++)
+            {
+                HeatLC(n);
+                TPCircuit k = Circuit;
+                if (k.AreaAvailable >= k.Areq * (1.0 + over) && k.DPRef + k.PortDPRef <= DPmax[0] && k.DPSec + k.PortDPSec <= DPmax[1]) return;
+            }
+            OutputErrorNumber = 5;
 		}
 		
 		
@@ -157,7 +338,52 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void HeatLC(int Locatn)
 		{
-
+            // Locatn 0: heat balance of refrigerant and cooling water. Locatn n > 0: the circuit
+            // in a pack of n plates (n-1 channels, the water taking the larger half).
+            if (Locatn > 0)
+            {
+                NoPtot = Locatn;
+                Atot = (Locatn - 2) * Ap;
+                NOch = new double[] { (Locatn - 1) / 2, (Locatn - 1) - (Locatn - 1) / 2 };
+                Circuit.ChRef = NOch[0]; Circuit.ChSec = NOch[1]; Circuit.AreaAvailable = Atot;
+                TwoPhaseZoneModel.Evaluate(this, Circuit);
+                return;
+            }
+            CONTempProgramType TP = InCON.ConTempProgram;
+            double P = Pin;
+            double hl = myFluid[0].LiquidEnthalpy(P), hv = myFluid[0].VapourEnthalpy(P);
+            TPCircuit k = new TPCircuit();
+            k.Ref = myFluid[0]; k.Sec = myFluid[1]; k.P = P;
+            k.Evaporating = false; k.CounterCurrent = InCON.CounterCurrent; k.Rf = Rf;
+            k.CoCurrFactor = InCON.CBEInfo.CoCurrHTCFactor;
+            // Inlet: superheated gas at the inlet temperature, else the inlet quality (dry vapour by default).
+            k.HRefIn = TP.InletTempSet && TP.InletTemp > Tdew_P(0, P) + 0.05 ? FluidAccess.SinglePhase(myFluid[0], TP.InletTemp, P).H
+                : hl + (TP.XinSet ? TP.Xin : 1.0) * (hv - hl);
+            // Outlet: subcooled liquid, else the outlet quality (saturated liquid by default).
+            k.HRefOut = dTsc > 0.05 ? FluidAccess.SinglePhase(myFluid[0], Tbub_P(0, P) - dTsc, P).H
+                : hl + (TP.XoutSet ? TP.Xout : 0.0) * (hv - hl);
+            double dh = k.HRefIn - k.HRefOut;
+            if (dh <= 0) { OutputErrorNumber = 3; return; }
+            bool mref = TP.MassFlowSet != null && TP.MassFlowSet.Length > 0 && TP.MassFlowSet[0];
+            bool m2set = TP.MassFlowSet != null && TP.MassFlowSet.Length > 1 && TP.MassFlowSet[1];
+            System.Func<double, double> h2 = t => FluidAccess.Liquid(myFluid[1], t).H;
+            double q;
+            if (TP.HeatLoadSet) q = TP.HeatLoad * 1000.0;
+            else if (mref) q = TP.MassFlow[0] / 3600.0 * dh;
+            else q = TP.MassFlow[1] / 3600.0 * (h2(TP.LWT) - h2(TP.EWT));
+            k.MRef = q / dh;
+            EWT = TP.EWT; LWT = TP.LWT;
+            if (!m2set) M2 = q / (h2(TP.LWT) - h2(TP.EWT));
+            else
+            {
+                M2 = TP.MassFlow[1] / 3600.0;
+                if (!TP.LWTSet) LWT = FluidAccess.TemperatureAt(myFluid[1], h2(TP.EWT) + q / M2, FluidAccess.Atmosphere);
+                else if (!TP.EWTSet) EWT = FluidAccess.TemperatureAt(myFluid[1], h2(TP.LWT) - q / M2, FluidAccess.Atmosphere);
+            }
+            if (!(M2 > 0) || LWT >= Tcon) { OutputErrorNumber = 4; return; }
+            k.M2 = M2; k.T2In = EWT;
+            Qtot = q;
+            Circuit = k;
 		}
 		
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]

@@ -73,50 +73,305 @@ namespace ALDEFEN.CBEEngine.CBEREF
         private double[] InitPressure;
         private double[] InitConc;
         private bool[] InitIsGas;
+        /// <summary>
+        /// Refrigerant circuits of the exchanger: one, or two for the true-dual evaporator.
+        /// </summary>
+        private TPCircuit[] Circuits;
+        private double EWT, LWT, M2;
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void CreateOutputVAP() { }
+        private void CreateOutputVAP()
+        {
+            // Units out: °C, kg/h, kPa, kW, kW/(m² K), m², m²K/kW, %.
+            VAPTempProgramType TP = InVAP.VAPTempProgram;
+            bool dual = Circuits.Length > 1;
+            int n = dual ? 3 : 2;
+            double q = 0, areq = 0, aclean = 0, qdt = 0;
+            foreach (TPCircuit k in Circuits) { q += k.Q; areq += k.Areq; aclean += k.Aclean; qdt += k.DTeff > 0 ? k.Q / k.DTeff : 0; }
+            DTeff = qdt > 0 ? q / qdt : 0;
+            TPCircuit c0 = Circuits[0];
+            OutVAP.InletTemp = new double[n]; OutVAP.OutletTemp = new double[n]; OutVAP.MassFlow = new double[n];
+            OutVAP.PressureDrop = new double[n]; OutVAP.PortPressureDrop = new double[n];
+            for (int c = 0; c < Circuits.Length; c++)
+            {
+                int i = c == 0 ? 0 : 2;
+                OutVAP.InletTemp[i] = Circuits[c].TRefIn; OutVAP.OutletTemp[i] = Circuits[c].TRefOut;
+                OutVAP.MassFlow[i] = Circuits[c].MRef * 3600.0;
+                OutVAP.PressureDrop[i] = Circuits[c].DPRef / 1000.0; OutVAP.PortPressureDrop[i] = Circuits[c].PortDPRef / 1000.0;
+            }
+            OutVAP.InletTemp[1] = EWT; OutVAP.OutletTemp[1] = LWT; OutVAP.MassFlow[1] = M2 * 3600.0;
+            OutVAP.PressureDrop[1] = c0.DPSec / 1000.0; OutVAP.PortPressureDrop[1] = c0.PortDPSec / 1000.0;
+            OutVAP.MaxPressureDrop = TP.MaxPressureDrop;
+            OutVAP.VapPressure = c0.P / 1000.0;
+            OutVAP.EvapTemp = Tvap;
+            OutVAP.SuperHeat = c0.TRefOut - Tdew_P(0, c0.P);
+            double xin = System.Math.Max(0.0, c0.XIn);
+            OutVAP.MassFlowInletVapor = c0.MRef * xin * 3600.0;
+            OutVAP.MassFlowVaporized = c0.MRef * (System.Math.Min(1.0, c0.XOut) - xin) * 3600.0;
+            OutVAP.HeatLoad = q / 1000.0;
+            OutVAP.DeltaTempEffective = DTeff;
+            OutVAP.HeatTransferArea = Atot;
+            OutVAP.U_clean = aclean > 0 && DTeff > 0 ? q / (aclean * DTeff) / 1000.0 : 0;
+            OutVAP.U_Required = Atot > 0 && DTeff > 0 ? q / (Atot * DTeff) / 1000.0 : 0;
+            OutVAP.TotalNumberOfPlates = NoPtot;
+            AreaRatio = areq / Atot;
+            OutVAP.AreaRatio = AreaRatio;
+            OutVAP.OverSurface = (Atot / areq - 1.0) * 100.0;
+            OutVAP.FoulingFactor = Rf * 1000.0;
+            OutVAP.ParallelUnits = 1;
+            OutVAP.SerialUnits = TP.SerialUnits > 0 ? TP.SerialUnits : 1;
+            OutVAP.MalDistribution = c0.PortDPRef / System.Math.Max(1e-9, c0.PortDPRef + c0.DPRef);
+            OutVAP.MalDistributionUsed = true;
+            OutVAP.ConnectionDiameter = (double[])Dpo.Clone();
+            OutVAP.PortDiameterUp = new double[InVAP.ChannelInfo.Length]; OutVAP.PortDiameterDown = new double[InVAP.ChannelInfo.Length];
+            for (int i = 0; i < InVAP.ChannelInfo.Length; i++)
+            {
+                OutVAP.PortDiameterUp[i] = InVAP.ChannelInfo[i].PortDiameterUp; OutVAP.PortDiameterDown[i] = InVAP.ChannelInfo[i].PortDiameterDown;
+            }
+            OutVAP.LiquidDensityatInlet = ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatLiquid(myFluid[0], c0.P).Rho;
+            OutVAP.VaporDensityatInlet = ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatVapour(myFluid[0], c0.P).Rho;
+            ObtaineTemperatureProfiles();
+            EvaporatorExtra();
+            OutVAP.Exist = true;
+            OutVAP.ErrorNumber = 0;
+            OutVAP.Message.ErrorNumber = 0;
+            OutVAP.Message.Info = "OK";
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void ObtaineTemperatureProfiles() { }
+        private void ObtaineTemperatureProfiles()
+        {
+            // Boiling graph: local quality (X), boiling film coefficient (Y1) and clean overall
+            // coefficient (Y2), both W/(m² K), along the two-phase zone of the first circuit.
+            foreach (TPZone z in Circuits[0].Zones)
+            {
+                if (!z.TwoPhase || z.X == null) continue;
+                OutVAP.X = (double[])z.X.Clone();
+                OutVAP.Y1 = (double[])z.Alpha.Clone();
+                OutVAP.Y2 = new double[z.X.Length];
+                for (int i = 0; i < z.X.Length; i++) OutVAP.Y2[i] = 1.0 / (1.0 / z.Alpha[i] + 1.0 / z.AlphaSec + Rt);
+            }
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private string EvaporatorWarning() { return null; }
+        private string EvaporatorWarning()
+        {
+            switch (ErrNo)
+            {
+                case 0: return "OK";
+                case 1: return "Input incomplete: geometry, two channels and two fluids are needed";
+                case 2: return "Evaporating temperature not given";
+                case 3: return "Duty and flows cannot be determined from the temperature program";
+                case 4: return "Secondary fluid not warmer than the evaporating temperature";
+                default: return "No plate pack within the maximum number of plates meets duty and pressure drops";
+            }
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private int CheckInputVAP(VAPTempProgramType TP) { return 0; }
+        private int CheckInputVAP(VAPTempProgramType TP)
+        {
+            // 1 data missing, 2 no evaporating temperature, 3 duty or flows not determined,
+            // 4 secondary not warmer than the evaporating temperature.
+            if (TP == null || InVAP.CBEInfo == null || InVAP.ChannelInfo == null || InVAP.ChannelInfo.Length < 2
+                || InVAP.FluidObject == null || InVAP.FluidObject.Length < 2 || InVAP.FluidObject[0] == null || InVAP.FluidObject[1] == null)
+                return 1;
+            if (!TP.EvapTempSet) return 2;
+            VAPTempProgramTrueDualType TD = InVAP.VAPTempProgramTrueDual;
+            if (TD != null)
+            {
+                if (TD.TliqExp == null || TD.TliqExp.Length < 2 || TD.MassFlowRef == null || TD.MassFlowRef.Length < 2 || TD.MassFlowSecondary <= 0) return 3;
+                return TD.LWT > TP.EvapTemp ? 0 : 4;
+            }
+            bool m2 = TP.MassFlowSet != null && TP.MassFlowSet.Length > 1 && TP.MassFlowSet[1];
+            bool mref = TP.MassFlowSet != null && TP.MassFlowSet.Length > 0 && TP.MassFlowSet[0];
+            int known = (TP.EWTSet ? 1 : 0) + (TP.LWTSet ? 1 : 0) + (m2 ? 1 : 0);
+            if (!(TP.HeatLoadSet || mref) && known < 3) return 3;
+            if (known < 2) return 3;
+            if ((TP.EWTSet && TP.EWT <= TP.EvapTemp) || (TP.LWTSet && TP.LWT <= TP.EvapTemp)) return 4;
+            return 0;
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void InitCalcData(InputVAPType InVAP) { }
+        private void InitCalcData(InputVAPType InVAP)
+        {
+            // Fluids (primary refrigerant, secondary, auxiliary = second circuit), geometry and the
+            // design values in SI.
+            VAPTempProgramType TP = InVAP.VAPTempProgram;
+            myFluid = new Fluid[] { InVAP.FluidObject[0], InVAP.FluidObject[1],
+                InVAP.FluidObject.Length > 2 && InVAP.FluidObject[2] != null ? InVAP.FluidObject[2] : InVAP.FluidObject[0] };
+            for (int i = 0; i < 3; i++) FluidName[i] = myFluid[i].Name;
+            Vtype = true;
+            SetCBEdata(InVAP.CBEInfo, InVAP.ChannelFluidFactors, InVAP.WallThermalConductivity, InVAP.ChannelInfo);
+            OptionCoCurrent = !InVAP.CounterCurrent;
+            Tvap = TP.EvapTemp;
+            dTsh = TP.SuperHeatingSet ? TP.SuperHeating : 0.0;
+            Rf = TP.FoulingFactorSet ? TP.FoulingFactor / 1000.0 : 0.0;
+            DPmax = new double[2];
+            for (int i = 0; i < 2; i++)
+                DPmax[i] = TP.MaxPressureDropSet != null && TP.MaxPressureDropSet.Length > i && TP.MaxPressureDropSet[i] ? TP.MaxPressureDrop[i] * 1000.0 : double.PositiveInfinity;
+            Pb = new double[] { Pdew(0, Tvap) };
+        }
 
         /// <summary>
         /// Calculate takes no arguments, so it can only work from fields already set on the
         /// instance, such as InVAP.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
-        public override OutputVAPType Calculate() { return null; }
+        public override OutputVAPType Calculate()
+        {
+            OutVAP = new OutputVAPType();
+            OutVAP.Message = new TwoPhaseErrorMessageType();
+            OutVAP.Warnings = new System.Collections.Generic.List<ALDEFEN.CBEEngine.GENERAL.Warning>();
+            ErrNo = InVAP == null ? 1 : CheckInputVAP(InVAP.VAPTempProgram);
+            if (ErrNo == 0)
+            {
+                CopyStateofFluidObjects(InVAP);
+                try
+                {
+                    InitCalcData(InVAP);
+                    HeatLd(ErrNo);
+                    if (ErrNo == 0) EvaporatorPerformance();
+                    if (ErrNo == 0) CreateOutputVAP();
+                }
+                finally
+                {
+                    ResetFluidObjects(InVAP);
+                }
+            }
+            if (ErrNo != 0)
+            {
+                OutVAP.Exist = false;
+                OutVAP.ErrorNumber = ErrNo;
+                OutVAP.Message.ErrorNumber = ErrNo;
+                OutVAP.Message.Info = EvaporatorWarning();
+                return OutVAP;
+            }
+            CheckOutput(OutVAP);
+            return OutVAP;
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        internal override void CheckOutput(OutputVAPType item) { }
+        internal override void CheckOutput(OutputVAPType item)
+        {
+            // Secondary at or below its freezing point, superheat not reached, too small a
+            // temperature difference.
+            double freeze = myFluid[1].FreezingTemperature - Kelvin;
+            if (!double.IsNaN(freeze) && item.OutletTemp[1] <= freeze) item.Warnings.Add(new VapSecondarySideFreezingWarning());
+            if (dTsh > 0 && item.SuperHeat < dTsh - 0.5) item.Warnings.Add(new VapSuperheatWarning());
+            if (InVAP.CBEInfo.DTMin > 0 && item.OutletTemp[1] - Tvap < InVAP.CBEInfo.DTMin) item.Warnings.Add(new VapTooSmallTemperatureDifferenceWarning());
+            item.WarningExist = item.Warnings.Count > 0;
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void CopyStateofFluidObjects(InputVAPType InData) { }
+        private void CopyStateofFluidObjects(InputVAPType InData)
+        {
+            int n = InData.FluidObject.Length;
+            InitPressure = new double[n]; InitConc = new double[n]; InitIsGas = new bool[n];
+            for (int i = 0; i < n; i++)
+            {
+                if (InData.FluidObject[i] == null) continue;
+                InitPressure[i] = InData.FluidObject[i].Pressure;
+                InitConc[i] = InData.FluidObject[i].Concentration;
+                InitIsGas[i] = InData.FluidObject[i].PhaseID == FluidPhaseEnum.SuperheatedVapour;
+            }
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void ResetFluidObjects(InputVAPType InData) { }
+        private void ResetFluidObjects(InputVAPType InData)
+        {
+            // The secondary goes back to its initial pressure at its outlet temperature; the
+            // refrigerant is left at its outlet state.
+            if (InData.FluidObject[1] != null && InitPressure != null && InitPressure[1] > 0)
+                InData.FluidObject[1].TP((ErrNo == 0 && Circuits != null ? LWT : InData.FluidObject[1].Temperature - Kelvin) + Kelvin, InitPressure[1]);
+            if (ErrNo == 0 && Circuits != null)
+                InData.FluidObject[0].HP(Circuits[0].HRefOut, Circuits[0].P);
+        }
 
         /// <summary>
         /// This public entry point receives the input directly, unlike the parameterless Calculate
         /// override.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
-        public OutputVAPType CalculateVAP(InputVAPType InData) { return null; }
+        public OutputVAPType CalculateVAP(InputVAPType InData)
+        {
+            InVAP = InData;
+            return Calculate();
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void EvaporatorExtra() { }
+        private void EvaporatorExtra()
+        {
+            // Fluid data at the evaporating pressure and the secondary mean temperature, and the
+            // film coefficients, Reynolds numbers and port data of both sides.
+            TPCircuit k = Circuits[0];
+            double t2m = (EWT + LWT) / 2.0;
+            FluidInfoType fi = new FluidInfoType();
+            fi.ReferenceTemp = new double[] { Tvap, t2m };
+            ALDEFEN.CBEEngine.GENERAL.FluidProps l = ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatLiquid(myFluid[0], k.P);
+            ALDEFEN.CBEEngine.GENERAL.FluidProps v = ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatVapour(myFluid[0], k.P);
+            ALDEFEN.CBEEngine.GENERAL.FluidProps s2 = ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], t2m);
+            fi.Viscosity = new SideType { RefLiquid = l.Mu, RefVapor = v.Mu, Side2 = s2.Mu };
+            fi.Density = new SideType { RefLiquid = l.Rho, RefVapor = v.Rho, Side2 = s2.Rho };
+            fi.SpecificHeat = new SideType { RefLiquid = l.Cp, RefVapor = v.Cp, Side2 = s2.Cp };
+            fi.Conductivity = new SideType { RefLiquid = l.Lam, RefVapor = v.Lam, Side2 = s2.Lam };
+            fi.LatentHeat = myFluid[0].LatentHeat(k.P);
+            OutVAP.FluidInfo = fi;
+            ExtraInfoType x = new ExtraInfoType();
+            double alpharef = 0;
+            foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
+            x.ReferenceTemp = new double[] { Tvap, t2m };
+            x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
+            x.ReynoldsNumber = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah * Dh / l.Mu, k.ReSec };
+            x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
+            x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
+            x.ChannelVelocity = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah / v.Rho, M2 / System.Math.Max(1.0, k.ChSec) / Ah / s2.Rho };
+            x.MeanWallTemp = new double[] { (Tvap + t2m) / 2.0, (Tvap + t2m) / 2.0 };
+            x.MinWallTempSecondary = Tvap + (LWT - Tvap) * k.AlphaSecMean / (k.AlphaSecMean + alpharef);
+            OutVAP.ExtraInfo = x;
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void EvaporatorPerformance() { }        // evaporator simulation subroutine
+        private void EvaporatorPerformance()            // evaporator simulation subroutine
+        {
+            // Rating with the given number of plates, else the smallest pack (from 4 plates up to
+            // the model's maximum) whose area covers the duty with the asked over-surface and
+            // whose pressure drops stay within the limits.
+            VAPTempProgramType TP = InVAP.VAPTempProgram;
+            double over = TP.OverSurfaceSet ? TP.OverSurface / 100.0 : 0.0;
+            if (TP.NoOfPlatesSet && TP.NoOfPlates > 2)
+            {
+                Plates(TP.NoOfPlates);
+                return;
+            }
+            for (int n = 4; n <= NoPmax; n++)
+            {
+                Plates(n);
+                bool ok = true;
+                foreach (TPCircuit k in Circuits)
+                    if (k.AreaAvailable < k.Areq * (1.0 + over) || k.DPRef + k.PortDPRef > DPmax[0] || k.DPSec + k.PortDPSec > DPmax[1]) ok = false;
+                if (ok) return;
+            }
+            ErrNo = 5;
+        }
+
+        /// <summary>
+        /// Evaluates the circuits in a pack of n plates: n-1 channels, the secondary taking the
+        /// larger half; in a true dual each circuit has half of the refrigerant channels and
+        /// faces half of the secondary channels and area.
+        /// </summary>
+        private void Plates(int n)
+        {
+            NoPtot = n;
+            Atot = (n - 2) * Ap;
+            NOch = new double[] { (n - 1) / 2, (n - 1) - (n - 1) / 2 };
+            foreach (TPCircuit k in Circuits)
+            {
+                k.ChRef = NOch[0] / Circuits.Length;
+                k.ChSec = NOch[1] / Circuits.Length;
+                k.AreaAvailable = Atot / Circuits.Length;
+                TwoPhaseZoneModel.Evaluate(this, k);
+            }
+        }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
         private void BoilHT() { }                       // boiling heat transfer subroutine
@@ -131,7 +386,74 @@ namespace ALDEFEN.CBEEngine.CBEREF
         private double HTAsh() { return 0; }                      // standard heat transfer area
 
         [MethodImpl(MethodImplOptions.NoInlining)]
-        private void HeatLd(int ErrNo) { }              // heat load performance subroutine
+        private void HeatLd(int ErrNo)              // heat load performance subroutine
+        {
+            // Heat balance: refrigerant from the liquid before the expansion valve (or the inlet
+            // quality) to the superheated outlet at the dew pressure of the evaporating
+            // temperature; the secondary's missing value follows from the duty.
+            VAPTempProgramType TP = InVAP.VAPTempProgram;
+            VAPTempProgramTrueDualType TD = InVAP.VAPTempProgramTrueDual;
+            double P = Pb[0];
+            double hl = myFluid[0].LiquidEnthalpy(P), hv = myFluid[0].VapourEnthalpy(P);
+            if (TD != null)
+            {
+                Circuits = new TPCircuit[2];
+                double qsum = 0;
+                for (int c = 0; c < 2; c++)
+                {
+                    int side = c == 0 ? 0 : 2;
+                    TPCircuit k = NewCircuit(myFluid[side], myFluid[side].DewPressure(Tvap + Kelvin));
+                    k.HRefIn = LiquidProps(side, TD.TliqExp[c]).H;
+                    double sh = TD.SuperHeat != null && TD.SuperHeat.Length > c ? TD.SuperHeat[c] : dTsh;
+                    k.HRefOut = sh > 0.05 ? ALDEFEN.CBEEngine.GENERAL.FluidAccess.SinglePhase(myFluid[side], Tdew_P(side, k.P) + sh, k.P).H : myFluid[side].VapourEnthalpy(k.P);
+                    k.MRef = TD.MassFlowRef[c] / 3600.0;
+                    qsum += k.MRef * (k.HRefOut - k.HRefIn);
+                    Circuits[c] = k;
+                }
+                M2 = TD.MassFlowSecondary / 3600.0;
+                LWT = TD.LWT;
+                EWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.TemperatureAt(myFluid[1], ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], LWT).H + qsum / M2, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
+                foreach (TPCircuit k in Circuits) { k.M2 = M2 / 2.0; k.T2In = EWT; }
+                Qtot = qsum;
+                return;
+            }
+            TPCircuit one = NewCircuit(myFluid[0], P);
+            one.HRefIn = TP.InletTempSet ? LiquidProps(0, TP.InletTemp).H : hl + (TP.XinSet ? TP.Xin : 0.0) * (hv - hl);
+            one.HRefOut = dTsh > 0.05 ? ALDEFEN.CBEEngine.GENERAL.FluidAccess.SinglePhase(myFluid[0], Tdew_P(0, P) + dTsh, P).H
+                : hl + (TP.XoutSet && TP.Xout < 1 ? TP.Xout : 1.0) * (hv - hl);
+            double dh = one.HRefOut - one.HRefIn;
+            if (dh <= 0) { this.ErrNo = 3; return; }
+            bool mref = TP.MassFlowSet != null && TP.MassFlowSet.Length > 0 && TP.MassFlowSet[0];
+            bool m2set = TP.MassFlowSet != null && TP.MassFlowSet.Length > 1 && TP.MassFlowSet[1];
+            System.Func<double, double> h2 = t => ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], t).H;
+            double q;
+            if (TP.HeatLoadSet) q = TP.HeatLoad * 1000.0;
+            else if (mref) q = TP.MassFlow[0] / 3600.0 * dh;
+            else q = TP.MassFlow[1] / 3600.0 * (h2(TP.EWT) - h2(TP.LWT));
+            one.MRef = q / dh;
+            EWT = TP.EWT; LWT = TP.LWT;
+            if (!m2set) M2 = q / (h2(TP.EWT) - h2(TP.LWT));
+            else
+            {
+                M2 = TP.MassFlow[1] / 3600.0;
+                if (!TP.LWTSet) LWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.TemperatureAt(myFluid[1], h2(TP.EWT) - q / M2, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
+                else if (!TP.EWTSet) EWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.TemperatureAt(myFluid[1], h2(TP.LWT) + q / M2, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
+            }
+            if (!(M2 > 0) || LWT <= Tvap) { this.ErrNo = 4; return; }
+            one.M2 = M2; one.T2In = EWT;
+            Circuits = new TPCircuit[] { one };
+            Qtot = q;
+        }
+
+        private TPCircuit NewCircuit(Fluid refrigerant, double P)
+        {
+            TPCircuit k = new TPCircuit();
+            k.Ref = refrigerant; k.Sec = myFluid[1]; k.P = P;
+            k.Evaporating = true; k.CounterCurrent = InVAP.CounterCurrent; k.Rf = Rf;
+            k.NuCorr = InVAP.CBEInfo.CNuCorrVAP > 0 ? InVAP.CBEInfo.CNuCorrVAP : 1.0;
+            k.CoCurrFactor = InVAP.CBEInfo.CoCurrHTCFactor;
+            return k;
+        }
 
         /// <summary>
         /// Tstor is passed by ref. The caller must supply an assigned variable, and that variable
@@ -183,6 +505,6 @@ namespace ALDEFEN.CBEEngine.CBEREF
         /// Takes no arguments. The input reaches the instance later, through CalculateVAP.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
-        public clsVAP() { }
+        public clsVAP() { ContinueCalculations = true; }
     }
 }

@@ -12,7 +12,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
     /// of channels across different heat exchangers. This one was ment to be
     /// the representation of flow field of a single CBE channel
     /// </remarks>
-    public class ChannelInfoType
+    public partial class ChannelInfoType
     {
         /// <summary>
         /// Properties without a setter can only get their value through one of the two
@@ -80,6 +80,23 @@ namespace ALDEFEN.CBEEngine.CBESPC
             double portdiadown, double portdiaup, double channelvolume, double cnu, double cfp, double[] crnu, double[] xnu,
             double[] crfp, double[] xfp)
         {
+            this.channelid = channelid;
+            this.extrachannel = extrachannel;
+            this.nonu = nonu;
+            this.nofp = nofp;
+            this.channelname = channelname;
+            this.slitresistance = slitresistance;
+            this.portdiadown = portdiadown;
+            this.portdiaup = portdiaup;
+            this.channelvolume = channelvolume;
+            this.cnu = cnu;
+            this.cfp = cfp;
+            this.crnu = crnu;
+            this.xnu = xnu;
+            this.crfp = crfp;
+            this.xfp = xfp;
+            this.portdiameter = (portdiadown + portdiaup) / 2;
+            this.portarea = System.Math.PI * this.portdiameter * this.portdiameter / 4;
         }
 
         /// <summary>
@@ -89,6 +106,29 @@ namespace ALDEFEN.CBEEngine.CBESPC
         [MethodImpl(MethodImplOptions.NoInlining)]
         public ChannelInfoType(DataRow dr)
         {
+            // Columns: ID, HelpName, ChannelName, ExtraChannel, noNu, noFp, SlitResistance,
+            // PortDiaDown, PortDiaUp, ChannelVolume, cNu, cFp and the numbered correlation columns
+            // crNu1.., xNu1.. (noNu of each) and crFp1.., xFp1.. (noFp of each).
+            System.Func<string, double> d = c => dr.Table.Columns.Contains(c) && dr[c] != System.DBNull.Value
+                ? System.Convert.ToDouble(dr[c], System.Globalization.CultureInfo.InvariantCulture) : 0;
+            this.channelid = (int)d("ID");
+            this.helpname = dr.Table.Columns.Contains("HelpName") ? dr["HelpName"].ToString() : null;
+            this.channelname = dr.Table.Columns.Contains("ChannelName") ? dr["ChannelName"].ToString() : null;
+            this.extrachannel = dr.Table.Columns.Contains("ExtraChannel") && System.Convert.ToBoolean(dr["ExtraChannel"]);
+            this.nonu = (int)d("noNu");
+            this.nofp = (int)d("noFp");
+            this.slitresistance = d("SlitResistance");
+            this.portdiadown = d("PortDiaDown");
+            this.portdiaup = d("PortDiaUp");
+            this.channelvolume = d("ChannelVolume");
+            this.cnu = d("cNu");
+            this.cfp = d("cFp");
+            this.crnu = new double[nonu]; this.xnu = new double[nonu];
+            for (int i = 0; i < nonu; i++) { crnu[i] = d("crNu" + (i + 1)); xnu[i] = d("xNu" + (i + 1)); }
+            this.crfp = new double[nofp]; this.xfp = new double[nofp];
+            for (int i = 0; i < nofp; i++) { crfp[i] = d("crFp" + (i + 1)); xfp[i] = d("xFp" + (i + 1)); }
+            this.portdiameter = (portdiadown + portdiaup) / 2;
+            this.portarea = System.Math.PI * this.portdiameter * this.portdiameter / 4;
         }
 
         #region ChannelName Definitions
@@ -97,7 +137,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public int ChannelID
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return channelid; }
         }
 
         /// <value>The number of Nusselt correlations of the channel</value>
@@ -105,7 +145,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public int noNu
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return nonu; }
         }
 
         /// <value>The number of friction correlations of the channel</value>
@@ -113,7 +153,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public int noFp
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return nofp; }
         }
 
         /// <value>A six character help name describing the channel's function</value>
@@ -121,7 +161,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public string HelpName
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return helpname; }
         }
 
         /// <value>A complete name describing the channel's function</value>
@@ -129,7 +169,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public string ChannelName
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return channelname; }
         }
 
         /// <value>The slit resistance defined for the channel</value>
@@ -137,7 +177,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double SlitResistance
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return slitresistance; }
         }
 
         /// <value>The lower port diameter</value>
@@ -145,7 +185,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double PortDiaDown
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return portdiadown; }
         }
 
         /// <value>The upper port diameter</value>
@@ -153,7 +193,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double PortDiaUp
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return portdiaup; }
         }
 
         /// <value>The port diameter averaged</value>
@@ -161,7 +201,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double PortDiameter
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return portdiameter; }
         }
 
         /// <value>The port area based on the averaged port diameter</value>
@@ -169,7 +209,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double PortArea
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return portarea; }
         }
 
         /// <value>Volume of the CBE channel</value>
@@ -177,7 +217,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double ChannelVolume
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return channelvolume; }
         }
         /// <value>Increase of the heat transfer due to surface effect</value>
         /// <remarks>Increase of the heat transfer due to surface effect</remarks>
@@ -186,9 +226,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
 			// cNu and cFp have setters, unlike the geometric properties above, so the surface
 			// factors can be adjusted on an existing channel.
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return cnu; }
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { cnu = value; }
         }
 
         /// <value>Increase of the friction loss due to surface effect</value>
@@ -196,9 +236,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double cFp
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return cfp; }
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { cfp = value; }
         }
 
         /// <value>
@@ -212,9 +252,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double[] crNu
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return crnu; }
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { crnu = value; }
         }
 
         /// <value>
@@ -228,9 +268,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double[] crFp
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return crfp; }
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { crfp = value; }
         }
 
         /// <value>
@@ -244,9 +284,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double[] xNu
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return xnu; }
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { xnu = value; }
         }
 
         /// <value>
@@ -260,9 +300,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double[] xFp
         {
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return xfp; }
 			[MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { xfp = value; }
         }
 
         /// <value>
@@ -279,7 +319,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
 			// Read-only. Whether a channel counts as extra is fixed by the constructor argument or
 			// the DataRow.
 			[MethodImpl(MethodImplOptions.NoInlining)]
-			get { return true; }
+			get { return extrachannel; }
 		}
 
 		#endregion
@@ -292,8 +332,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
 		[MethodImpl(MethodImplOptions.NoInlining)]
         public double GetFp(double Re)
         {
-            // Re is the Reynolds number of the flow in this channel.
-            return 0;
+            // Re is the Reynolds number of the flow in this channel. The friction factor follows
+            // cFp * Re^xFp[i] within range i, continuous at each critical Reynolds number crFp[i].
+            return CorrelationValue(cFp, crFp, xFp, noFp, Re);
         }
 
 		/// <summary>
@@ -304,7 +345,27 @@ namespace ALDEFEN.CBEEngine.CBESPC
 		[MethodImpl(MethodImplOptions.NoInlining)]
         public double GetNuPr(double Re)
         {
-            return 0;
+            // Nu / Pr^(1/3) = cNu * Re^xNu[i] within range i, continuous at each crNu[i].
+            return CorrelationValue(cNu, crNu, xNu, noNu, Re);
+        }
+
+        /// <summary>
+        /// Piecewise power law C·Re^x[0], continued with exponent x[i] from the critical Reynolds
+        /// number cr[i] on (cr[0] is the lower limit of the first range and is not used).
+        /// </summary>
+        internal static double CorrelationValue(double C, double[] cr, double[] x, int n, double Re)
+        {
+            if (x == null || n <= 0) return C;
+            n = System.Math.Min(n, x.Length);
+            double re = System.Math.Max(Re, 1e-6), value = C, start = 1.0;
+            for (int i = 0; i < n; i++)
+            {
+                double end = (i + 1 < n && cr != null && i + 1 < cr.Length) ? cr[i + 1] : double.PositiveInfinity;
+                if (re <= end) return value * System.Math.Pow(re / start, x[i]);
+                value *= System.Math.Pow(end / start, x[i]);
+                start = end;
+            }
+            return value;
         }
     }
 

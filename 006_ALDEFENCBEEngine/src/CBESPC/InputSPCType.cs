@@ -52,6 +52,16 @@ namespace ALDEFEN.CBEEngine.CBESPC
             int[] stock, bool stockcalc, bool calcsegment, double[] shearstress, 
             CalcOptionEnum calcoption)
         {
+            this.tempprogram = tempprogram;
+            this.optimization = optimization;
+            this.countercurrent = countercurrent;
+            this.platesperpass = platesperpass;
+            this.stocklength = stocklength;
+            this.stock = stock;
+            this.stockcalc = stockcalc;
+            this.calcsegment = calcsegment;
+            this.shearstress = shearstress;
+            this.calcoption = calcoption;
         }
         /// <summary>
         /// Initializes a new instance of the <see cref="InputSPCType"/> class.
@@ -61,6 +71,9 @@ namespace ALDEFEN.CBEEngine.CBESPC
         /// <param name="calcoption">The calcoption.</param>
         public InputSPCType(TempProgramType tempprogram, bool countercurrent, CalcOptionEnum calcoption)
         {
+            this.tempprogram = tempprogram;
+            this.countercurrent = countercurrent;
+            this.calcoption = calcoption;
         }
         #endregion
 

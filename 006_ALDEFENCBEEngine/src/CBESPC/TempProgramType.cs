@@ -87,6 +87,29 @@ namespace ALDEFEN.CBEEngine.CBESPC
             bool[] outlettempset, bool[] massfluxset, bool[] maxpressuredropset, bool[] noofpassesset, 
             bool[,] noofchannelsset)
         {
+            _heatload = heatload;
+            _oversurface = oversurface;
+            _foulingfactor = foulingfacor;
+            _inlettemp = inlettemp;
+            _outlettemp = outlettemp;
+            _massflux = massflux;
+            _maxpressuredrop = maxpressuredrop;
+            _parallelunits = parallelunits;
+            _serialunits = serialunits;
+            _noofpasses = noofpasses;
+            _noofchannels = noofchannels;
+            _outletinterval = outletinterval;
+            _heatloadset = heatloadset;
+            _parallelunitsset = parallelunitsset;
+            _serialunitsset = serialunitsset;
+            _oversurfaceset = oversurfaceset;
+            _foulingfactorset = foulingfactorset;
+            _inlettempset = inlettempset;
+            _outlettempset = outlettempset;
+            _massfluxset = massfluxset;
+            _maxpressuredropset = maxpressuredropset;
+            _noofpassesset = noofpassesset;
+            _noofchannelsset = noofchannelsset;
         }
         #endregion
 
@@ -346,7 +369,23 @@ namespace ALDEFEN.CBEEngine.CBESPC
         /// </summary>
         public TempProgramType ObjectCopy()
         {
-            return null;
+            // Deep copy: every array is cloned, so the copy can be changed without touching this one.
+            return new TempProgramType(_heatload, _oversurface, _foulingfactor,
+                _inlettemp == null ? null : (double[])_inlettemp.Clone(),
+                _outlettemp == null ? null : (double[])_outlettemp.Clone(),
+                _massflux == null ? null : (double[])_massflux.Clone(),
+                _maxpressuredrop == null ? null : (double[])_maxpressuredrop.Clone(),
+                _parallelunits, _serialunits,
+                _noofpasses == null ? null : (int[])_noofpasses.Clone(),
+                _noofchannels == null ? null : (int[,])_noofchannels.Clone(),
+                _outletinterval == null ? null : (string[])_outletinterval.Clone(),
+                _heatloadset, _parallelunitsset, _serialunitsset, _oversurfaceset, _foulingfactorset,
+                _inlettempset == null ? null : (bool[])_inlettempset.Clone(),
+                _outlettempset == null ? null : (bool[])_outlettempset.Clone(),
+                _massfluxset == null ? null : (bool[])_massfluxset.Clone(),
+                _maxpressuredropset == null ? null : (bool[])_maxpressuredropset.Clone(),
+                _noofpassesset == null ? null : (bool[])_noofpassesset.Clone(),
+                _noofchannelsset == null ? null : (bool[,])_noofchannelsset.Clone());
         }
         #endregion
     }

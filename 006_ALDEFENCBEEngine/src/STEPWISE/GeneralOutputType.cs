@@ -79,6 +79,18 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         [MethodImpl(MethodImplOptions.NoInlining)]
         public GeneralOutputType(double areaavailable, double arearequired, double oversurface, double overallhtc, double dpprimary, double dpsecondary, double dpportprimary, double dpportsecondary, double alphaprimary, double alphasecondary, TempProgramType tpout, CBETopology topology)
         {
+            _areaavailable = areaavailable;
+            _arearequired = arearequired;
+            _oversurface = oversurface;
+            _overallhtc = overallhtc;
+            _dpprimary = dpprimary;
+            _dpsecondary = dpsecondary;
+            _dpportprimary = dpportprimary;
+            _dpportsecondary = dpportsecondary;
+            _alphaprimary = alphaprimary;
+            _alphasecondary = alphasecondary;
+            _tpout = tpout;
+            _topology = topology;
         }
 
         /// <summary>
@@ -90,9 +102,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double AreaAvailable
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _areaavailable; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _areaavailable = value; }
         }
 
         /// <summary>
@@ -104,9 +116,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double AreaRequired
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _arearequired; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _arearequired = value; }
         }
 
         /// <summary>
@@ -118,9 +130,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double AlphaPrimary
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _alphaprimary; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _alphaprimary = value; }
         }
 
         /// <summary>
@@ -132,9 +144,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double AlphaSecondary
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _alphasecondary; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _alphasecondary = value; }
         }
 
         /// <summary>
@@ -146,9 +158,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double OverSurface
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _oversurface; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _oversurface = value; }
         }
 
         /// <summary>
@@ -160,9 +172,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double OverallHTC
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _overallhtc; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _overallhtc = value; }
         }
 
         /// <summary>
@@ -174,9 +186,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double PressureDropPrimary
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _dpprimary; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _dpprimary = value; }
         }
 
         /// <summary>
@@ -188,9 +200,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double PressureDropSecondary
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _dpsecondary; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _dpsecondary = value; }
         }
 
         /// <summary>
@@ -202,9 +214,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double DPPortPrimary
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _dpportprimary; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _dpportprimary = value; }
         }
 
         /// <summary>
@@ -216,9 +228,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public double DPPortSecondary
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return 0; }
+            get { return _dpportsecondary; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _dpportsecondary = value; }
         }
 
         /// <summary>
@@ -230,9 +242,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public TempProgramType TPOut
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return _tpout; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _tpout = value; }
         }
 
         /// <summary>
@@ -244,9 +256,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         public CBETopology Topology
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return null; }
+            get { return _topology; }
             [MethodImpl(MethodImplOptions.NoInlining)]
-            set { }
+            set { _topology = value; }
         }
     }
 }
