@@ -611,7 +611,7 @@ strReturn:
     End Function
     Public Function T_pe(ByVal P As Double, ByVal E As Double, ByVal refr As String, Optional ByRef SpecificHeat As Double = 0) As Double
         If blnMetricUnits Then
-            E = objclsRefrigProps.Cnvrt(E, "KJKGKtoBTULB")
+            E = objclsRefrigProps.Cnvrt(E, "KJKGtoBTULB")
             P = objclsRefrigProps.Cnvrt(P, "PAtoPSI")
             P = P * 100 * 1000
         End If
@@ -625,7 +625,7 @@ strReturn:
     End Function
     Public Function SpecificHeat_pe(ByVal P As Double, ByVal E As Double, ByVal refr As String) As Double
         If blnMetricUnits Then
-            E = objclsRefrigProps.Cnvrt(E, "KJKGKtoBTULB")
+            E = objclsRefrigProps.Cnvrt(E, "KJKGtoBTULB")
             P = objclsRefrigProps.Cnvrt(P, "PAtoPSI")
             P = P * 100 * 1000
         End If
@@ -1239,7 +1239,7 @@ strReturn:
     Public Function CalcDischargeTemp(ByVal strRefrigerant As String, ByVal dblEvapTemp As Double, ByVal dblCondTemp As Double, ByVal dblRG As Double, ByVal dblSubcooling As Double, ByVal dblRefrigerantMassFlowRate As Double, ByVal intCapacity As Integer, ByVal intPower As Integer, ByVal strProductType As String, ByVal dblAmbientTemp As String, ByVal strAppCode As String, ByVal Model As String, Optional ByVal IsEVI As Boolean = False, Optional ByVal dblSET As Double = 0, Optional ByVal dblCondenserExitSubcooling As Double = 0, Optional ByVal dblInjectionFlowRate As Double = 0, Optional ByVal dblInjectionPressure As Double = 0) As String
         Try
             ' Returns "NA" when the calculation throws.
-            objclsCalculations.CalcDischargeTemp_(strRefrigerant, dblEvapTemp, dblCondTemp, dblRG, dblSubcooling, dblRefrigerantMassFlowRate, intCapacity, _
+            CalcDischargeTemp = objclsCalculations.CalcDischargeTemp_(strRefrigerant, dblEvapTemp, dblCondTemp, dblRG, dblSubcooling, dblRefrigerantMassFlowRate, intCapacity, _
                                      intPower, strProductType, dblAmbientTemp, strAppCode, Model, IsEVI, dblSET, dblCondenserExitSubcooling, dblInjectionFlowRate, dblInjectionPressure)
         Catch ex As Exception
             CalcDischargeTemp = "NA"

@@ -58,7 +58,7 @@ Public Class clsRefrigProps
 
     Public Function P_Dew(ByVal Refrigerant As Object, ByVal Temperature As Object) As Double
         ' An exception jumps to the empty handler and the function returns 0, so callers see 0 for
-        ' an exception and a converted -999 for an engine error.
+        ' an exception and -999 for an engine error.
         On Error GoTo Error_Handler
         ' The Refrigerant argument is not read; the result is for whatever fluid was last loaded.
         ' 32 °F goes to the engine as 273.15 K.
@@ -66,8 +66,8 @@ Public Class clsRefrigProps
         ' Phase flag 2 selects the dew side of the saturation curve and 1 the bubble side. The
         ' trailing 255 is the length of the herr message buffer.
         SATTdll(Temperature, mf(1), 2, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
-        ' On failure -999 kPa becomes -999000 Pa below, so the caller receives about -144.9 psi.
-        If ierr <> 0 Then p = -999
+        ' On failure the -999 marker is returned as it is, before any unit conversion.
+        If ierr <> 0 Then Return -999
         Return Cnvrt(p * 1000, "PAtoPSI")
 
 Error_Handler:
@@ -98,7 +98,7 @@ Error_Handler:
         On Error GoTo Error_Handler
         Temperature = Cnvrt(Temperature, "FtoK")
         SATTdll(Temperature, mf(1), 1, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
-        If ierr <> 0 Then p = -999
+        If ierr <> 0 Then Return -999
         Return Cnvrt(p * 1000, "PAtoPSI")
 
 Error_Handler:
@@ -124,7 +124,7 @@ Error_Handler:
         mf(1) = 1
         Temperature = Cnvrt(Temperature, "FtoK")
         SATTdll(Temperature, mf(1), 2, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
-        ENTHALdll(Temperature, Dl, mf(1), Enthalpy_V)
+        ENTHALdll(Temperature, Dv, mf(1), Enthalpy_V)
         WMOLdll(mf(1), wm)
         Enthalpy_V = Enthalpy_V / wm
         If ierr <> 0 Then Enthalpy_V = -999
@@ -163,9 +163,9 @@ Error_Handler:
             PSFLSHdll(Pressure, Entropy, mf(1), t, d, Dl, Dv, xliq(1), xvap(1), q, e, h, cvcalc, cpcalc, w, ierr, herr, 255)
             If ierr = 0 Then Exit For
         Next i
-        If ierr <> 0 Then t = -999
-        ' The -999 K marker also goes through KtoF, so a failed flash reaches the caller as about
-        ' -2257.9 °F, not -999.
+        If ierr <> 0 Then Return -999
+        ' A failed flash reaches the caller as -999 itself; only a real temperature goes through
+        ' KtoF.
         Return Cnvrt(t, "KtoF")
 
 Error_Handler:
@@ -297,7 +297,7 @@ Error_Handler:
         ' SpecificHeat is written before the failure check, so it is set on every path that
         ' reaches this line.
         SpecificHeat = cpcalc * (4.184 * wm) ^ -1
-        If ierr <> 0 Then t = -999
+        If ierr <> 0 Then Return -999
         Return Cnvrt(t, "KtoF")
 
 Error_Handler:
@@ -366,7 +366,7 @@ Error_Handler:
         On Error GoTo Error_Handler
         Pressure = Cnvrt(Pressure, "PSItoPA") / 1000
         SATPdll(Pressure, mf(1), 1, t, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
-        If ierr <> 0 Then t = -999
+        If ierr <> 0 Then Return -999
         Return Cnvrt(t, "KtoF")
 
 Error_Handler:
@@ -646,11 +646,11 @@ Error_Handler:
             Next i
             ierr = 0
             Select Case RefrigerantName
-                Case "R12", "R22", "R32", "R134a", "R134A", "R123", "R290", "R600a", "R744", "R717", "R245fa", "R245FA"
+                Case "R12", "R22", "R32", "R134a", "R134A", "R123", "R290", "R600A", "R744", "R717", "R245fa", "R245FA"
                     Select Case RefrigerantName
                         Case "R290"
                             hfldnme = ("PROPANE.FLD")
-                        Case "R600a"
+                        Case "R600A"
                             hfldnme = ("ISOBUTAN.FLD")
                         Case "R744"
                             hfldnme = ("CO2.FLD")
