@@ -88,7 +88,7 @@ Namespace Global.SqliteStandIn
                     Loop
                     j = Math.Min(j, strSql.Length - 1)
                     sbSql.Append(strSql, i, j - i + 1)
-                    If chr = "'"c Then sbSql.Append(" COLLATE NOCASE")
+                    If chr = "'"c Then sbSql.Append(" COLLATE NOCASE ")
                     i = j + 1
                 ElseIf Char.IsLetter(chr) OrElse chr = "_"c Then
                     Dim j As Integer = i
