@@ -173,9 +173,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
         internal double CPmean(double Tc1, double Tc2)
         {
             // determines a the average specific heat to calculate capacitance ratio to determine counterflow or parallel flow
-            // Mean specific heat of the secondary (side 1) between Tc1 and Tc2 from its enthalpies, J/(kg K).
-            if (System.Math.Abs(Tc1 - Tc2) < 1e-6) return CPf(1, Tc1);
-            return (ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], Tc1).H - ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], Tc2).H) / (Tc1 - Tc2);
+            return 0;
         }
 
         /// <summary>
@@ -337,14 +335,12 @@ namespace ALDEFEN.CBEEngine.CBEREF
 
         internal double dHfg(int iSide, double P, double X)
         {
-            // Enthalpy above the bubble liquid at quality X and P Pa, J/kg.
-            return fGlide(X) * myFluid[iSide].LatentHeat(P);
+            return 0;
         }
 
         internal double dTsat(int iSide, double P, double X)
         {
-            // Temperature rise above the bubble point at quality X and P Pa, K.
-            return fGlide(X) * Glide_Pdew(iSide, P);
+            return 0;
         }
     
     // Private Functions
@@ -557,24 +553,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
 
         internal double f_HTCsp(int iSide, int i, bool isdual)
         {
-            // Single-phase film coefficient (W/(m² K)) of side iSide for zone i: the refrigerant
-            // (side 0) with the zone properties CPv/CPl.., the secondary (side 1) with CPsh/CPsc..
-            // and the zone's wall viscosity MUw. Mtot holds the side's mass flow (kg/s) and NOch
-            // its channels; isdual gives each refrigerant circuit half the refrigerant channels.
-            double cp, lam, mu, rho;
-            if (iSide == 0)
-            {
-                cp = Vtype ? CPv[i] : CPl[i]; lam = Vtype ? LAMv[i] : LAMl[i]; mu = Vtype ? MUv[i] : MUl[i]; rho = Vtype ? RHOv[i] : RHOl[i];
-            }
-            else
-            {
-                cp = Vtype ? CPsh : CPsc; lam = Vtype ? LAMsh : LAMsc; mu = Vtype ? MUsh : MUsc; rho = Vtype ? RHOsh : RHOsc;
-            }
-            double channels = System.Math.Max(1.0, NOch[iSide] / (isdual && iSide == 0 ? 2.0 : 1.0));
-            double G = Mtot[iSide] / channels / Ah;
-            double Re = f_Re(G / rho, Dh, mu, rho);
-            double Pr = mu * cp / lam;
-            return Nu(Re, Pr, iSide) * PHIis(mu, MUw[i] > 0 ? MUw[i] : mu, Re) * lam / Dh;
+            return 0;
         }
 
         internal double f_MUtph(int i, int j)

@@ -91,11 +91,11 @@ namespace ALDEFEN.CBEEngine.CBEREF
             }
             double[] t2 = new double[n + 1];
             for (int i = 0; i <= n; i++)
-                t2[i] = (k.CounterCurrent ? i == n : i == 0) ? k.T2In : FluidAccess.TemperatureAt(k.Sec, h2[i], FluidAccess.Atmosphere);
+                t2[i] = (k.CounterCurrent ? i == n : i == 0) ? k.T2In : FluidAccess.LiquidTemperature(k.Sec, h2[i], k.T2In);
             k.T2Out = k.CounterCurrent ? t2[0] : t2[n];
 
             // Per-channel flows and the secondary film coefficient at each zone's mean temperature.
-            double gref = k.MRef / Math.Max(1.0, k.ChRef) / c.Ah, gsec = k.M2 / Math.Max(1.0, k.ChSec) / c.Ah;
+            double gref = k.MRef / c.MAX(1.0, k.ChRef) / c.Ah, gsec = k.M2 / c.MAX(1.0, k.ChSec) / c.Ah;
             k.Areq = 0; k.Aclean = 0; k.AlphaSecMean = 0;
             double sumq_lmtd = 0;
             for (int z = 0; z < n; z++)
@@ -107,7 +107,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
                 double tw = (t2m + trm) / 2.0;
                 FluidProps s = FluidAccess.Liquid(k.Sec, t2m);
                 double muw = FluidAccess.Liquid(k.Sec, tw).Mu;
-                double resec = gsec * c.Dh / s.Mu;
+                double resec = c.f_Re(gsec / s.Rho, c.Dh, s.Mu, s.Rho);
                 zone.AlphaSec = c.Nu(resec, s.Pr, 1) * c.PHIis(s.Mu, muw, resec) * s.Lam / c.Dh;
                 k.ReSec = resec;
                 if (zone.TwoPhase)
@@ -124,7 +124,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
                 else
                 {
                     FluidProps r = FluidAccess.SinglePhase(k.Ref, trm, k.P);
-                    double reref = gref * c.Dh / r.Mu;
+                    double reref = c.f_Re(gref / r.Rho, c.Dh, r.Mu, r.Rho);
                     zone.AlphaRef = c.Nu(reref, r.Pr, 0) * r.Lam / c.Dh;
                     Combine(c, k, zone);
                 }
@@ -202,7 +202,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
             for (int i = 0; i < m; i++)
             {
                 double x = zone.XIn + (zone.XOut - zone.XIn) * i / (m - 1);
-                x = Math.Max(0.005, Math.Min(0.995, x));
+                x = c.MAX(0.005, c.MIN(0.995, x));
                 f.PQ(k.P, x);
                 f.TDmdot(f.Temperature, gref * f.Geometry.FlowArea);
                 zone.X[i] = x;

@@ -39,13 +39,14 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		{
             // 2 no condensing temperature, 3 duty or flows not determined, 4 cooling water not
             // colder than the condensing temperature.
-            if (!TP.CondTempSet) return 2;
+            // The condensing temperature must lie below the refrigerant's critical point.
+            if (!TP.CondTempSet || TP.CondTemp >= Tcr(0) || Pdew(0, TP.CondTemp) >= Pcr(0)) return 2;
             bool mref = TP.MassFlowSet != null && TP.MassFlowSet.Length > 0 && TP.MassFlowSet[0];
             bool m2 = TP.MassFlowSet != null && TP.MassFlowSet.Length > 1 && TP.MassFlowSet[1];
             int known = (TP.EWTSet ? 1 : 0) + (TP.LWTSet ? 1 : 0) + (m2 ? 1 : 0);
             if (!(TP.HeatLoadSet || mref) && known < 3) return 3;
             if (known < 2) return 3;
-            if ((TP.EWTSet && TP.EWT >= TP.CondTemp) || (TP.LWTSet && TP.LWT >= TP.CondTemp)) return 4;
+            if ((TP.EWTSet && (TP.EWT >= TP.CondTemp || TP.EWT < Tmin(1))) || (TP.LWTSet && TP.LWT >= TP.CondTemp)) return 4;
             return 0;
 		}
 
@@ -56,6 +57,8 @@ namespace ALDEFEN.CBEEngine.CBEREF
             if (TP == null || InCON.CBEInfo == null || InCON.ChannelInfo == null || InCON.ChannelInfo.Length < 2
                 || InCON.FluidObject == null || InCON.FluidObject.Length < 2 || InCON.FluidObject[0] == null || InCON.FluidObject[1] == null)
                 return 1;
+            myFluid = new ALDEFEN.Fluids.Fluid[] { InCON.FluidObject[0], InCON.FluidObject[1],
+                InCON.FluidObject.Length > 2 && InCON.FluidObject[2] != null ? InCON.FluidObject[2] : InCON.FluidObject[1] };
             return CheckInputCON(TP);
 		}
 
@@ -102,24 +105,22 @@ namespace ALDEFEN.CBEEngine.CBEREF
             double t2m = (EWT + LWT) / 2.0;
             FluidInfoType fi = new FluidInfoType();
             fi.ReferenceTemp = new double[] { Tcon, t2m };
-            FluidProps l = FluidAccess.SatLiquid(myFluid[0], k.P);
-            FluidProps v = FluidAccess.SatVapour(myFluid[0], k.P);
-            FluidProps s2 = FluidAccess.Liquid(myFluid[1], t2m);
-            fi.Viscosity = new SideType { RefLiquid = l.Mu, RefVapor = v.Mu, Side2 = s2.Mu };
-            fi.Density = new SideType { RefLiquid = l.Rho, RefVapor = v.Rho, Side2 = s2.Rho };
-            fi.SpecificHeat = new SideType { RefLiquid = l.Cp, RefVapor = v.Cp, Side2 = s2.Cp };
-            fi.Conductivity = new SideType { RefLiquid = l.Lam, RefVapor = v.Lam, Side2 = s2.Lam };
-            fi.LatentHeat = myFluid[0].LatentHeat(k.P);
+            fi.Viscosity = new SideType { RefLiquid = MUf(0, Tcon, 0), RefVapor = MUg(0, Tcon), Side2 = MU(t2m) };
+            fi.Density = new SideType { RefLiquid = RHOf(0, Tcon), RefVapor = RHOg(0, Tcon, k.P), Side2 = RHO(t2m) };
+            fi.SpecificHeat = new SideType { RefLiquid = CPf(0, Tcon), RefVapor = CPg(0, Tcon, k.P), Side2 = CP(t2m) };
+            fi.Conductivity = new SideType { RefLiquid = LAMf(0, Tcon), RefVapor = LAMg(0, Tcon), Side2 = LAM(t2m) };
+            fi.LatentHeat = Hfg(0, Tcon);
             OutCON.FluidInfo = fi;
             ExtraInfoType x = new ExtraInfoType();
             double alpharef = 0;
             foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
             x.ReferenceTemp = new double[] { Tcon, t2m };
             x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
-            x.ReynoldsNumber = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah * Dh / l.Mu, k.ReSec };
+            double gref = k.MRef / MAX(1.0, k.ChRef) / Ah, gsec = M2 / MAX(1.0, k.ChSec) / Ah;
+            x.ReynoldsNumber = new double[] { f_Re(gref / fi.Density.RefLiquid, Dh, fi.Viscosity.RefLiquid, fi.Density.RefLiquid), k.ReSec };
             x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
             x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
-            x.ChannelVelocity = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah / v.Rho, M2 / System.Math.Max(1.0, k.ChSec) / Ah / s2.Rho };
+            x.ChannelVelocity = new double[] { gref / fi.Density.RefVapor, gsec / fi.Density.Side2 };
             x.MeanWallTemp = new double[] { (Tcon + t2m) / 2.0, (Tcon + t2m) / 2.0 };
             x.MinWallTempSecondary = (EWT * k.AlphaSecMean + Tcon * alpharef) / (k.AlphaSecMean + alpharef);
             OutCON.ExtraInfo = x;
@@ -377,8 +378,8 @@ namespace ALDEFEN.CBEEngine.CBEREF
             else
             {
                 M2 = TP.MassFlow[1] / 3600.0;
-                if (!TP.LWTSet) LWT = FluidAccess.TemperatureAt(myFluid[1], h2(TP.EWT) + q / M2, FluidAccess.Atmosphere);
-                else if (!TP.EWTSet) EWT = FluidAccess.TemperatureAt(myFluid[1], h2(TP.LWT) - q / M2, FluidAccess.Atmosphere);
+                if (!TP.LWTSet) LWT = FluidAccess.LiquidTemperature(myFluid[1], h2(TP.EWT) + q / M2, TP.EWT);
+                else if (!TP.EWTSet) EWT = FluidAccess.LiquidTemperature(myFluid[1], h2(TP.LWT) - q / M2, TP.LWT);
             }
             if (!(M2 > 0) || LWT >= Tcon) { OutputErrorNumber = 4; return; }
             k.M2 = M2; k.T2In = EWT;

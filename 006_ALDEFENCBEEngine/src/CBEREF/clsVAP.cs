@@ -95,7 +95,9 @@ namespace ALDEFEN.CBEEngine.CBEREF
             for (int c = 0; c < Circuits.Length; c++)
             {
                 int i = c == 0 ? 0 : 2;
-                OutVAP.InletTemp[i] = Circuits[c].TRefIn; OutVAP.OutletTemp[i] = Circuits[c].TRefOut;
+                // A two-phase inlet lies on the glide of the evaporating pressure.
+                OutVAP.InletTemp[i] = Circuits[c].XIn >= 0 && Circuits[c].XIn <= 1 ? Tsat_X(i, Tvap, Circuits[c].XIn) : Circuits[c].TRefIn;
+                OutVAP.OutletTemp[i] = Circuits[c].TRefOut;
                 OutVAP.MassFlow[i] = Circuits[c].MRef * 3600.0;
                 OutVAP.PressureDrop[i] = Circuits[c].DPRef / 1000.0; OutVAP.PortPressureDrop[i] = Circuits[c].PortDPRef / 1000.0;
             }
@@ -175,7 +177,10 @@ namespace ALDEFEN.CBEEngine.CBEREF
             if (TP == null || InVAP.CBEInfo == null || InVAP.ChannelInfo == null || InVAP.ChannelInfo.Length < 2
                 || InVAP.FluidObject == null || InVAP.FluidObject.Length < 2 || InVAP.FluidObject[0] == null || InVAP.FluidObject[1] == null)
                 return 1;
-            if (!TP.EvapTempSet) return 2;
+            myFluid = new Fluid[] { InVAP.FluidObject[0], InVAP.FluidObject[1],
+                InVAP.FluidObject.Length > 2 && InVAP.FluidObject[2] != null ? InVAP.FluidObject[2] : InVAP.FluidObject[0] };
+            // The evaporating temperature must lie within the refrigerant's range, below its critical point.
+            if (!TP.EvapTempSet || TP.EvapTemp <= Tmin(0) || TP.EvapTemp >= Tcr(0)) return 2;
             VAPTempProgramTrueDualType TD = InVAP.VAPTempProgramTrueDual;
             if (TD != null)
             {
@@ -187,7 +192,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
             int known = (TP.EWTSet ? 1 : 0) + (TP.LWTSet ? 1 : 0) + (m2 ? 1 : 0);
             if (!(TP.HeatLoadSet || mref) && known < 3) return 3;
             if (known < 2) return 3;
-            if ((TP.EWTSet && TP.EWT <= TP.EvapTemp) || (TP.LWTSet && TP.LWT <= TP.EvapTemp)) return 4;
+            if ((TP.EWTSet && (TP.EWT <= TP.EvapTemp || TP.EWT > Tmax(1))) || (TP.LWTSet && TP.LWT <= TP.EvapTemp)) return 4;
             return 0;
         }
 
@@ -210,6 +215,8 @@ namespace ALDEFEN.CBEEngine.CBEREF
             for (int i = 0; i < 2; i++)
                 DPmax[i] = TP.MaxPressureDropSet != null && TP.MaxPressureDropSet.Length > i && TP.MaxPressureDropSet[i] ? TP.MaxPressureDrop[i] * 1000.0 : double.PositiveInfinity;
             Pb = new double[] { Pdew(0, Tvap) };
+            Glide = Glide_Pdew(0, Pb[0]);
+            Tb = new double[] { Tsat_X(0, Tvap, 0.5) };
         }
 
         /// <summary>
@@ -307,24 +314,22 @@ namespace ALDEFEN.CBEEngine.CBEREF
             double t2m = (EWT + LWT) / 2.0;
             FluidInfoType fi = new FluidInfoType();
             fi.ReferenceTemp = new double[] { Tvap, t2m };
-            ALDEFEN.CBEEngine.GENERAL.FluidProps l = ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatLiquid(myFluid[0], k.P);
-            ALDEFEN.CBEEngine.GENERAL.FluidProps v = ALDEFEN.CBEEngine.GENERAL.FluidAccess.SatVapour(myFluid[0], k.P);
-            ALDEFEN.CBEEngine.GENERAL.FluidProps s2 = ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], t2m);
-            fi.Viscosity = new SideType { RefLiquid = l.Mu, RefVapor = v.Mu, Side2 = s2.Mu };
-            fi.Density = new SideType { RefLiquid = l.Rho, RefVapor = v.Rho, Side2 = s2.Rho };
-            fi.SpecificHeat = new SideType { RefLiquid = l.Cp, RefVapor = v.Cp, Side2 = s2.Cp };
-            fi.Conductivity = new SideType { RefLiquid = l.Lam, RefVapor = v.Lam, Side2 = s2.Lam };
-            fi.LatentHeat = myFluid[0].LatentHeat(k.P);
+            fi.Viscosity = new SideType { RefLiquid = MUf(0, Tvap, 0), RefVapor = MUg(0, Tvap), Side2 = MU(t2m) };
+            fi.Density = new SideType { RefLiquid = RHOf(0, Tvap), RefVapor = RHOg(0, Tvap, k.P), Side2 = RHO(t2m) };
+            fi.SpecificHeat = new SideType { RefLiquid = CPf(0, Tvap), RefVapor = CPg(0, Tvap, k.P), Side2 = CP(t2m) };
+            fi.Conductivity = new SideType { RefLiquid = LAMf(0, Tvap), RefVapor = LAMg(0, Tvap), Side2 = LAM(t2m) };
+            fi.LatentHeat = Hfg(0, Tvap);
             OutVAP.FluidInfo = fi;
             ExtraInfoType x = new ExtraInfoType();
             double alpharef = 0;
             foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
             x.ReferenceTemp = new double[] { Tvap, t2m };
             x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
-            x.ReynoldsNumber = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah * Dh / l.Mu, k.ReSec };
+            double gref = k.MRef / MAX(1.0, k.ChRef) / Ah, gsec = M2 / MAX(1.0, k.ChSec) / Ah;
+            x.ReynoldsNumber = new double[] { f_Re(gref / fi.Density.RefLiquid, Dh, fi.Viscosity.RefLiquid, fi.Density.RefLiquid), k.ReSec };
             x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
             x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
-            x.ChannelVelocity = new double[] { k.MRef / System.Math.Max(1.0, k.ChRef) / Ah / v.Rho, M2 / System.Math.Max(1.0, k.ChSec) / Ah / s2.Rho };
+            x.ChannelVelocity = new double[] { gref / fi.Density.RefVapor, gsec / fi.Density.Side2 };
             x.MeanWallTemp = new double[] { (Tvap + t2m) / 2.0, (Tvap + t2m) / 2.0 };
             x.MinWallTempSecondary = Tvap + (LWT - Tvap) * k.AlphaSecMean / (k.AlphaSecMean + alpharef);
             OutVAP.ExtraInfo = x;
@@ -412,7 +417,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
                 }
                 M2 = TD.MassFlowSecondary / 3600.0;
                 LWT = TD.LWT;
-                EWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.TemperatureAt(myFluid[1], ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], LWT).H + qsum / M2, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
+                EWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.LiquidTemperature(myFluid[1], ALDEFEN.CBEEngine.GENERAL.FluidAccess.Liquid(myFluid[1], LWT).H + qsum / M2, LWT);
                 foreach (TPCircuit k in Circuits) { k.M2 = M2 / 2.0; k.T2In = EWT; }
                 Qtot = qsum;
                 return;
@@ -436,8 +441,8 @@ namespace ALDEFEN.CBEEngine.CBEREF
             else
             {
                 M2 = TP.MassFlow[1] / 3600.0;
-                if (!TP.LWTSet) LWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.TemperatureAt(myFluid[1], h2(TP.EWT) - q / M2, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
-                else if (!TP.EWTSet) EWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.TemperatureAt(myFluid[1], h2(TP.LWT) + q / M2, ALDEFEN.CBEEngine.GENERAL.FluidAccess.Atmosphere);
+                if (!TP.LWTSet) LWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.LiquidTemperature(myFluid[1], h2(TP.EWT) - q / M2, TP.EWT);
+                else if (!TP.EWTSet) EWT = ALDEFEN.CBEEngine.GENERAL.FluidAccess.LiquidTemperature(myFluid[1], h2(TP.LWT) + q / M2, TP.LWT);
             }
             if (!(M2 > 0) || LWT <= Tvap) { this.ErrNo = 4; return; }
             one.M2 = M2; one.T2In = EWT;

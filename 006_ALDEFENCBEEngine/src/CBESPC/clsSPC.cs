@@ -92,18 +92,16 @@ namespace ALDEFEN.CBEEngine.CBESPC
                     if (!known[i, 2] && known[i, 0] && known[i, 1])
                         m[i] = q / System.Math.Abs(Enthalpy(i, tin[i]) - Enthalpy(i, tout[i]));
                     else if (!known[i, 1] && known[i, 0] && known[i, 2])
-                        tout[i] = FluidAccess.TemperatureAt(FluidObject[i], Enthalpy(i, tin[i]) + sign * q / m[i], Pressure(i));
+                        tout[i] = FluidAccess.LiquidTemperature(FluidObject[i], Enthalpy(i, tin[i]) + sign * q / m[i], tin[i]);
                     else if (!known[i, 0] && known[i, 1] && known[i, 2])
-                        tin[i] = FluidAccess.TemperatureAt(FluidObject[i], Enthalpy(i, tout[i]) - sign * q / m[i], Pressure(i));
+                        tin[i] = FluidAccess.LiquidTemperature(FluidObject[i], Enthalpy(i, tout[i]) - sign * q / m[i], tout[i]);
                     else if (!(known[i, 0] && known[i, 1] && known[i, 2]))
                         ContinueCalculation = false;
                 }
-                if (ContinueCalculation && (tin[hot] <= tout[1 - hot] && tout[hot] <= tin[1 - hot]))
-                    ContinueCalculation = tin[hot] > tin[1 - hot];
-                if (ContinueCalculation && InputSPC.CounterCurrent == false && tout[hot] < tout[1 - hot])
-                    ContinueCalculation = false;
-                if (ContinueCalculation && (tout[hot] < tin[1 - hot] || tin[hot] < tout[1 - hot]))
-                    ContinueCalculation = false;
+                // No temperature cross: in counter-current flow each hot temperature stays above the
+                // cold one at the same end, in parallel flow the hot outlet above the cold outlet.
+                if (ContinueCalculation)
+                    ContinueCalculation = InputSPC.CounterCurrent ? tin[hot] > tout[1 - hot] && tout[hot] > tin[1 - hot] : tout[hot] > tout[1 - hot];
             }
             if (!ContinueCalculation)
             {
@@ -129,12 +127,6 @@ namespace ALDEFEN.CBEEngine.CBESPC
         private double Enthalpy(int i, double tc)
         {
             return FluidAccess.Liquid(FluidObject[i], tc).H;
-        }
-
-        /// <summary>Pressure the side's liquid is held at, Pa.</summary>
-        private double Pressure(int i)
-        {
-            return FluidObject[i].Pressure > 0 ? FluidObject[i].Pressure : FluidAccess.Atmosphere;
         }
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
@@ -338,7 +330,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
                 {
                     double sign = i == hot ? -1.0 : 1.0;
                     tout[i] = it == 0 ? TPout.InletTemp[i] + sign * 0.5 * System.Math.Abs(TPout.InletTemp[0] - TPout.InletTemp[1]) * 0.5
-                        : FluidAccess.TemperatureAt(FluidObject[i], hin[i] + sign * q / TPout.MassFlux[i], Pressure(i));
+                        : FluidAccess.LiquidTemperature(FluidObject[i], hin[i] + sign * q / TPout.MassFlux[i], TPout.InletTemp[i]);
                 }
                 TPout.OutletTemp = tout;
                 TPout.HeatLoad = q / 1000.0;
@@ -353,7 +345,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
                 if (done) break;
             }
             for (int i = 0; i < 2; i++)
-                TPout.OutletTemp[i] = FluidAccess.TemperatureAt(FluidObject[i], hin[i] + (i == hot ? -1.0 : 1.0) * q / TPout.MassFlux[i], Pressure(i));
+                TPout.OutletTemp[i] = FluidAccess.LiquidTemperature(FluidObject[i], hin[i] + (i == hot ? -1.0 : 1.0) * q / TPout.MassFlux[i], TPout.InletTemp[i]);
             TPout.HeatLoad = q / 1000.0;
             SetTempBasedParameters();
             for (int i = 0; i < 2; i++) { Side[i].Channels = channels[i]; Side[i].Passes = passes[i]; }

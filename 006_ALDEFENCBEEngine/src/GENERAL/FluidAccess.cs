@@ -67,6 +67,23 @@ namespace ALDEFEN.CBEEngine.GENERAL
         /// <summary>Dew temperature at p Pa, °C.</summary>
         internal static double DewT(Fluid f, double p) { return f.DewTemperature(p) - Kelvin; }
 
+        /// <summary>
+        /// Temperature (°C) at which the liquid of Liquid(f, t) has enthalpy h J/kg (Newton steps on
+        /// its specific heat, starting from tguess °C).
+        /// </summary>
+        internal static double LiquidTemperature(Fluid f, double h, double tguess)
+        {
+            double t = tguess;
+            for (int i = 0; i < 50; i++)
+            {
+                FluidProps p = Liquid(f, t);
+                double step = (p.H - h) / Math.Max(p.Cp, 100.0);
+                t -= Math.Max(-30.0, Math.Min(30.0, step));
+                if (Math.Abs(step) < 1e-7) break;
+            }
+            return t;
+        }
+
         /// <summary>Temperature (°C) of a state of enthalpy h J/kg at p Pa; leaves the fluid at that state.</summary>
         internal static double TemperatureAt(Fluid f, double h, double p)
         {

@@ -199,7 +199,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                     FluidNode node = Topology.FNMatrix[j, i];
                     node.Enthalpy = InletEnthalpy[i] + (i == hot ? -1.0 : 1.0) * k * HeatLoadPerSection / MassFlux[i];
                     node.Pressure = p[i];
-                    node.Temperature = k == 0 ? TPout.InletTemp[i] : FluidAccess.TemperatureAt(FluidObject[i], node.Enthalpy, p[i]) ;
+                    node.Temperature = k == 0 ? TPout.InletTemp[i] : FluidAccess.LiquidTemperature(FluidObject[i], node.Enthalpy, TPout.InletTemp[i]);
                 }
             }
             UpdateChannelSteps();
