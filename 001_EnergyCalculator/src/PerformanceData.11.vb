@@ -223,7 +223,8 @@ Partial Public Class PerformanceData
                 End If
             Else
                 SIT = SITRating
-                SITafterRoundOff = UnitConvert(SIT + EconoDeltaT * 9 / 5, UConversion.CelsiusToFahrenheit, 1)
+                ' EconoDeltaT is a °F difference here; × 5/9 makes it a °C difference before SIT (°C) goes to °F.
+                SITafterRoundOff = UnitConvert(SIT + EconoDeltaT * 5 / 9, UConversion.CelsiusToFahrenheit, 1)
             End If
 
             ' Rounded to one decimal.

@@ -201,7 +201,7 @@ Partial Public Class PerformanceData
 
 
             If TemplateName = "Y" Then
-                Template = clsCommonUtility.objPerfDll.SelectTemplate(InputData.Application, InputData.ProdType, CStr(Data(11)), CStr(Data(2)), InputData.Booster, InputData.DemCool, InputData.PubPerfNo, InputData.TwoStg, "TF5", CStr(3), 230, CStr(60), "TF5")
+                Template = clsCommonUtility.objPerfDll.SelectTemplate(InputData.Application, InputData.ProdType, CStr(Data(11)), CStr(Data(2)), InputData.Booster, InputData.DemCool, InputData.TwoStgwSC, InputData.TwoStg, "TF5", CStr(3), 230, CStr(60), "TF5")
             Else
                 Template = clsCommonUtility.objPerfDll.SelectTemplate(CStr(Data(6)), InputData.ProdType, CStr(Data(11)), CStr(Data(2)), InputData.Booster, InputData.DemCool, InputData.TwoStgwSC, InputData.TwoStg, CStr(Trim(Data(7))), CStr(Data(10)), CDbl(InputData.TestedVolts), CStr(CInt(Data(9))), CStr(Trim(Data(7))))
 

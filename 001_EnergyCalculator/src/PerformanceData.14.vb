@@ -62,7 +62,7 @@ Partial Public Class PerformanceData
             End If
 
             If PerfConditions.SuctionCondition = PerformanceData.enumSuctionCondition.ConstantReturnGas Then
-                localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                 InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
             Else
                 localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SH_File, UnitConversion.UnitConvert(InputData.SH_File, UConversion.TempDiff, EnumUnit.English)))
@@ -79,10 +79,10 @@ Partial Public Class PerformanceData
                         localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SH_File, UnitConversion.UnitConvert(InputData.SH_File, UConversion.TempDiff, EnumUnit.English)))
                         InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
                     ElseIf InputData.ConstRG.Trim.ToLower.StartsWith("y") Then
-                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                         InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
                     Else
-                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                         InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
 
                     End If
@@ -91,10 +91,10 @@ Partial Public Class PerformanceData
                         localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SH_File, UnitConversion.UnitConvert(InputData.SH_File, UConversion.TempDiff, EnumUnit.English)))
                         InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
                     ElseIf InputData.ConstRG.Trim.ToLower.StartsWith("y") Then
-                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                         InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
                     Else
-                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                        localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                         InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
 
                     End If
@@ -106,10 +106,10 @@ Partial Public Class PerformanceData
                     localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SH_File, UnitConversion.UnitConvert(InputData.SH_File, UConversion.TempDiff, EnumUnit.English)))
                     InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
                 ElseIf InputData.ConstRG.Trim.ToLower.StartsWith("y") Then
-                    localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                    localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                     InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
                 Else
-                    localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Capacity, EnumUnit.English)))
+                    localSuperHeat = CDbl(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.RG_File, UnitConversion.UnitConvert(InputData.RG_File, UConversion.Temperature, EnumUnit.English)))
                     InputData.Subcool = CDec(IIf(clsCommonUtility.Unit = EnumUnit.English, InputData.SC_File, UnitConversion.UnitConvert(InputData.SC_File, UConversion.TempDiff, EnumUnit.English)))
 
                 End If
@@ -270,7 +270,7 @@ Partial Public Class PerformanceData
              CDbl(InputData.RG_File), CDbl(InputData.SH_File), False, _
              CDbl(InputData.Ambient), CommonUtility.clsCommonUtility.UseMetric, _
              CommonUtility.clsCommonUtility.UUnitCapacity, _
-             CommonUtility.clsCommonUtility.UUnitMassFlow, InputData.RestrictEnvString, _
+             CommonUtility.clsCommonUtility.UUnitMassFlow, InputData.EnvRestrictNotes, _
              InputData.TwoStgwSC, 1, InputData.Booster, "", "", InputData.Accuracy, InputData.Frequency, InputData.Phase, InputData.ProdType, InputData.TestedVolts)
 
             ' Fields up to index 14 are read, so TableHeaders must return at least 15

@@ -183,10 +183,10 @@ Partial Public Class PerformanceData
         InputData.DemCool = dtRatings.Rows(0)("RT_DemCool")
         InputData.TwoStg = dtRatings.Rows(0)("RT_TwoStg")
         InputData.TwoStgwSC = dtRatings.Rows(0)("RT_TwoStgwSC")
-        ' A null or empty ambient becomes 95. Under SI units the value is stored as read;
+        ' A null or empty ambient becomes 95. Under English units the value is stored as read;
         ' otherwise it is converted from F to C. IIf evaluates both branches, so the conversion
         ' runs in either case and a non-numeric ambient fails under both units.
-        InputData.Ambient = CDec(IIf(ClsCommonUtility.Unit = EnumUnit.SI, IIf(IsDBNull(dtRatings.Rows(0)("RT_Ambient")), 95, IIf(dtRatings.Rows(0)("RT_Ambient").ToString = "", 95, dtRatings.Rows(0)("RT_Ambient").ToString)), (UnitConversion.UnitConvert(CDbl(IIf(IsDBNull(dtRatings.Rows(0)("RT_Ambient")), 95, IIf(dtRatings.Rows(0)("RT_Ambient").ToString = "", 95, dtRatings.Rows(0)("RT_Ambient").ToString))), UConversion.FtoC, 1))))
+        InputData.Ambient = CDec(IIf(ClsCommonUtility.Unit = EnumUnit.English, IIf(IsDBNull(dtRatings.Rows(0)("RT_Ambient")), 95, IIf(dtRatings.Rows(0)("RT_Ambient").ToString = "", 95, dtRatings.Rows(0)("RT_Ambient").ToString)), (UnitConversion.UnitConvert(CDbl(IIf(IsDBNull(dtRatings.Rows(0)("RT_Ambient")), 95, IIf(dtRatings.Rows(0)("RT_Ambient").ToString = "", 95, dtRatings.Rows(0)("RT_Ambient").ToString))), UConversion.FtoC, 1))))
         InputData.Phase = CDec(dtRatings.Rows(0)("RT_Phase"))
 
         InputData.MidDew = ConvertMixRefrigerant_MidToDewPoint(InputData.Refrigerant, dtRatings.Rows(0)("rt_MidDew"))

@@ -327,7 +327,7 @@ Partial Public Class PerformanceData
 
 			Dim strAppCode As String = String.Empty
 			strAppCode = clsCommonUtility.objPerfDll.TableHeaders(InputData.Model, InputData.Refrigerant.Split("-").GetValue(1).ToString, strVsubc, InputData.Application, InputData.MidDew, InputData.ConstSuperHeat, strUseVoltCode, InputData.TestedVolts, InputData.PubPerfNo,
-			InputData.Subcool, InputData.SC_File, sngRG_SH, InputData.RG_File, InputData.SH_File, False, InputData.Ambient, clsCommonUtility.UseMetric, clsCommonUtility.UUnitCapacity, clsCommonUtility.UUnitMassFlow, InputData.RestrictEnvString, InputData.TwoStgwSC, 1.0F, InputData.Booster, "", "", InputData.Accuracy, InputData.Frequency, InputData.Phase, InputData.ProdType, InputData.TestedVolts)
+			InputData.Subcool, InputData.SC_File, sngRG_SH, InputData.RG_File, InputData.SH_File, False, InputData.Ambient, clsCommonUtility.UseMetric, clsCommonUtility.UUnitCapacity, clsCommonUtility.UUnitMassFlow, InputData.EnvRestrictNotes, InputData.TwoStgwSC, 1.0F, InputData.Booster, "", "", InputData.Accuracy, InputData.Frequency, InputData.Phase, InputData.ProdType, InputData.TestedVolts)
 
 			' TableHeaders must return at least 15 pipe-separated fields. Indexes 2 to 6 and 14
 			' are read, and a shorter string throws IndexOutOfRange.

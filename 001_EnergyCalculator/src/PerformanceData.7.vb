@@ -205,7 +205,7 @@ Partial Public Class PerformanceData
 
             'Bugid 8303
             Dim sHeaderString As String = String.Empty
-            sHeaderString = CommonUtility.clsCommonUtility.objPerfDll.TableHeaders(InputData.Model, InputData.Refrigerant.Split("-").GetValue(1).ToString, SH_RG, InputData.Application, InputData.MidDew, InputData.ConstSuperHeat, VoltCode, InputData.TestedVolts, InputData.PubPerfNo, InputData.Subcool, InputData.SC_File, ReturnGasTemp, InputData.RG_File, InputData.SH_File, False, InputData.Ambient, Bln_UnitsVI, CommonUtility.clsCommonUtility.UUnitCapacity, CommonUtility.clsCommonUtility.UUnitMassFlow, InputData.RestrictEnvString, InputData.TwoStgwSC, 0, InputData.Booster, "", "", InputData.Accuracy, InputData.Frequency, InputData.Phase, InputData.ProdType, InputData.TestedVolts)
+            sHeaderString = CommonUtility.clsCommonUtility.objPerfDll.TableHeaders(InputData.Model, InputData.Refrigerant.Split("-").GetValue(1).ToString, SH_RG, InputData.Application, InputData.MidDew, InputData.ConstSuperHeat, VoltCode, InputData.TestedVolts, InputData.PubPerfNo, InputData.Subcool, InputData.SC_File, ReturnGasTemp, InputData.RG_File, InputData.SH_File, False, InputData.Ambient, Bln_UnitsVI, CommonUtility.clsCommonUtility.UUnitCapacity, CommonUtility.clsCommonUtility.UUnitMassFlow, InputData.EnvRestrictNotes, InputData.TwoStgwSC, 0, InputData.Booster, "", "", InputData.Accuracy, InputData.Frequency, InputData.Phase, InputData.ProdType, InputData.TestedVolts)
 
 
             Dim Headers() As String

@@ -631,8 +631,8 @@ Public Class clsCompRefVoltRangeMod
             If (InputSystem.Application = "LV" Or InputSystem.Application = "MV" Or InputSystem.Application = "HE" Or InputSystem.Application = "HV" Or InputSystem.Application = "MM" Or InputSystem.Application = "LM" Or InputSystem.Application = "HI" Or InputSystem.Application = "AE" Or InputSystem.Application = "HG") Then
                 If clsCommonUtility.IsEconomized Then
                     InputSystem.CondenserSubcool = PerformanceData.EconConditions.EconSubcooling
-                    InputSystem.EconomizerSuperheat = PerformanceData.EconConditions.EconDeltaT
-                    InputSystem.EconomizerTD = PerformanceData.EconConditions.EconSuperheat
+                    InputSystem.EconomizerSuperheat = PerformanceData.EconConditions.EconSuperheat
+                    InputSystem.EconomizerTD = PerformanceData.EconConditions.EconDeltaT
                     ' "0" means Auto and "1" means Const SC. Any other value means Const Liq.
                     If PerformanceData.EconConditions.EconSettings = "0" Then
                         InputSystem.EconomizerSettings = "Auto"

@@ -127,6 +127,7 @@ Public Class clsCPID
             If Not Compressors(i) Is Nothing Then
                 If Compressors(i).Model = Model Then
                     Compressors(i).CalcCapacity(Refrigerant, VoltCode, AppRange, EvapTemp, CondTemp, RatingRefno, ApplicationType, dtModulation, _dtNormalEnvelope_AEER, _dtEnvelopeRestrictionNotes_AEER, _dtEnvelopeRestriction_AEER)
+                    CalcCapacity = Compressors(i).Capacity(ModIndex)
                     Exit For
                 End If
             End If
@@ -155,6 +156,7 @@ Public Class clsCPID
             If Not Compressors(i) Is Nothing Then
                 If Compressors(i).Model = Model Then
                     Compressors(i).CalcMassFlowRate(Refrigerant, VoltCode, AppRange, EvapTemp, CondTemp, RatingRefno, ApplicationType, dtModulation, _dtNormalEnvelope_AEER, _dtEnvelopeRestrictionNotes_AEER, _dtEnvelopeRestriction_AEER)
+                    CalcMassFlowRate = Compressors(i).MassFlowRate(ModIndex)
                     Exit For
                 End If
             End If
@@ -182,6 +184,7 @@ Public Class clsCPID
             If Not Compressors(i) Is Nothing Then
                 If Compressors(i).Model = Model Then
                     Compressors(i).CalcEconoSubcooling(Refrigerant, VoltCode, AppRange, EvapTemp, CondTemp, RatingRefno, ApplicationType, dtModulation, _dtNormalEnvelope_AEER, _dtEnvelopeRestrictionNotes_AEER, _dtEnvelopeRestriction_AEER)
+                    CalcEconoSubcooling = Compressors(i).EconoSubcooling(ModIndex)
                     Exit For
                 End If
             End If
@@ -210,6 +213,7 @@ Public Class clsCPID
             If Not Compressors(i) Is Nothing Then
                 If Compressors(i).Model = Model Then
                     Compressors(i).CalcPower(Refrigerant, VoltCode, AppRange, EvapTemp, CondTemp, RatingRefno, ApplicationType, dtModulation, _dtNormalEnvelope_AEER, _dtEnvelopeRestrictionNotes_AEER, _dtEnvelopeRestriction_AEER)
+                    CalcPower = Compressors(i).Power(ModIndex)
                     Exit For
                 End If
             End If
@@ -387,7 +391,7 @@ Public Class clsRack
                                     ' Only the slot that held l changes.
                                     For k = 1 To 10
                                         If Capacities(j, k) = l And Capacities(j, k + 10) = 1 Then
-                                            Capacities(NumMods, k) = NumberOfCompressors
+                                            Capacities(NumMods, k) = l
                                             Capacities(NumMods, k + 10) = m
                                         Else
                                             Capacities(NumMods, k) = Capacities(j, k)
@@ -590,8 +594,9 @@ Public Class clsRack
     End Sub
 
     ''' <summary>
-    ''' Sets RequiredCapacity as a fraction of DesignCapacity that depends on load type and ambient.
-    ''' Any load type other than "1" to "4" leaves the previous value unchanged.
+    ''' Sets RequiredCapacity as a fraction of DesignCapacity that depends on load type and ambient
+    ''' and returns the combination that meets it. Any load type other than "1" to "4" leaves the
+    ''' previous value unchanged.
     ''' </summary>
     Function FindCombo _
     (ByVal DesignCapacity As Double, _
@@ -654,6 +659,18 @@ Public Class clsRack
                         RequiredCapacity = (0.66 + 0) * DesignCapacity
                     End If
             End Select
+            ' The combination returned (its Capacities row, columns 0-25) is the smallest one whose
+            ' capacity (column 21) reaches RequiredCapacity less Range percent; with none, the largest.
+            Dim intBest As Integer = 0
+            Dim dblLeast As Double = RequiredCapacity * (1 - CapRange / 100)
+            For i As Integer = 1 To 300000
+                If Capacities(i, 1) = Nothing Then Exit For
+                If intBest = 0 OrElse (Capacities(i, 21) >= dblLeast And (Capacities(intBest, 21) < dblLeast Or Capacities(i, 21) < Capacities(intBest, 21))) OrElse (Capacities(intBest, 21) < dblLeast And Capacities(i, 21) > Capacities(intBest, 21)) Then intBest = i
+            Next
+            For j As Integer = 0 To 25
+                ComboValues(j) = Capacities(intBest, j)
+            Next
+            Return ComboValues
 
         Catch ex As Exception
             Throw ex

@@ -7,9 +7,13 @@ Public Class UnitConversion
     Inherits clsCommonUtility
 
 #Region "Declarations"
-    ''' <summary>Direction of a conversion, used as UnitConvert's 3rd argument.</summary>
+    ''' <summary>
+    ''' Direction of a conversion, used as UnitConvert's 3rd argument. Its one caller (001's rating
+    ''' table, PerformanceData.4.vb) passes SI_To_IP to put the file's US-customary values into the SI
+    ''' user's units, so it takes the direction of EnumUnit.English: US-customary to SI.
+    ''' </summary>
     Public Enum EnumUnitConversion
-        SI_To_IP = 0
+        SI_To_IP = EnumUnit.English
     End Enum
 
     Private Const BTUH_PER_W As Double = 3.412142
@@ -25,8 +29,8 @@ Public Class UnitConversion
     ''' Converts Value by the kind named in Conversion. Kinds whose name gives a direction
     ''' (FahrenheitToCelsius, TemperatureToSI, FromBTUToW, PsiToPascal, ...) convert that way whatever
     ''' the 3rd argument. The other kinds take the direction from UnitType: 1 (EnumUnit.English and its
-    ''' aliases, UnitSystem.English) means Value is in US-customary units and is converted to SI; any
-    ''' other value (0, 2 = EnumUnit.SI/Metric, EnumUnitConversion.SI_To_IP) converts SI to US-customary.
+    ''' aliases, UnitSystem.English, EnumUnitConversion.SI_To_IP) means Value is in US-customary units and is converted to SI; any
+    ''' other value (0, 2 = EnumUnit.SI/Metric) converts SI to US-customary.
     ''' SI units: degC, K, bar, W, kg/h (MassFlow, Kg_Hr), g/s (Massflow_gsec, Lb_Hr), kW.
     ''' </summary>
     Public Shared Function UnitConvert(ByVal Value As Double, ByVal Conversion As UConversion, ByVal UnitType As Integer) As Double

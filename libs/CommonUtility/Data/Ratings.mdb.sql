@@ -21,6 +21,8 @@ CREATE TABLE Application (ApplicationCode TEXT PRIMARY KEY, ApplicationDescripti
 INSERT INTO Application VALUES ('MT', 'Medium temperature', 'Medium Temp', 20, 120);
 INSERT INTO Application VALUES ('LT', 'Low temperature', 'Low Temp', -25, 105);
 INSERT INTO Application VALUES ('HT', 'High temperature', 'High Temp', 45, 130);
+INSERT INTO Application VALUES ('LV', 'Low temperature vapour injection', 'Low Temp VI', -25, 105);
+INSERT INTO Application VALUES ('TC', 'Transcritical CO2', 'CO2 Trans', 20, 90);
 
 CREATE TABLE CompressorList (
     FC_RatingRefNo TEXT NOT NULL, FC_Model TEXT NOT NULL, NominalVoltage TEXT NOT NULL, FC_Refrigerant TEXT NOT NULL,
@@ -30,6 +32,9 @@ CREATE TABLE CompressorList (
 INSERT INTO CompressorList VALUES ('RR10101', 'ZQ26M-TFD', '460', '404A', 60, 0, 0, 'TF', 'C', 'MT', 6.4, 46, '460', 'ZQ-M', 'Scroll', '2', 'N', '10.0', 0, 'N', '', '');
 INSERT INTO CompressorList VALUES ('RR10102', 'ZQ38M-TFD', '460', '404A', 60, 0, 0, 'TF', 'C', 'MT', 8.9, 63, '460', 'ZQ-M', 'Scroll', '3', 'N', '13.9', 0, 'N', '', '');
 INSERT INTO CompressorList VALUES ('RR10201', 'ZQ15L-TFD', '460', '404A', 60, 0, 0, 'TF', 'C', 'LT', 5.1, 40, '460', 'ZQ-L', 'Scroll', '2', 'N', '8.0', 0, 'N', '', '');
+INSERT INTO CompressorList VALUES ('RR20101', 'D3M-0500-TFD', '460', '404A', 60, 1500, 0, 'TF', 'C', 'MT', 18.5, 110, '460', 'D3M', 'Discus', '5', 'N', '26.0', 0, 'N', '', '');
+INSERT INTO CompressorList VALUES ('RR30101', 'ZV20L-TFD', '460', '404A', 60, 600, 0, 'TF', 'C', 'LV', 7.2, 52, '460', 'ZV-L', 'Scroll', '3', 'N', '11.2', 0, 'N', '', '');
+INSERT INTO CompressorList VALUES ('RR40101', 'ZO25K-TFD', '460', '744', 60, 250, 0, 'TF', 'C', 'TC', 15.8, 95, '460', 'ZO-K', 'Scroll', '5', 'N', '22.1', 0, 'N', '', '');
 
 CREATE TABLE dbo_Rating (
     RT_RatingRefNo TEXT NOT NULL PRIMARY KEY, RT_Model TEXT, RT_Refrigerant TEXT, RT_Frequency INTEGER, RT_PubCode TEXT,
@@ -52,6 +57,18 @@ INSERT INTO dbo_Rating VALUES ('RR10102', 'ZQ38M-TFD', '404A', 60, 'C', 'TFD,TF5
 INSERT INTO dbo_Rating VALUES ('RR10201', 'ZQ15L-TFD', '404A', 60, 'C', 'TFD,TF5', 460, 3, 15, 20, 'N', 65, 'Y', 70, 140, -40, 10, 95, 'N', 'N', 'N', 'N',
     28759.9, 627.999, -127.912, 4.80521, -2.98153, -0.394365, 0.00310691, -0.0262301, 0.000840569, 0.00169413, 204.977, -26.5283, 25.2414, -0.488771, 0.517347, -0.0147883, -0.00229513, 0.00299446, 0.000266428, -0.000399905, 0.299149, -0.0387162, 0.0368381, -0.000713326, 0.000755032, -2.15824e-05, -3.34957e-06, 4.37021e-06, 3.88833e-07, -5.83632e-07, 230.323, 5.1442, -0.201543, 0.0448796, 0.0, -0.00125661, 0.000187434, 0.0, 0.0, -9.1356e-06,
     'M', 5, 'LT_404A_Scroll', 'LT', 'Z', '1.0-404A-LT-01', 0, '2026-01-15');
+-- Semi-hermetic reciprocating (discus), 1500 ft3/h displacement, clearance 5 %, isentropic efficiency 0.68.
+INSERT INTO dbo_Rating VALUES ('RR20101', 'D3M-0500-TFD', '404A', 60, 'C', 'TFD,TF5', 460, 3, 15, 20, 'N', 65, 'Y', 70, 140, -10, 45, 95, 'N', 'N', 'N', 'N',
+    104633, 2123.26, -479.632, 17.0365, -9.04541, -0.828021, 0.0224534, -0.0813594, 0.00170592, 0.00414236, 2.99513, -122.723, 121.581, -2.15332, 2.40061, -0.236516, -0.0106861, 0.0137801, -0.00129681, -0.000803679, 0.00437289, -0.179175, 0.177508, -0.00314385, 0.00350488, -0.000345313, -1.56017e-05, 2.0119e-05, -1.89334e-06, -1.17337e-06, 1178.5, 24.4438, -1.03658, 0.189895, -0.000951967, -0.00767347, 0.000710625, 7.21099e-06, -2.3967e-05, -1.96622e-05,
+    'M', 5, 'MT_404A_Discus', 'MT', 'D', '1.0-404A-MT-03', 0, '2026-01-15');
+-- Vapour-injected (economized) low-temperature scroll, 600 ft3/h; rated with the economizer liquid 45 F below condensing.
+INSERT INTO dbo_Rating VALUES ('RR30101', 'ZV20L-TFD', '404A', 60, 'C', 'TFD,TF5', 460, 3, 15, 20, 'N', 65, 'Y', 70, 140, -40, 10, 95, 'N', 'N', 'N', 'N',
+    47144.8, 956.622, -200.52, 6.63569, -3.6364, -0.331702, 0.0119498, -0.0230668, 0.000559407, 0.00146835, 49.9794, -49.3252, 51.5385, -0.78719, 0.956858, -0.0844787, -0.0031748, 0.0045118, -9.83214e-05, -0.000414589, 0.0729699, -0.0720147, 0.0752462, -0.0011493, 0.00139701, -0.000123339, -4.6352e-06, 6.58722e-06, -1.43549e-07, -6.05299e-07, 470.93, 9.77249, -0.400377, 0.0759315, -0.000207978, -0.0032097, 0.00024929, 3.19753e-06, -1.04114e-05, -7.41873e-06,
+    'M', 5, 'LT_404A_VI_Scroll', 'LV', 'Z', '1.0-404A-LV-01', 0, '2026-01-15');
+-- R744 (CO2) transcritical scroll, 250 ft3/h; Tc is the gas-cooler outlet temperature, 20 F superheat.
+INSERT INTO dbo_Rating VALUES ('RR40101', 'ZO25K-TFD', '744', 60, 'C', 'TFD,TF5', 460, 3, 0, 20, 'Y', 40, 'N', 60, 110, -20, 25, 95, 'N', 'N', 'N', 'N',
+    63928.4, 676.603, -325.501, -1.09437, -5.0889, -0.0381003, -0.0448719, -0.0316207, 0.00253968, 0.000973283, -17.6248, -121.501, 121.437, -1.64797, 1.78662, -0.115014, -0.00636807, 0.00712418, -0.000255455, -0.000411036, -0.0257322, -0.177392, 0.177298, -0.00240603, 0.00260847, -0.00016792, -9.29738e-06, 1.04013e-05, -3.72965e-07, -6.00112e-07, 633.104, 11.3411, -0.410343, 0.0739869, -0.00157387, -0.00205513, 0.000192913, 5.95771e-07, -8.88984e-06, -7.10316e-07,
+    'M', 5, 'TC_744_Scroll', 'TC', 'Z', '1.0-744-TC-01', 0, '2026-01-15');
 
 -- SIT (saturated injection temperature) coefficients of vapour-injected ratings: RV_C0..RV_C9, RV_I0..RV_I9.
 CREATE TABLE dbo_RatingVapor (
@@ -59,6 +76,10 @@ CREATE TABLE dbo_RatingVapor (
     RV_C0 REAL, RV_C1 REAL, RV_C2 REAL, RV_C3 REAL, RV_C4 REAL, RV_C5 REAL, RV_C6 REAL, RV_C7 REAL, RV_C8 REAL, RV_C9 REAL,
     RV_I0 REAL, RV_I1 REAL, RV_I2 REAL, RV_I3 REAL, RV_I4 REAL, RV_I5 REAL, RV_I6 REAL, RV_I7 REAL, RV_I8 REAL, RV_I9 REAL,
     RV_EconBaseRRNo TEXT);
+-- SIT in degC as a cubic in Te, Tc (degC): the saturation temperature at the geometric mean of the suction and
+-- discharge pressures, 2 K lower. RV_I (not read by the engine) stay NULL, which the readers take as -1.
+INSERT INTO dbo_RatingVapor VALUES ('RR30101', -1.99728, 0.499737, 0.49955, -0.000916745, 0.00184855, -0.000892559, 1.9422e-06, -1.16703e-06, -1.86458e-06, 1.24402e-06,
+    NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL);
 
 -- Saved query of the catalogue: displacement (CFH) per model, frequency, application and refrigerant.
 CREATE VIEW qryCompressors AS

@@ -1,0 +1,92 @@
+Imports CommonUtility
+Imports DataAccessLayer
+
+''' <summary>
+''' Compressor catalogue and rack combinations (E13), VI isentropic efficiency (E11) and user-defined
+''' ("non-Valrerix") compressors from the reports database (E12).
+''' </summary>
+<Collection("EnergyCalculator")>
+Public Class RackTests
+    Implements IDisposable
+
+    ''' <summary>Leaves the shared state as the other tests expect it (English units, default conditions).</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        clsCommonUtility.Unit = EnumUnit.English
+        clsCommonUtility.NewSITRatingRefNumbers = ""
+        clsRack.SubcoolingTempModulation = 0
+        PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions
+    End Sub
+
+    Public Sub New()
+        clsCommonUtility.objPerfDll.InitializeRefProps()
+        clsCommonUtility.objPerfDll.MetricUnits = False
+        clsCommonUtility.Unit = EnumUnit.English
+        clsCommonUtility.UseMetric = False
+        clsCommonUtility.CompManufacture = ""
+        clsCommonUtility.NewSITRatingRefNumbers = ""
+        clsCommonUtility.IsEconomized = False
+        PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions With {.IsCompressor = True, .Te = 20,
+            .SuctionCondition = PerformanceData.enumSuctionCondition.ConstantReturnGas, .ReturnGasTemp = 65, .SubcoolingTemp = 15}
+        If mdlCommon.AnnualOperatingCost.Count = 0 Then mdlCommon.AnnualOperatingCost.Add(New clsAnnualOperatingCost)
+        mdlCommon.AnnualOperatingCost(0).ApplicationType = "MT"
+    End Sub
+
+    Private Shared Function Poly(dtRating As DataTable, strKind As String, dblTe As Double, dblTc As Double) As Double
+        Dim dblTerms() As Double = {1, dblTe, dblTc, dblTe ^ 2, dblTe * dblTc, dblTc ^ 2, dblTe ^ 3, dblTc * dblTe ^ 2, dblTe * dblTc ^ 2, dblTc ^ 3}
+        Return Enumerable.Range(0, 10).Sum(Function(i) CDbl(dtRating.Rows(0)(strKind & i)) * dblTerms(i))
+    End Function
+
+    <Fact>
+    Public Sub E13_RackPicksTheSmallestCombinationThatMeetsTheLoad()
+        ' Modulation table as the rack screen builds it: catalogue rows with their ratings.
+        Dim dtModulation As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text,
+            "SELECT *, NominalVoltage AS FC_NominalVoltage FROM CompressorList INNER JOIN dbo_Rating ON FC_RatingRefNo = RT_RatingRefNo WHERE FC_Application = 'MT' ORDER BY FC_RatingRefNo")
+        Dim dblCap26 As Double = Poly(dtModulation, "RT_C", 20, 120)
+        Dim dblCap38 As Double = Poly(RatingTableTests.Rating("ZQ38M-TFD"), "RT_C", 20, 120)
+        Dim objCPID As New clsCPID
+        objCPID.Upload(dtModulation.Copy())
+        clsCommonUtility.ModApprovedVoltageArray = {"TFD", "TFD"}
+        clsCommonUtility.ModRatingRefNoArray = {"RR10101", "RR10102"}
+        clsCommonUtility.ModApplicationArray = {"MT", "MT"}
+        Dim objRack As New clsRack
+        objRack.UploadComps(objCPID, {"", "ZQ26M-TFD", "ZQ38M-TFD"}, 2)
+        objRack.Inits("404A", "MT", "TFD")
+        objRack.CalcCap_Power(20, 120, "404A", "MT", "TFD", 65, 15, dtModulation, Nothing, Nothing, Nothing)
+
+        ' A 18000 Btu/h load at full-load type "1": ZQ26M alone falls short, ZQ38M alone meets it.
+        Dim dblCombo() As Double = objRack.FindCombo(18000, 95, 0, "1")
+        Assert.Equal(2.0, dblCombo(1))
+        Assert.Equal(0.0, dblCombo(2))
+        Assert.Equal(dblCap38, dblCombo(21), 100.0)
+        Assert.Equal(dblCap26, objCPID.CalcCapacity("ZQ26M", "404A", "TFD", "MT", 1, 20, 120, "RR10101", "MT", dtModulation, Nothing, Nothing, Nothing), 100.0)
+        ' Both together when the load exceeds either.
+        Assert.Equal(dblCap26 + dblCap38, objRack.FindCombo(30000, 95, 0, "1")(21), 200.0)
+    End Sub
+
+    <Fact>
+    Public Sub E11_VIIsentropicEfficiencyAndInjectionFlow()
+        Dim objVI As New clsCalculateIsentropicEfficiency_VI
+        ' Economized LT point: Te -20 F, Tc 105 F, return gas 65 F, injection at 35 F sat. + 10 F superheat,
+        ' 250 lb/h evaporator side, 60 lb/h injected, 4000 W measured.
+        Dim dblEff As Double = objVI.CalcIsentropicEfficiencyVI("R404A", -20, 105, 65, 35, 10, 250, 60, 4000, "E", "A")
+        Dim dblEffHalfPower As Double = objVI.CalcIsentropicEfficiencyVI("R404A", -20, 105, 65, 35, 10, 250, 60, 8000, "E", "A")
+        Assert.InRange(dblEff, 40.0, 90.0)
+        Assert.Equal(dblEff / 2, dblEffHalfPower, 0.1)
+        ' Economizer balance: 250 lb/h of 90 F liquid cooled to 45 F needs a positive injection flow.
+        Assert.InRange(objVI.InjMassFlow_DownStreamExtraction("R-404A", -20, 105, 15, 250, 35, 10, 0, "E", "A"), 10.0, 120.0)
+    End Sub
+
+    <Fact>
+    Public Sub E12_UserCompressorPerformanceFromTheReportsDatabase()
+        Dim dtUser As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT * FROM NonValrerixRating WHERE rt_Model = 'UC-MT30-TFD'")
+        clsRack.SubcoolingTempModulation = 15
+        Dim objUser As New clsNonValrerixPerformance
+        ' At its own rating conditions (return gas 65 F, subcooling 15 F) the result is the coefficient polynomial.
+        Assert.Equal(Poly(dtUser, "RT_C", 20, 120), CDbl(objUser.GetCapacity_Power_EER(20, 120, "UC-MT30-TFD", "c")), 100.0)
+        Assert.Equal(Poly(dtUser, "RT_W", 20, 120), CDbl(objUser.GetCapacity_Power_EER(20, 120, "UC-MT30-TFD", "p")), 10.0)
+        Dim strAll() As String = objUser.GetPerformance(20, 120, "UC-MT30-TFD")
+        Assert.Equal(Poly(dtUser, "RT_C", 20, 120), CDbl(strAll(2)), 100.0)
+        Assert.Equal("UC-MT30-TFD", PerformanceData.InputData.Model)
+    End Sub
+
+End Class
