@@ -212,8 +212,8 @@ Public Class clsDischargeTemperature
           End If
         End If
       End If
-      ' Same guard as the hermetic path, applied before converting back to SI. This return happens
-      ' before MetricUnits is set back to True.
+      ' Same guard as the hermetic path, applied before converting back to SI. On this return the
+      ' Finally below sets MetricUnits back to True for SI users.
       If Not (DisTemp = "NA") Then
         If (DisTemp <= dblCondTemp + 10) Then
           DisTemp = "NA"
@@ -234,6 +234,8 @@ Public Class clsDischargeTemperature
     Catch ex As Exception
       LogError(ex)
       Return "N/A"
+    Finally
+      If CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.SI Then CommonUtility.clsCommonUtility.objPerfDll.MetricUnits = True
     End Try
   End Function
 #End Region
@@ -301,6 +303,8 @@ Public Class clsDischargeTemperature
         Catch ex As Exception
             ' No value is returned after the log, so a failure yields 0, the Double default.
             LogError(ex)
+        Finally
+            If clsCommonUtility.Unit = CommonUtility.EnumUnit.SI Then clsCommonUtility.objPerfDll.MetricUnits = True
         End Try
 
     End Function
@@ -362,6 +366,8 @@ Public Class clsDischargeTemperature
         Catch ex As Exception
             ' A failure returns 0, the Double default.
             LogError(ex)
+        Finally
+            If clsCommonUtility.Unit = CommonUtility.EnumUnit.SI Then clsCommonUtility.objPerfDll.MetricUnits = True
         End Try
 
     End Function
@@ -420,6 +426,8 @@ Public Class clsDischargeTemperature
     Catch ex As Exception
       LogError(ex)
       Return "N/A"
+    Finally
+      If CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.SI Then CommonUtility.clsCommonUtility.objPerfDll.MetricUnits = True
     End Try
   End Function
 End Class

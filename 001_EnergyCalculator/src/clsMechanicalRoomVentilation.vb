@@ -250,8 +250,8 @@ Public Class clsMechanicalRoomVentilation
             If InputSystem.Application = "LV" Or InputSystem.Application = "MV" Or InputSystem.Application = "HE" Or InputSystem.Application = "HV" Or InputSystem.Application = "MM" Or InputSystem.Application = "LM" Or InputSystem.Application = "HI" Or InputSystem.Application = "AE" Or InputSystem.Application = "HG" Then
                 If clsCommonUtility.IsEconomized Then
                     InputSystem.EconCondenserSubcool = PerformanceData.EconConditions.EconSubcooling
-                    InputSystem.EconomizerSuperheat = PerformanceData.EconConditions.EconDeltaT
-                    InputSystem.EconomizerTD = PerformanceData.EconConditions.EconSuperheat
+                    InputSystem.EconomizerSuperheat = PerformanceData.EconConditions.EconSuperheat
+                    InputSystem.EconomizerTD = PerformanceData.EconConditions.EconDeltaT
                     ' "0" means Auto, "1" means constant subcooling, and any other value means
                     ' constant liquid temperature.
                     If PerformanceData.EconConditions.EconSettings = "0" Then
