@@ -107,7 +107,7 @@ Error_Handler:
     End Function
     Public Function Enthalpy_L(ByVal Refrigerant As String, ByVal Temperature As Double) As Double
         On Error GoTo Error_Handler
-        mf(1) = 1
+        If mf(1) = 0 Then mf(1) = 1
         Temperature = Cnvrt(Temperature, "FtoK")
         SATTdll(Temperature, mf(1), 1, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
         ENTHALdll(Temperature, Dl, mf(1), Enthalpy_L)
@@ -121,7 +121,7 @@ Error_Handler:
     End Function
     Public Function Enthalpy_V(ByVal Refrigerant As String, ByVal Temperature As Double) As Double
         On Error GoTo Error_Handler
-        mf(1) = 1
+        If mf(1) = 0 Then mf(1) = 1
         Temperature = Cnvrt(Temperature, "FtoK")
         SATTdll(Temperature, mf(1), 2, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
         ENTHALdll(Temperature, Dv, mf(1), Enthalpy_V)
