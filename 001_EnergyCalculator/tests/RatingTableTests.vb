@@ -13,6 +13,7 @@ Public Class RatingTableTests
     ''' <summary>Leaves the shared state as the other tests expect it (English units, default conditions).</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         clsCommonUtility.Unit = EnumUnit.English
+        clsCommonUtility.UseMetric = False
         clsCommonUtility.NewSITRatingRefNumbers = ""
         clsRack.SubcoolingTempModulation = 0
         PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions
@@ -120,6 +121,17 @@ Public Class RatingTableTests
         Call New PerformanceData().CreateTables_FromCPIDRate(String.Join(",", strFields))
         Assert.Equal("ZQ38M-TFD", Reports("SELECT * FROM SampleRate1_Notes").Rows(0)("ModelNo"))
         Assert.Equal(Poly(Rating("ZQ38M-TFD"), "C"c, 20, 120), Val(Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120").Rows(0)("Capacity").ToString.Replace(",", "")), 100.0)
+    End Sub
+
+    <Fact>
+    Public Sub E14_SIRatingTableLabelsTheFileConditionsInSIUnits()
+        clsCommonUtility.Unit = EnumUnit.SI
+        clsCommonUtility.UseMetric = True
+        Call New PerformanceData().CreateTablesWithRatingRefNo(MT26(), NewModel:=True)
+        Dim drNotes As DataRow = Reports("SELECT * FROM SampleRate1_Notes").Rows(0)
+        ' The file's 65 F return gas and 15 F subcooling are 18.3 C and 8.3 K.
+        Assert.Equal(18.3, Val(drNotes("SuperHeatOrRG")), 0.05)
+        Assert.Equal(8.3, Val(drNotes("Subcooling")), 0.05)
     End Sub
 
     <Fact>
