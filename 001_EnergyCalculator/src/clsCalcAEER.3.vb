@@ -346,7 +346,7 @@ Partial Public Class clsCalcAEER
             ElseIf RegionDateFormat.ToLower() = "y" Then
                 objProjectDetails.Weather.AnalysisPeriod.StartDate = GetDateInfo(strValues(2), UIHelper.Common.GetIntMonthFromName(strValues(1)), strValues(0))
             ElseIf RegionDateFormat.ToLower() = "a" Then
-                objProjectDetails.Weather.AnalysisPeriod.EndDate = GetDateInfo(strValues(2), UIHelper.Common.GetIntMonthFromName(strValues(1)), strValues(0))
+                objProjectDetails.Weather.AnalysisPeriod.StartDate = GetDateInfo(strValues(2), UIHelper.Common.GetIntMonthFromName(strValues(1)), strValues(0))
             ElseIf (Mid(dtfi.ShortDatePattern(), 1, 3).ToLower() = "m" And Mid(dtfi.ShortDatePattern(), 1, 5).ToLower() = "a") Or (Mid(dtfi.ShortDatePattern(), 1, 3).ToLower() = "m" And Mid(dtfi.ShortDatePattern(), 1, 6).ToLower() = "a") Then
                 objProjectDetails.Weather.AnalysisPeriod.EndDate = GetDateInfo(strValues(0), UIHelper.Common.GetIntMonthFromName(strValues(1)), strValues(2))
             End If

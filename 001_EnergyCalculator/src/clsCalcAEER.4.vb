@@ -84,6 +84,8 @@ Partial Public Class clsCalcAEER
                     Next I
                 End If
             End If
+            ' The hours of the loaded bins are the hours of the analysis period.
+            clsCommonUtility.TotalAnnualHours = BinHours.Sum()
         Catch ex As Exception
             ' Errors are logged and swallowed, so callers get no signal that the load failed.
             clsErrorHandler.LogError(ex)
@@ -101,9 +103,8 @@ Partial Public Class clsCalcAEER
 
                         ' Variable heat sink: condensing temperature is bin ambient plus the
                         ' condenser temperature difference. Example: 95 + 10 = 105. When the unit
-                        ' system is not IP, each bin temperature is converted with CDifftoFDiff
-                        ' first.
-                        CalcCondensingTemp(i) = IIf(clsCommonUtility.Unit = EnumUnit.IP, BinAmbientTemp(i), UnitConversion.UnitConvert(BinAmbientTemp(i), UConversion.CDifftoFDiff, EnumUnit.IP)) + CondenserAmbientTemp
+                        ' system is not IP, each bin temperature is converted from F to C first.
+                        CalcCondensingTemp(i) = IIf(clsCommonUtility.Unit = EnumUnit.IP, BinAmbientTemp(i), UnitConversion.UnitConvert(BinAmbientTemp(i), UConversion.Temperature, EnumUnit.IP)) + CondenserAmbientTemp
                     Next i
                 ' Constant heat sink: all 36 bins get the same value. If neither flag is set the
                 ' array is left unchanged.

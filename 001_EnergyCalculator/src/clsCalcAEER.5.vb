@@ -139,12 +139,13 @@ Partial Public Class clsCalcAEER
                 Else
                     For i = 0 To 35
                         ' Neighbouring bins with the same condensing temperature reuse the
-                        ' previous EER and skip the lookup.
+                        ' previous EER, capacity and power and skip the lookup.
                         If dblCondTemp <> CalcCondensingTemp(i) Then
                             dblCondTemp = CalcCondensingTemp(i)
                             PublishedEER(i) = ViewCapacity_Power(dblEvapTemp, dblCondTemp, i)
                         Else
                             PublishedEER(i) = dblPrevEER
+                            If i > 0 Then PublishedCapacity(i) = PublishedCapacity(i - 1) : PublishedPower(i) = PublishedPower(i - 1)
                         End If
                         dblPrevEER = PublishedEER(i)
                     Next

@@ -34,7 +34,6 @@ Partial Public Class clsCalcAEER
             AppenedValues = "|"
             ' InputSystem must be filled before any of the reads below.
             GetInputParamters()
-            If IsFirstRecSet = False Then
                 TCode1 = GetUseVoltCode()
 
                 InputSystem.UseVoltCode = TCode1
@@ -52,7 +51,6 @@ Partial Public Class clsCalcAEER
                 Next
                 ' VICC is True only for refrigerants whose name contains 407C.
                 VICC = IIf(InputSystem.Refrigerant.Contains("407C"), True, False)
-            End If
             ' TCode2 depends only on the suction condition, whichever compressor flag is set.
             If PerformanceData.GlobalPerfConditions.IsCompressor = True Then
                 If PerformanceData.GlobalPerfConditions.SuctionCondition = enumSuctionCondition.ConstantReturnGas Then
@@ -200,8 +198,7 @@ Partial Public Class clsCalcAEER
                     End If
                     ' The loop adds value & "|" for each of the ten CC entries, so ten empty
                     ' entries give exactly eleven pipes. Only then is the built-in coefficient
-                    ' list sent. When IsFirstRecSet is True the string stays "|" and goes to the
-                    ' other branch.
+                    ' list sent.
                     If AppenedValues = "|||||||||||" Then
                         AppenedValues = "|129.4159195|1.617544326|-3.216978152|0.011476326|-0.012565001|0.031184344|-1.08035E-05|-0.000135449|3.84099E-05|-8.67616E-05|"
                         Dim TempPerfValue As String
@@ -318,12 +315,10 @@ Partial Public Class clsCalcAEER
                     LiquidTempAfterSITCorrection = LiquidTempBeforeSITCorrection + EconoDeltaT
                 End If
             Else
-                ' SetCondSubool is a metric difference, so it is scaled by 9/5 into °F. The
-                ' subcool terms cancel on the next line, leaving the polynomial plus 10 °F. For
-                ' example, 40 °F becomes 50 °F, which converts to 10 °C. EconoDeltaT is not used
-                ' on this branch.
+                ' SetCondSubool and EconoDeltaT are metric differences, so they are scaled by 9/5
+                ' into °F; a zero delta is treated as 10 °F, as in the English branch.
                 LiquidTempBeforeSITCorrection += 10 - clsCommonUtility.SetCondSubool * 9 / 5
-                LiquidTempAfterSITCorrection = UnitConversion.UnitConvert(LiquidTempBeforeSITCorrection + clsCommonUtility.SetCondSubool * 9 / 5, UConversion.TemperatureReverse, UnitSystem.English)
+                LiquidTempAfterSITCorrection = UnitConversion.UnitConvert(LiquidTempBeforeSITCorrection + IIf(EconoDeltaT = 0, 10, EconoDeltaT * 9 / 5), UConversion.TemperatureReverse, UnitSystem.English)
             End If
             ' Rounded to 0.1 before the comparisons. If a limit falls below it, the limit is
             ' raised to Round(Temp4 + 2), a whole number: 55.3 gives 57.

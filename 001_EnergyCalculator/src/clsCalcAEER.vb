@@ -127,8 +127,9 @@ Partial Public Class clsCalcAEER
             VISubcooling = strVISubcooling
 
             Dim i As Integer
-            ' Project details and bin hours load only once while the flag is set. Later calls
-            ' reuse them even when a different ProjectFilePath is passed.
+            ' Project details and bin hours load on a new file and are reused by later calls
+            ' that pass blnIsNewFile = False.
+            If blnIsNewFile Then mdlCommon.IsFirstRecSet = False
             If mdlCommon.IsFirstRecSet = False Then
 
                 InitializeProjectDetails(ProjectFilePath)

@@ -280,10 +280,10 @@ Public Class clsMod_WeatherData
         If Not IsInternational Then
             Rs.Fields("WBAN").Value = WBAN
             Rs.Fields("State").Value = State
-            For i = 1 To 35
+            For i = 1 To 36
                 privBucketLabels(i) = i * 5 - 60
                 ' Str puts a leading space before positive numbers, and Trim removes it, so bucket
-                ' 13 gives "5F Bin". Buckets 0 and 36 to 40 are not written here.
+                ' 13 gives "5F Bin". Buckets 0 and 37 to 40 are not written here.
                 Rs.Fields(Trim(Str(privBucketLabels(i)) & "F Bin")).Value = Buckets(i)
             Next
         Else
@@ -346,7 +346,7 @@ Public Class clsMod_WeatherData
         ' so after a read every count sits one index lower than after GetAER. BucketLabel stays
         ' paired because the labels shift with it. dt.Rows(0) is used here whatever the row count,
         ' so a matching row must exist.
-        For i = 0 To 34
+        For i = 0 To 35
             privBucketLabels(i) = (i + 1) * 5 - 60
             Buckets(i) = dt.Rows(0)(Trim(Str(privBucketLabels(i)) & "F Bin")).ToString()
         Next
@@ -379,7 +379,7 @@ Public Class clsMod_WeatherData
             MaxTemperature = dt.Rows(0)("Max Temperature").ToString()
             TotalHours = dt.Rows(0)("Total Hours").ToString()
         End If
-        For i = 0 To 34
+        For i = 0 To 35
             privBucketLabels(i) = (i + 1) * 5 - 60
             Buckets(i) = dt.Rows(0)(Trim(Str(privBucketLabels(i)) & "F Bin")).ToString()
         Next
