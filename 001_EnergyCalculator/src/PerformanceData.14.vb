@@ -42,6 +42,14 @@ Partial Public Class PerformanceData
         ' Any exception anywhere in this method ends up in the empty Catch at the bottom. The
         ' method then returns with no error, and InitData and TransferDataToAccess are skipped.
         Try
+            ' The compressor's catalogue row joined with its rating fills InputData and UseTemplate.
+            Dim daRating As New OleDbDataAdapter(New OleDbCommand("SELECT * FROM CompressorList INNER JOIN dbo_Rating ON CompressorList.FC_RatingRefNo = dbo_Rating.RT_RatingRefNo WHERE FC_RatingRefNo = ? AND FC_Model = ?", New OleDbConnection(clsCommonUtility.ConnectionStringRatings)))
+            daRating.SelectCommand.Parameters.AddWithValue("@RatingRefNo", PerfConditions.RatingRefNo)
+            daRating.SelectCommand.Parameters.AddWithValue("@Model", PerfConditions.Model)
+            Dim dtRating As New DataTable
+            daRating.Fill(dtRating)
+            InputData.NominalVoltage = dtRating.Rows(0)("NominalVoltage").ToString
+            FillInputData_NonValrerix(dtRating)
             strRG = SetDefaultParameterValue(InputData.ConstRG, InputData.EVIFlag)
             If clsCommonUtility.SeldalixParent = EnumSeldalixParent.Seldalix Then
                 If InputData.ConstRG.ToLower.Contains("y") Then

@@ -121,6 +121,11 @@ Public Class RatingTableTests
         Call New PerformanceData().CreateTables_FromCPIDRate(String.Join(",", strFields))
         Assert.Equal("ZQ38M-TFD", Reports("SELECT * FROM SampleRate1_Notes").Rows(0)("ModelNo"))
         Assert.Equal(Poly(Rating("ZQ38M-TFD"), "C"c, 20, 120), Val(Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120").Rows(0)("Capacity").ToString.Replace(",", "")), 100.0)
+
+        ' And for a compressor of another make (non-Valrerix path), here the discus.
+        Call New PerformanceData().CreateTables_NonValrerix(New PerformanceData.PerformanceConditions With {.Model = "D3M-0500-TFD", .RatingRefNo = "RR20101",
+            .SuctionCondition = PerformanceData.enumSuctionCondition.ConstantReturnGas}, NewModel:=True)
+        Assert.Equal(Poly(Rating("D3M-0500-TFD"), "C"c, 20, 120), Val(Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120").Rows(0)("Capacity").ToString.Replace(",", "")), 500.0)
     End Sub
 
     <Fact>
