@@ -354,7 +354,7 @@ Public Class clsNonValrerixPerformance
             ' not disposed.
             If InputSystem.Application = "LV" And InputSystem.ProdType = "B" Then Return
 
-            InputSystem.CFH = "729.16"
+            InputSystem.CFH = GetCFH(InputSystem.RatingRefNo)
             ' With the defaults this is "TFD    460-3-60     ", four spaces before the voltage and
             ' five after.
             Dim voltCode As String = InputSystem.TestedVolts.ToString & "-" & InputSystem.Phase.ToString & "-" & InputSystem.Frequency.ToString
