@@ -183,16 +183,16 @@ Public Class clsCompRefVolt
 
     'clsCompRefVoltRange
     Public Function CalcCapacity_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcCapacity_NonValrerix = CompRefVoltRange(ModIndex).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcCapacity_NonValrerix = CompRefVoltRange(1).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcPower_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcPower_NonValrerix = CompRefVoltRange(ModIndex).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcPower_NonValrerix = CompRefVoltRange(1).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcMassFlowRate_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcMassFlowRate_NonValrerix = CompRefVoltRange(ModIndex).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcMassFlowRate_NonValrerix = CompRefVoltRange(1).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcEconoSubcooling_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcEconoSubcooling_NonValrerix = CompRefVoltRange(ModIndex).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcEconoSubcooling_NonValrerix = CompRefVoltRange(1).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     ''' <summary>
     ''' Gives the number of distinct steps loaded for the range, or 0 when AppRange matches nothing.
@@ -358,16 +358,16 @@ Public Class clsCompRefVoltRange
 
     'clsCompRefVoltRangeMod
     Public Function CalcCapacity_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcCapacity_NonValrerix = CompRefVoltRangeMod(ModIndex).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcCapacity_NonValrerix = CompRefVoltRangeMod(1).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcPower_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcPower_NonValrerix = CompRefVoltRangeMod(ModIndex).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcPower_NonValrerix = CompRefVoltRangeMod(1).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcMassFlowRate_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcMassFlowRate_NonValrerix = CompRefVoltRangeMod(ModIndex).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcMassFlowRate_NonValrerix = CompRefVoltRangeMod(1).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcEconoSubcooling_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcEconoSubcooling_NonValrerix = CompRefVoltRangeMod(ModIndex).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcEconoSubcooling_NonValrerix = CompRefVoltRangeMod(1).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
 
     Public Function AppType() As String

@@ -121,20 +121,20 @@ Public Class clsComp
         Next
     End Sub
     ''' <summary>
-    ''' ModIndex is both the result slot (1 to 5) and the position in CompRef, so an entry must
-    ''' already be uploaded at that position.
+    ''' A user compressor has one entry: its result goes to slot 1 from CompRef(1). ModIndex is its
+    ''' position in mdlCommon.NonValrerixCompList (1-based).
     ''' </summary>
     Public Sub CalcCapacity_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer)
-        varCapacity(ModIndex) = CompRef(ModIndex).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        varCapacity(1) = CompRef(1).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Sub
     Public Sub CalcPower_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer)
-        varPower(ModIndex) = CompRef(ModIndex).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        varPower(1) = CompRef(1).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Sub
     Public Sub CalcMassFlowRate_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer)
-        varMassFlowRate(ModIndex) = CompRef(ModIndex).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        varMassFlowRate(1) = CompRef(1).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Sub
     Public Sub CalcEconoSubcooling_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer)
-        varEconoSubcooling(ModIndex) = CompRef(ModIndex).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        varEconoSubcooling(1) = CompRef(1).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Sub
 
     Public Function MassFlowRate(Optional ByVal ModulationIndex As Integer = 0) As Double

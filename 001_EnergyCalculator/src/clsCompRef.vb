@@ -118,19 +118,19 @@ Public Class clsCompRef
         Next
     End Function
     ''' <summary>
-    ''' ModIndex indexes CompRefVolt directly, so it must lie between 1 and CompRefVoltCount.
+    ''' A user compressor has one voltage entry, CompRefVolt(1); ModIndex is passed on.
     ''' </summary>
     Public Function CalcCapacity_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcCapacity_NonValrerix = CompRefVolt(ModIndex).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcCapacity_NonValrerix = CompRefVolt(1).CalcCapacity_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcPower_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcPower_NonValrerix = CompRefVolt(ModIndex).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcPower_NonValrerix = CompRefVolt(1).CalcPower_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcMassFlowRate_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcMassFlowRate_NonValrerix = CompRefVolt(ModIndex).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcMassFlowRate_NonValrerix = CompRefVolt(1).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
     Public Function CalcEconoSubcooling_NonValrerix(ByVal EvapTemp As Double, ByVal CondTemp As Double, ByVal ModIndex As Integer) As Double
-        CalcEconoSubcooling_NonValrerix = CompRefVolt(ModIndex).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
+        CalcEconoSubcooling_NonValrerix = CompRefVolt(1).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, ModIndex)
     End Function
 
     ''' <summary>

@@ -454,9 +454,9 @@ Public Class clsRack
         If CommonUtility.clsCommonUtility.CompManufacture.ToLower.Contains("user") Then
             'Assign the Complist array 
             For i = 1 To NumberOfCompressors
-                ' Strips four characters to match the key built in clsCPID.Upload. The full name
-                ' is kept beside it, and a name with no match leaves Nothing in the slot.
-                Compressors(i) = CPIDData.Compressor(Left(Complist(i), Len(Complist(i)) - 4))
+                ' The full name is the key clsCPID.Upload builds for user compressors. It is kept
+                ' beside it, and a name with no match leaves Nothing in the slot.
+                Compressors(i) = CPIDData.Compressor(Complist(i))
                 CompressorsFullModel(i) = Complist(i)
             Next
         Else

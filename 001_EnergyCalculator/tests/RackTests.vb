@@ -12,6 +12,7 @@ Public Class RackTests
     ''' <summary>Leaves the shared state as the other tests expect it (English units, default conditions).</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         clsCommonUtility.Unit = EnumUnit.English
+        clsCommonUtility.CompManufacture = ""
         clsCommonUtility.NewSITRatingRefNumbers = ""
         clsRack.SubcoolingTempModulation = 0
         PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions
@@ -61,6 +62,33 @@ Public Class RackTests
         Assert.Equal(dblCap26, objCPID.CalcCapacity("ZQ26M", "404A", "TFD", "MT", 1, 20, 120, "RR10101", "MT", dtModulation, Nothing, Nothing, Nothing), 100.0)
         ' Both together when the load exceeds either.
         Assert.Equal(dblCap26 + dblCap38, objRack.FindCombo(30000, 95, 0, "1")(21), 200.0)
+    End Sub
+
+    <Fact>
+    Public Sub E13_UserCompressorsCombineInARack()
+        ' User compressors: their rating rows (application added by the rack screen) and coefficient lists.
+        clsCommonUtility.CompManufacture = "User defined"
+        Dim dtUser As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT *, 'MT' AS RT_Application FROM NonValrerixRating ORDER BY rt_Model DESC")
+        mdlCommon.NonValrerixCompList.Clear()
+        For Each drUser As DataRow In dtUser.Rows
+            Dim objCoeff As New clsNonValrerixCompressorList
+            For i As Integer = 0 To 9
+                objCoeff.cc(i) = drUser("RT_C" & i).ToString : objCoeff.aa(i) = drUser("RT_W" & i).ToString : objCoeff.mm(i) = drUser("RT_M" & i).ToString
+            Next
+            mdlCommon.NonValrerixCompList.Add(objCoeff)
+        Next
+        Dim objCPID As New clsCPID
+        objCPID.Upload(dtUser.Copy())
+        clsCommonUtility.ModApprovedVoltageArray = {"TFD", "TFD"}
+        Dim objRack As New clsRack
+        objRack.UploadComps(objCPID, {"", "UC-MT30-TFD", "UC-LT15-TFD"}, 2)
+        objRack.Inits("R-404A", "MT", "TFD")
+        objRack.CalcCap_Power(20, 120, "R-404A", "MT", "TFD", 65, 15, dtUser, Nothing, Nothing, Nothing)
+
+        Dim dblCapMT As Double = Poly(dtUser, "RT_C", 20, 120)
+        Dim dblCapLT As Double = Poly(clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT * FROM NonValrerixRating WHERE rt_Model = 'UC-LT15-TFD'"), "RT_C", 20, 120)
+        Assert.Equal(dblCapMT + dblCapLT, objRack.FindCombo(dblCapMT * 1.2, 95, 0, "1")(21), 100.0)
+        Assert.Equal(dblCapMT, objRack.Compressor(1).Capacity(), 100.0)
     End Sub
 
     <Fact>
