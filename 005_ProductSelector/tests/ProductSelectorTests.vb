@@ -180,7 +180,7 @@ Public Class ProductSelectorTests
         Assert.Equal("ZQ180-TFD", clsSelectedCompressor.CompressorModel)
     End Sub
 
-    <Fact(Skip:="The Jet stand-in writes COLLATE NOCASE straight before a word that follows a literal ('6dm3%'and), which SQLite rejects")>
+    <Fact>
     Public Sub DigitalAndStandardSearchRunsItsUnionQuery()
         ' ORDER BY used to precede UNION, so the query failed and the search found nothing.
         Dim objSelector As clsCompressorSelector = NewSelector("digital & std.", "", 0)
