@@ -355,10 +355,10 @@ Public Class clsNonValrerixPerformance
             If InputSystem.Application = "LV" And InputSystem.ProdType = "B" Then Return
 
             InputSystem.CFH = GetCFH(InputSystem.RatingRefNo)
-            ' With the defaults this is "TFD    460-3-60     ", four spaces before the voltage and
-            ' five after.
+            ' For a model ending "TFD" this is "TFD    460-3-60     ", four spaces before the voltage
+            ' and five after.
             Dim voltCode As String = InputSystem.TestedVolts.ToString & "-" & InputSystem.Phase.ToString & "-" & InputSystem.Frequency.ToString
-            InputSystem.UseVoltCode = "TFD" & "    " & voltCode & "     "
+            InputSystem.UseVoltCode = Right(InputSystem.Model, 3) & "    " & voltCode & "     "
 
             dt.Dispose()
         Catch ex As Exception

@@ -137,6 +137,9 @@ Public Class RatingTableTests
         ' The file's 65 F return gas and 15 F subcooling are 18.3 C and 8.3 K.
         Assert.Equal(18.3, Val(drNotes("SuperHeatOrRG")), 0.05)
         Assert.Equal(8.3, Val(drNotes("Subcooling")), 0.05)
+        ' The same labels from the non-Valrerix builder.
+        Call New PerformanceData().CreateTables_NonValrerix(MT26(), NewModel:=True)
+        Assert.Equal(18.3, Val(Reports("SELECT * FROM SampleRate1_Notes").Rows(0)("SuperHeatOrRG")), 0.05)
     End Sub
 
     <Fact>
