@@ -3,7 +3,8 @@
 -- Figures are made for this project: the rating coefficients (AHRI 10-term cubic in Te, Tc in degF;
 -- C = capacity Btu/h, W = power W, A = current A, M = mass flow lb/h) are least-squares fits of a simple
 -- scroll-compressor model (displacement, volumetric and isentropic efficiency, R-404A-like saturation curve)
--- at return gas 65 F and subcooling 15 F.
+-- at return gas 65 F and subcooling 15 F; the comments above the discus, vapour-injected and CO2 rows say how
+-- theirs were made.
 
 CREATE TABLE ProductType (Product_Type_ID TEXT PRIMARY KEY, Product_Type_Description TEXT);
 INSERT INTO ProductType VALUES ('Z', 'Scroll');
