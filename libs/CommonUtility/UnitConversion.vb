@@ -40,9 +40,9 @@ Public Class UnitConversion
             Case UConversion.Temperature, UConversion.Temperature_dTF, UConversion.UC_TEMPERATURE
                 Return If(blnToSI, FToC(Value), CToF(Value))
             ' --- absolute temperature, fixed direction ---
-            Case UConversion.TemperatureToSI, UConversion.Temp, UConversion.TEMP_F_C, UConversion.FtoC, UConversion.FahrenheitToCelsius, UConversion.DegreeFahrenheit
+            Case UConversion.TemperatureToSI, UConversion.TemperatureReverse, UConversion.Temp, UConversion.TEMP_F_C, UConversion.FtoC, UConversion.FahrenheitToCelsius, UConversion.DegreeFahrenheit
                 Return FToC(Value)
-            Case UConversion.TemperatureReverse, UConversion.TemperatureCtoF, UConversion.C2F, UConversion.CelsiusToFahrenheit, UConversion.TEMP_C_F
+            Case UConversion.TemperatureCtoF, UConversion.C2F, UConversion.CelsiusToFahrenheit, UConversion.TEMP_C_F
                 Return CToF(Value)
             Case UConversion.CelsiusToKelvin
                 Return Value + 273.15
