@@ -12,8 +12,8 @@
  *   - bubble and dew points from equal fugacities (successive substitution on K-values),
  *     TP/PH/PS/TS flashes, and a simple corresponding-states estimate of transport properties.
  * Units as the callers expect: T K, p kPa, D mol/L, h J/mol, s and cp J/(mol K), wm g/mol.
- * Reference state "ASH" (the default): h = 0 and s = 0 for the saturated liquid at -40 C
- * ("IIR": h = 200 kJ/kg, s = 1 kJ/(kg K) at 0 C; "NBP": h = s = 0 at the normal boiling point).
+ * Reference state "ASH" (the only one the callers ask for): h = 0 and s = 0 for the saturated
+ * liquid at -40 C.
  * Fluid files need not exist: names are matched case-insensitively, with or without folder or
  * extension. A single loaded fluid is pure whatever x holds; a blend's x is normalised (all zero:
  * its nominal composition). SETMIXTURE writes the blend's mole fractions into x.
@@ -99,9 +99,8 @@ static const Blend BL[] = {
 typedef struct { int n; int id[NCX]; double h0, s0; } Sys; /* components, mixture ref offsets */
 static Sys L;                          /* what SETUP / SETFLUIDS / SETMIXTURE loaded */
 static double xdef[NCX];               /* composition used when the caller's x is all zero */
-static int reft;                       /* 0 ASH, 1 IIR, 2 NBP */
 static double fh[NFL], fs[NFL];        /* per-fluid ideal-gas offsets for the reference state */
-static int fref[NFL];                  /* reft + 1 the offsets were made for */
+static int fref[NFL];                  /* 1 once the offsets are made */
 
 static void msg(char *herr, const char *m) /* never past the caller's string */
 {
@@ -632,26 +631,18 @@ static void expand(const Red *r, const double *xr, double *out)
     for (int j = 0; j < r->s.n; j++) out[r->map[j]] = xr[j];
 }
 
-/* per-fluid reference offsets for the current reference type */
+/* per-fluid reference offsets: h = s = 0 for the saturated liquid at -40 C */
 static void ensure_ref(int k)
 {
-    if (fref[k] == reft + 1) return;
+    if (fref[k]) return;
     Sys p = {1, {k}, 0, 0};
-    double one = 1, T = reft == 1 ? 273.15 : 233.15, P, vl, vv, xl, xv;
+    double one = 1, P, vl, vv;
     St st;
-    fh[k] = fs[k] = 0;
-    fref[k] = reft + 1;
-    if (reft == 2 ? satP(&p, &one, PREF, 1, &T, &xl, &xv, &vl, &vv) : satT1(&p, T, &P, &vl, &vv)) return;
-    state(&p, &one, T, vl, &st);
-    fh[k] = (reft == 1 ? 200 * FL[k].M : 0) - st.h;
-    fs[k] = (reft == 1 ? FL[k].M : 0) - st.s;
-}
-
-static int reftype(const char *h)
-{
-    char u[4] = {0};
-    for (int i = 0; i < 3 && h && h[i]; i++) u[i] = toupper((unsigned char)h[i]);
-    return !strcmp(u, "IIR") ? 1 : !strcmp(u, "NBP") ? 2 : 0;
+    fref[k] = 1;
+    if (satT1(&p, 233.15, &P, &vl, &vv)) return;
+    state(&p, &one, 233.15, vl, &st);
+    fh[k] = -st.h;
+    fs[k] = -st.s;
 }
 
 static int find_fluid(const char *nm)
@@ -719,9 +710,8 @@ void SETPATHdll(char *hpath, void *ln) { (void)hpath; (void)ln; }
 
 void SETUPdll(int *nc, char *hfld, char *hfmix, char *hrf, int *ierr, char *herr, void *l1, void *l2, void *l3, void *l4)
 {
-    (void)hfmix; (void)l1; (void)l2; (void)l3; (void)l4;
+    (void)hfmix; (void)hrf; (void)l1; (void)l2; (void)l3; (void)l4;
     if (*nc < 1 || *nc > NCX) { *ierr = 113; msg(herr, "[SETUP error 113] nc outside of bounds"); return; }
-    reft = reftype(hrf);
     *ierr = load_list(hfld, *nc, herr);
 }
 
@@ -742,24 +732,20 @@ void SETMIXTUREdll(char *hmxnme, double *x, int *ierr, void *ln)
 void SETREFdll(char *hrf, int *ixflag, double *x0, double *h0, double *s0, double *t0, double *p0, int *ierr, char *herr, void *l1, void *l2)
 {
     Red r;
-    double T = reft == 1 ? 273.15 : 233.15, P = 0, xl[NCX], xv[NCX], vl, vv;
+    double P = 0, xl[NCX], xv[NCX], vl, vv;
     St st;
-    (void)h0; (void)s0; (void)t0; (void)p0; (void)l1; (void)l2;
+    (void)hrf; (void)h0; (void)s0; (void)t0; (void)p0; (void)l1; (void)l2;
     *ierr = 0;
-    reft = reftype(hrf);
     L.h0 = L.s0 = 0;
-    for (int i = 0; i < L.n; i++) ensure_ref(L.id[i]);
     if (*ixflag != 2 || reduce(x0, &r) || r.s.n < 2) return;
     r.s.h0 = r.s.s0 = 0;
-    if (reft == 2 ? satP(&r.s, r.z, PREF, 1, &T, xl, xv, &vl, &vv) : satT(&r.s, r.z, T, 1, &P, xl, xv, &vl, &vv, 0)) {
+    if (satT(&r.s, r.z, 233.15, 1, &P, xl, xv, &vl, &vv, 0)) {
         *ierr = 22; msg(herr, "[SETREF error 22] reference state not found");
         return;
     }
-    state(&r.s, r.z, T, vl, &st);
-    double M = 0;
-    for (int i = 0; i < r.s.n; i++) M += r.z[i] * FL[r.s.id[i]].M;
-    L.h0 = (reft == 1 ? 200 * M : 0) - st.h;
-    L.s0 = (reft == 1 ? M : 0) - st.s;
+    state(&r.s, r.z, 233.15, vl, &st);
+    L.h0 = -st.h;
+    L.s0 = -st.s;
 }
 
 void SATSPLNdll(double *x, int *ierr, char *herr, void *ln) { (void)x; (void)herr; (void)ln; *ierr = 0; }
@@ -777,14 +763,6 @@ void XMASSdll(double *xmol, double *xkg, double *wmix)
     WMOLdll(xmol, wmix);
     for (int i = 0; i < L.n; i++) xkg[i] = *wmix > 0 ? xmol[i] * FL[L.id[i]].M / *wmix : 0;
     if (L.n == 1) xkg[0] = 1;
-}
-
-void XMOLEdll(double *xkg, double *xmol, double *wmix)
-{
-    double s = 0;
-    for (int i = 0; i < L.n; i++) s += xkg[i] / FL[L.id[i]].M;
-    for (int i = 0; i < L.n; i++) xmol[i] = s > 0 ? xkg[i] / FL[L.id[i]].M / s : 0;
-    *wmix = s > 0 ? 1 / s : 0;
 }
 
 void CRITPdll(double *x, double *tc, double *pc, double *dc, int *ierr, char *herr, void *ln)
