@@ -45,16 +45,16 @@ static const Fluid FL[] = {
     {" R143A ",            84.041, 345.857, 3761.0,  0.2615, 78.4,  0.160, 161.34, 2.34},
     {" R123 ",            152.931, 456.831, 3661.8,  0.2819, 102.4, 0.110, 166.0,  1.356},
     {" R245FA ",          134.048, 427.16,  3651.0,  0.3776, 124.7, 0.170, 171.05, 1.549},
-    {" PROPANE R290 ",     44.096, 369.89,  4251.2,  0.1521, 73.9,  0.200, 85.53,  0.084},
-    {" ISOBUTAN ISOBUTANE R600A ", 58.122, 407.81, 3629.0, 0.184, 97.0, 0.275, 113.73, 0.132},
-    {" BUTANE R600 ",      58.122, 425.125, 3796.0,  0.201,  98.9,  0.260, 134.9,  0.05},
-    {" CO2 R744 ",         44.0098, 304.128, 7377.3, 0.2239, 37.2,  0.041, 216.59, 0.0},
-    {" AMMONIA NH3 R717 ", 17.0303, 405.4,  11333.0, 0.2560, 35.7,  0.030, 195.5,  1.47},
+    {" PROPANE ",          44.096, 369.89,  4251.2,  0.1521, 73.9,  0.200, 85.53,  0.084},
+    {" ISOBUTAN ",         58.122, 407.81,  3629.0,  0.184,  97.0,  0.275, 113.73, 0.132},
+    {" BUTANE ",           58.122, 425.125, 3796.0,  0.201,  98.9,  0.260, 134.9,  0.05},
+    {" CO2 ",              44.0098, 304.128, 7377.3,  0.2239, 37.2,  0.041, 216.59, 0.0},
+    {" AMMONIA ",          17.0303, 405.4,  11333.0, 0.2560, 35.7,  0.030, 195.5,  1.47},
     {" R115 ",            154.466, 353.1,   3129.0,  0.248,  110.0, 0.130, 173.75, 0.52},
     {" R152A ",            66.051, 386.411, 4516.75, 0.2752, 68.0,  0.140, 154.56, 2.262},
     {" R124 ",            136.476, 395.425, 3624.3,  0.2881, 101.0, 0.130, 74.0,   1.469},
     {" R142B ",           100.495, 410.26,  4055.0,  0.2321, 89.5,  0.140, 142.72, 2.14},
-    {" R1233ZDE R1233ZD ", 130.496, 439.6,  3623.7,  0.3025, 108.0, 0.150, 195.15, 1.44},
+    {" R1233ZDE ",        130.496, 439.6,   3623.7,  0.3025, 108.0, 0.150, 195.15, 1.44},
     {" R1234YF ",         114.042, 367.85,  3382.2,  0.276,  101.5, 0.170, 122.77, 2.48},
     {" R1234ZEE R1234ZE ", 114.042, 382.513, 3634.9, 0.313,  100.0, 0.170, 169.0,  1.44},
 };
@@ -90,7 +90,6 @@ static const Blend BL[] = {
     {"R408A", 3, {"R125", "R143A", "R22"}, {7, 46, 47}},
     {"R409A", 3, {"R22", "R124", "R142B"}, {60, 25, 15}},
     {"R507A", 2, {"R125", "R143A"}, {50, 50}},
-    {"R507", 2, {"R125", "R143A"}, {50, 50}},
     {"R513A", 2, {"R1234YF", "R134A"}, {44, 56}},
 };
 #define NBL ((int)(sizeof BL / sizeof BL[0]))
@@ -654,7 +653,7 @@ static int find_fluid(const char *nm)
     return -1;
 }
 
-/* bare upper-case name of a file token: no folder, no .FLD/.MIX/.PPF, no hyphens or blanks */
+/* bare upper-case name of a file token: no folder, no .FLD/.MIX, no hyphens or blanks */
 static void bare(const char *tok, size_t len, char *out)
 {
     size_t st = 0, k = 0;
@@ -663,7 +662,7 @@ static void bare(const char *tok, size_t len, char *out)
         if (tok[i] != '-' && !isspace((unsigned char)tok[i])) out[k++] = toupper((unsigned char)tok[i]);
     out[k] = 0;
     char *dot = strrchr(out, '.');
-    if (dot && (!strcmp(dot, ".FLD") || !strcmp(dot, ".MIX") || !strcmp(dot, ".PPF"))) *dot = 0;
+    if (dot && (!strcmp(dot, ".FLD") || !strcmp(dot, ".MIX"))) *dot = 0;
 }
 
 static int load_blend(const char *nm, double *xout)
@@ -677,25 +676,24 @@ static int load_blend(const char *nm, double *xout)
             xdef[i] = BL[b].mass[i] / FL[L.id[i]].M;
             sum += xdef[i];
         }
-        for (int i = 0; i < L.n; i++) { xdef[i] /= sum; ensure_ref(L.id[i]); if (xout) xout[i] = xdef[i]; }
+        for (int i = 0; i < L.n; i++) { xdef[i] /= sum; ensure_ref(L.id[i]); xout[i] = xdef[i]; }
         return 0;
     }
     return 1;
 }
 
-/* loads a '|' (or ';' '*') separated list of fluid files; max < 0: any count */
+/* loads a '|' separated list of fluid files; max < 0: any count */
 static int load_list(const char *list, int max, char *herr)
 {
     Sys t = {0};
     char nm[80];
     const char *p = list;
     while (p && *p && (max < 0 || t.n < max)) {
-        size_t len = strcspn(p, "|;*");
+        size_t len = strcspn(p, "|");
         bare(p, len, nm);
         p += len + (p[len] ? 1 : 0);
         if (!*nm) continue;
         int k = find_fluid(nm);
-        if (k < 0 && t.n == 0 && (max == 1 || max < 0) && !*p && !load_blend(nm, 0)) return 0;
         if (k < 0 || t.n >= NCX) { msg(herr, "[SETUP error 101] fluid file not found"); return 101; }
         t.id[t.n++] = k;
     }
