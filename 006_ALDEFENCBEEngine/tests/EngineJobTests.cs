@@ -69,6 +69,7 @@ namespace ALDEFEN.CBEEngine.Tests
             Fluid coldIn = new Fluid("WATER");
             coldIn.TP(20 + K, 3.0 * 101325);
             Assert.Equal(q, 1.0 * ((double)r["ColdEnthalpyOut"] - coldIn.Enthalpy), 3);
+            Assert.Equal(coldIn.Enthalpy, (double)r["ColdEnthalpyIn"], 3);
             // The duty stays below what the smaller capacity rate could take up at the inlet difference.
             Assert.InRange(q, 1000.0, 0.8 * 4185 * 40);
             Assert.True((double)r["PlateAvgHTC"] > 0 && (double)r["HotpDMean"] > 0);

@@ -116,10 +116,10 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
 
             OutputPrimary.Add("HotEnthalpyOut", FluidObjects[0].Enthalpy);
             OutputPrimary.Add("ColdEnthalpyOut", FluidObjects[1].Enthalpy);
-            // Inlet enthalpy is recovered from the outlet as h_out ∓ Q / m. The hot side subtracts
-            // and the cold side adds, and a MassRate of 0 divides by zero.
+            // Inlet enthalpy is recovered from the outlet as h_out - Q / m, Q being the heat the side
+            // takes up (negative on the hot side); a MassRate of 0 divides by zero.
             OutputPrimary.Add("HotEnthalpyIn", FluidObjects[0].Enthalpy - output.Channel[0].HeatRate / output.Channel[0].MassRate);
-            OutputPrimary.Add("ColdEnthalpyIn", FluidObjects[1].Enthalpy + output.Channel[1].HeatRate / output.Channel[1].MassRate);
+            OutputPrimary.Add("ColdEnthalpyIn", FluidObjects[1].Enthalpy - output.Channel[1].HeatRate / output.Channel[1].MassRate);
 
 
             OutputPrimary.Add("ColdQMean", output.Channel[1].HeatRate);
