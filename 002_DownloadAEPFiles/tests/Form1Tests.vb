@@ -60,7 +60,7 @@ Public Class Form1Tests
             GetType(Form1).GetMethod("AebDB_Correction", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
         End Using
         Dim dt As New DataTable
-        Dim da As New OleDbDataAdapter("select BulletinNo, FileName from AEBulletinTitle_Portugues order by BulletinNo", "Data Source=" & strDb)
+        Dim da As New OleDbDataAdapter(New OleDbCommand("select BulletinNo, FileName from AEBulletinTitle_Portugues order by BulletinNo", New OleDbConnection("Data Source=" & strDb)))
         da.Fill(dt)
         Assert.Equal(3, dt.Rows.Count)
         For Each dr As DataRow In dt.Rows

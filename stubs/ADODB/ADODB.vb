@@ -10,22 +10,14 @@ Imports System.Text
 Imports Mono.Data.Sqlite
 Imports SqliteStandIn
 
-''' <summary>ADO cursor types (only the value is kept; rows are appended with AddNew/Update).</summary>
+''' <summary>ADO cursor type (the value is not used; rows are appended with AddNew/Update).</summary>
 Public Enum CursorTypeEnum
-    adOpenUnspecified = -1
-    adOpenForwardOnly = 0
-    adOpenKeyset = 1
     adOpenDynamic = 2
-    adOpenStatic = 3
 End Enum
 
-''' <summary>ADO lock types.</summary>
+''' <summary>ADO lock type (the value is not used).</summary>
 Public Enum LockTypeEnum
-    adLockUnspecified = -1
-    adLockReadOnly = 1
-    adLockPessimistic = 2
     adLockOptimistic = 3
-    adLockBatchOptimistic = 4
 End Enum
 
 ''' <summary>ADO connection: the SQLite file of the Data Source of its (Jet) connection string.</summary>
@@ -33,8 +25,7 @@ Public Class Connection
     Public Property ConnectionString As String = ""
     Friend cnSqlite As SqliteConnection
 
-    Public Sub Open(Optional ByVal ConnectionString As String = "", Optional ByVal UserID As String = "", Optional ByVal Password As String = "", Optional ByVal Options As Integer = -1)
-        If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
+    Public Sub Open()
         If cnSqlite IsNot Nothing Then Throw New InvalidOperationException("Operation is not allowed when the object is open.")
         Dim strPath As String = JetDatabasePath(Me.ConnectionString)
         cnSqlite = OpenDatabase(strPath, strPath & ".sql")
@@ -54,22 +45,14 @@ Public Class Field
     End Sub
 End Class
 
-''' <summary>The columns of the recordset's source, by name (any case) or position.</summary>
+''' <summary>The columns of the recordset's source, by name (any case).</summary>
 Public Class Fields
     Friend ReadOnly lstFields As New List(Of Field)
-    Default Public ReadOnly Property Item(ByVal Index As Object) As Field
+    Default Public ReadOnly Property Item(ByVal Index As String) As Field
         Get
-            If TypeOf Index Is String Then
-                Dim fldFound As Field = lstFields.Find(Function(f) String.Equals(f.strName, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                If fldFound Is Nothing Then Throw New IndexOutOfRangeException("Item cannot be found in the collection corresponding to the requested name or ordinal: " & CStr(Index))
-                Return fldFound
-            End If
-            Return lstFields(CInt(Index))
-        End Get
-    End Property
-    Public ReadOnly Property Count As Integer
-        Get
-            Return lstFields.Count
+            Dim fldFound As Field = lstFields.Find(Function(f) String.Equals(f.strName, Index, StringComparison.OrdinalIgnoreCase))
+            If fldFound Is Nothing Then Throw New IndexOutOfRangeException("Item cannot be found in the collection corresponding to the requested name or ordinal: " & Index)
+            Return fldFound
         End Get
     End Property
 End Class
@@ -79,7 +62,6 @@ Public Class Recordset
     Private ReadOnly objFields As New Fields
     Private cnOwner As Connection
     Private strTable As String
-    Private blnAdding As Boolean
 
     Public ReadOnly Property Fields As Fields
         Get
@@ -87,13 +69,12 @@ Public Class Recordset
         End Get
     End Property
 
-    Public Sub Open(Optional ByVal Source As Object = Nothing, Optional ByVal ActiveConnection As Object = Nothing, Optional ByVal CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified, Optional ByVal LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional ByVal Options As Integer = -1)
-        cnOwner = DirectCast(ActiveConnection, Connection)
-        Dim strSource As String = CStr(Source)
-        Dim intFrom As Integer = strSource.IndexOf(" FROM ", StringComparison.OrdinalIgnoreCase)
-        strTable = strSource.Substring(intFrom + 6).Trim()
+    Public Sub Open(ByVal Source As String, ByVal ActiveConnection As Connection, ByVal CursorType As CursorTypeEnum, ByVal LockType As LockTypeEnum)
+        cnOwner = ActiveConnection
+        Dim intFrom As Integer = Source.IndexOf(" FROM ", StringComparison.OrdinalIgnoreCase)
+        strTable = Source.Substring(intFrom + 6).Trim()
         objFields.lstFields.Clear()
-        Using cmdSchema As New SqliteCommand(TranslateSql(strSource), cnOwner.cnSqlite)
+        Using cmdSchema As New SqliteCommand(TranslateSql(Source), cnOwner.cnSqlite)
             Using drSchema As SqliteDataReader = cmdSchema.ExecuteReader(CommandBehavior.SchemaOnly)
                 For intColumn As Integer = 0 To drSchema.FieldCount - 1
                     objFields.lstFields.Add(New Field(drSchema.GetName(intColumn)))
@@ -102,15 +83,13 @@ Public Class Recordset
         End Using
     End Sub
 
-    Public Sub AddNew(Optional ByVal FieldList As Object = Nothing, Optional ByVal Values As Object = Nothing)
+    Public Sub AddNew()
         For Each fldColumn As Field In objFields.lstFields
             fldColumn.Value = DBNull.Value
         Next
-        blnAdding = True
     End Sub
 
-    Public Sub Update(Optional ByVal Fields As Object = Nothing, Optional ByVal Values As Object = Nothing)
-        If Not blnAdding Then Exit Sub
+    Public Sub Update()
         Dim lstSet As List(Of Field) = objFields.lstFields.FindAll(Function(f) f.Value IsNot Nothing AndAlso Not IsDBNull(f.Value))
         Dim sbColumns As New StringBuilder, sbValues As New StringBuilder
         Using cmdInsert As New SqliteCommand("", cnOwner.cnSqlite)
@@ -122,12 +101,10 @@ Public Class Recordset
             cmdInsert.CommandText = "INSERT INTO " & strTable & " (" & sbColumns.ToString() & ") VALUES (" & sbValues.ToString() & ")"
             cmdInsert.ExecuteNonQuery()
         End Using
-        blnAdding = False
     End Sub
 
     Public Sub Close()
         objFields.lstFields.Clear()
         cnOwner = Nothing
-        blnAdding = False
     End Sub
 End Class

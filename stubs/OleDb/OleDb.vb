@@ -49,15 +49,12 @@ Namespace Global.System.Data.OleDb
                 DbConnection = value
             End Set
         End Property
-        Public Shadows Function ExecuteReader(Optional ByVal behavior As CommandBehavior = CommandBehavior.Default) As OleDbDataReader
-            Return DirectCast(ExecuteDbDataReader(behavior), OleDbDataReader)
-        End Function
         Protected Overrides Function WrapReader(ByVal drSqlite As DbDataReader, ByVal cnCloseWith As DbConnection) As DbDataReader
             Return New OleDbDataReader(drSqlite, cnCloseWith)
         End Function
     End Class
 
-    ''' <summary>Reader returned by OleDbCommand.ExecuteReader.</summary>
+    ''' <summary>Reader of an OleDbCommand (what OleDbDataAdapter.Fill reads).</summary>
     Friend Class OleDbDataReader
         Inherits StandInDataReader
         Friend Sub New(ByVal drSqlite As DbDataReader, ByVal cnCloseWith As DbConnection)
@@ -72,12 +69,6 @@ Namespace Global.System.Data.OleDb
         End Sub
         Public Sub New(ByVal selectCommand As OleDbCommand)
             Me.SelectCommand = selectCommand
-        End Sub
-        Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As OleDbConnection)
-            Me.New(New OleDbCommand(selectCommandText, selectConnection))
-        End Sub
-        Public Sub New(ByVal selectCommandText As String, ByVal selectConnectionString As String)
-            Me.New(New OleDbCommand(selectCommandText, New OleDbConnection(selectConnectionString)))
         End Sub
         Public Shadows Property SelectCommand As OleDbCommand
             Get

@@ -28,11 +28,8 @@ Namespace Global.System.Data.SqlClient
         Protected Overrides Function SqlTextPath() As String
             Return Path.ChangeExtension(DatabasePath(), ".sql")
         End Function
-        Public Shadows Function CreateCommand() As SqlCommand
-            Return New SqlCommand(String.Empty, Me)
-        End Function
         Protected Overrides Function CreateDbCommand() As DbCommand
-            Return CreateCommand()
+            Return New SqlCommand(String.Empty, Me)
         End Function
     End Class
 
@@ -82,13 +79,8 @@ Namespace Global.System.Data.SqlClient
     ''' <summary>Fills DataTables through its SelectCommand (opens and closes a closed connection itself).</summary>
     Friend Class SqlDataAdapter
         Inherits DbDataAdapter
-        Public Sub New()
-        End Sub
         Public Sub New(ByVal selectCommand As SqlCommand)
             Me.SelectCommand = selectCommand
-        End Sub
-        Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As SqlConnection)
-            Me.New(New SqlCommand(selectCommandText, selectConnection))
         End Sub
         Public Shadows Property SelectCommand As SqlCommand
             Get
