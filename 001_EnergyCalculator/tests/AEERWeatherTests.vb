@@ -56,11 +56,6 @@ Public Class AEERWeatherTests
         Return strPath
     End Function
 
-    Private Shared Function Poly(drRating As DataRow, strPrefix As String, dblTe As Double, dblTc As Double) As Double
-        Dim dblTerms() As Double = {1, dblTe, dblTc, dblTe ^ 2, dblTe * dblTc, dblTc ^ 2, dblTe ^ 3, dblTc * dblTe ^ 2, dblTe * dblTc ^ 2, dblTc ^ 3}
-        Return Enumerable.Range(0, 10).Sum(Function(i) CDbl(drRating(strPrefix & i)) * dblTerms(i))
-    End Function
-
     ''' <summary>
     ''' E4: the AEER of a ZQ26M-TFD in a city is the annual hours times the design capacity over the
     ''' energy of the year, each bin running at Tc = ambient + 10 F (at least 70 F), its power cut in
@@ -86,11 +81,11 @@ Public Class AEERWeatherTests
         Assert.Equal(10.0, mdlCommon.objProjectDetails.Design.HeatSink.CondenserAmbientTemp)
         Assert.Equal(8760, mdlCommon.BinHours.Sum())
         Assert.Equal(7, mdlCommon.BinHours(35))
-        Dim dblDesign As Double = Poly(dtInput.Rows(0), "RT_C", 20, 110)
+        Dim dblDesign As Double = RatingTableTests.Poly(dtInput, "C"c, 20, 110)
         Dim dblHours As Double = 0, dblEnergy As Double = 0
         For i As Integer = 0 To 35
             Dim dblTc As Double = Math.Max(i * 5 - 55 + 10, 70)
-            Dim dblPower As Double = Poly(dtInput.Rows(0), "RT_W", 20, dblTc) * Math.Min(1, dblDesign / Poly(dtInput.Rows(0), "RT_C", 20, dblTc))
+            Dim dblPower As Double = RatingTableTests.Poly(dtInput, "W"c, 20, dblTc) * Math.Min(1, dblDesign / RatingTableTests.Poly(dtInput, "C"c, 20, dblTc))
             dblHours += mdlCommon.BinHours(i)
             dblEnergy += mdlCommon.BinHours(i) * dblPower / 1000
         Next

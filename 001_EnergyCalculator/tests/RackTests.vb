@@ -32,18 +32,13 @@ Public Class RackTests
         mdlCommon.AnnualOperatingCost(0).ApplicationType = "MT"
     End Sub
 
-    Private Shared Function Poly(dtRating As DataTable, strKind As String, dblTe As Double, dblTc As Double) As Double
-        Dim dblTerms() As Double = {1, dblTe, dblTc, dblTe ^ 2, dblTe * dblTc, dblTc ^ 2, dblTe ^ 3, dblTc * dblTe ^ 2, dblTe * dblTc ^ 2, dblTc ^ 3}
-        Return Enumerable.Range(0, 10).Sum(Function(i) CDbl(dtRating.Rows(0)(strKind & i)) * dblTerms(i))
-    End Function
-
     <Fact>
     Public Sub E13_RackPicksTheSmallestCombinationThatMeetsTheLoad()
         ' Modulation table as the rack screen builds it: catalogue rows with their ratings.
         Dim dtModulation As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text,
             "SELECT *, NominalVoltage AS FC_NominalVoltage FROM CompressorList INNER JOIN dbo_Rating ON FC_RatingRefNo = RT_RatingRefNo WHERE FC_Application = 'MT' ORDER BY FC_RatingRefNo")
-        Dim dblCap26 As Double = Poly(dtModulation, "RT_C", 20, 120)
-        Dim dblCap38 As Double = Poly(RatingTableTests.Rating("ZQ38M-TFD"), "RT_C", 20, 120)
+        Dim dblCap26 As Double = RatingTableTests.Poly(dtModulation, "C"c, 20, 120)
+        Dim dblCap38 As Double = RatingTableTests.Poly(RatingTableTests.Rating("ZQ38M-TFD"), "C"c, 20, 120)
         Dim objCPID As New clsCPID
         objCPID.Upload(dtModulation.Copy())
         clsCommonUtility.ModApprovedVoltageArray = {"TFD", "TFD"}
@@ -85,8 +80,8 @@ Public Class RackTests
         objRack.Inits("R-404A", "MT", "TFD")
         objRack.CalcCap_Power(20, 120, "R-404A", "MT", "TFD", 65, 15, dtUser, Nothing, Nothing, Nothing)
 
-        Dim dblCapMT As Double = Poly(dtUser, "RT_C", 20, 120)
-        Dim dblCapLT As Double = Poly(clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT * FROM NonValrerixRating WHERE rt_Model = 'UC-LT15-TFD'"), "RT_C", 20, 120)
+        Dim dblCapMT As Double = RatingTableTests.Poly(dtUser, "C"c, 20, 120)
+        Dim dblCapLT As Double = RatingTableTests.Poly(clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT * FROM NonValrerixRating WHERE rt_Model = 'UC-LT15-TFD'"), "C"c, 20, 120)
         Assert.Equal(dblCapMT + dblCapLT, objRack.FindCombo(dblCapMT * 1.2, 95, 0, "1")(21), 100.0)
         Assert.Equal(dblCapMT, objRack.Compressor(1).Capacity(), 100.0)
     End Sub
@@ -110,10 +105,10 @@ Public Class RackTests
         clsRack.SubcoolingTempModulation = 15
         Dim objUser As New clsNonValrerixPerformance
         ' At its own rating conditions (return gas 65 F, subcooling 15 F) the result is the coefficient polynomial.
-        Assert.Equal(Poly(dtUser, "RT_C", 20, 120), CDbl(objUser.GetCapacity_Power_EER(20, 120, "UC-MT30-TFD", "c")), 100.0)
-        Assert.Equal(Poly(dtUser, "RT_W", 20, 120), CDbl(objUser.GetCapacity_Power_EER(20, 120, "UC-MT30-TFD", "p")), 10.0)
+        Assert.Equal(RatingTableTests.Poly(dtUser, "C"c, 20, 120), CDbl(objUser.GetCapacity_Power_EER(20, 120, "UC-MT30-TFD", "c")), 100.0)
+        Assert.Equal(RatingTableTests.Poly(dtUser, "W"c, 20, 120), CDbl(objUser.GetCapacity_Power_EER(20, 120, "UC-MT30-TFD", "p")), 10.0)
         Dim strAll() As String = objUser.GetPerformance(20, 120, "UC-MT30-TFD")
-        Assert.Equal(Poly(dtUser, "RT_C", 20, 120), CDbl(strAll(2)), 100.0)
+        Assert.Equal(RatingTableTests.Poly(dtUser, "C"c, 20, 120), CDbl(strAll(2)), 100.0)
         Assert.Equal("UC-MT30-TFD", PerformanceData.InputData.Model)
     End Sub
 

@@ -48,8 +48,8 @@ Public Class RatingTableTests
             .SuctionCondition = PerformanceData.enumSuctionCondition.ConstantReturnGas, .ReturnGasTemp = 65, .SubcoolingTemp = 15}
     End Function
 
-    ''' <summary>Capacity polynomial of ZQ26M-TFD (Btu/h) at Te/Tc, from its shipped coefficients.</summary>
-    Private Shared Function Poly(dtRating As DataTable, chrKind As Char, dblTe As Double, dblTc As Double) As Double
+    ''' <summary>Coefficient polynomial of a rating row (RT_C capacity Btu/h, RT_W power W, ...) at Te/Tc.</summary>
+    Friend Shared Function Poly(dtRating As DataTable, chrKind As Char, dblTe As Double, dblTc As Double) As Double
         Dim dblTerms() As Double = {1, dblTe, dblTc, dblTe ^ 2, dblTe * dblTc, dblTc ^ 2, dblTe ^ 3, dblTc * dblTe ^ 2, dblTe * dblTc ^ 2, dblTc ^ 3}
         Return Enumerable.Range(0, 10).Sum(Function(i) CDbl(dtRating.Rows(0)("RT_" & chrKind & i)) * dblTerms(i))
     End Function
