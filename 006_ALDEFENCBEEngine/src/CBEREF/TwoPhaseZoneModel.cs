@@ -176,6 +176,52 @@ namespace ALDEFEN.CBEEngine.CBEREF
             }
         }
 
+        /// <summary>
+        /// Fluid data at the saturation temperature tsat and the secondary's mean temperature, and the
+        /// film coefficients, Reynolds numbers and port data of both sides; the secondary's lowest wall
+        /// temperature lies between tsat and its coldest temperature t2cold.
+        /// </summary>
+        internal static void Extra<T>(TwoPhaseCalculation<T> c, TPCircuit k, double tsat, double t2m, double t2cold,
+            out FluidInfoType fi, out ExtraInfoType x) where T : new()
+        {
+            fi = new FluidInfoType();
+            fi.ReferenceTemp = new double[] { tsat, t2m };
+            fi.Viscosity = new SideType { RefLiquid = c.MUf(0, tsat, 0), RefVapor = c.MUg(0, tsat), Side2 = c.MU(t2m) };
+            fi.Density = new SideType { RefLiquid = c.RHOf(0, tsat), RefVapor = c.RHOg(0, tsat, k.P), Side2 = c.RHO(t2m) };
+            fi.SpecificHeat = new SideType { RefLiquid = c.CPf(0, tsat), RefVapor = c.CPg(0, tsat, k.P), Side2 = c.CP(t2m) };
+            fi.Conductivity = new SideType { RefLiquid = c.LAMf(0, tsat), RefVapor = c.LAMg(0, tsat), Side2 = c.LAM(t2m) };
+            fi.LatentHeat = c.Hfg(0, tsat);
+            x = new ExtraInfoType();
+            double alpharef = 0;
+            foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
+            x.ReferenceTemp = new double[] { tsat, t2m };
+            x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
+            double gref = k.MRef / c.MAX(1.0, k.ChRef) / c.Ah, gsec = k.M2 / c.MAX(1.0, k.ChSec) / c.Ah;
+            x.ReynoldsNumber = new double[] { c.f_Re(gref / fi.Density.RefLiquid, c.Dh, fi.Viscosity.RefLiquid, fi.Density.RefLiquid), k.ReSec };
+            x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
+            x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
+            x.ChannelVelocity = new double[] { gref / fi.Density.RefVapor, gsec / fi.Density.Side2 };
+            x.MeanWallTemp = new double[] { (tsat + t2m) / 2.0, (tsat + t2m) / 2.0 };
+            x.MinWallTempSecondary = tsat + (t2cold - tsat) * k.AlphaSecMean / (k.AlphaSecMean + alpharef);
+        }
+
+        /// <summary>
+        /// Graph of the two-phase zone: local quality (x), film coefficient (y1) and clean overall
+        /// coefficient (y2), W/(m² K); null when the circuit has no two-phase zone.
+        /// </summary>
+        internal static void Graph<T>(TwoPhaseCalculation<T> c, TPCircuit k, out double[] x, out double[] y1, out double[] y2) where T : new()
+        {
+            x = null; y1 = null; y2 = null;
+            foreach (TPZone z in k.Zones)
+            {
+                if (!z.TwoPhase || z.X == null) continue;
+                x = (double[])z.X.Clone();
+                y1 = (double[])z.Alpha.Clone();
+                y2 = new double[z.X.Length];
+                for (int i = 0; i < z.X.Length; i++) y2[i] = 1.0 / (1.0 / z.Alpha[i] + 1.0 / z.AlphaSec + c.Rt);
+            }
+        }
+
         /// <summary>Clean and fouled overall coefficients and the areas of a zone.</summary>
         private static void Combine<T>(TwoPhaseCalculation<T> c, TPCircuit k, TPZone zone) where T : new()
         {

@@ -65,9 +65,8 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void InitCalcData(InputCONType InCON)
 		{
+            // The fluids are set by CheckInputParametersCON.
             CONTempProgramType TP = InCON.ConTempProgram;
-            myFluid = new ALDEFEN.Fluids.Fluid[] { InCON.FluidObject[0], InCON.FluidObject[1],
-                InCON.FluidObject.Length > 2 && InCON.FluidObject[2] != null ? InCON.FluidObject[2] : InCON.FluidObject[1] };
             for (int i = 0; i < 3; i++) FluidName[i] = myFluid[i].Name;
             Vtype = false;
             SetCBEdata(InCON.CBEInfo, InCON.ChannelFluidFactors, InCON.WallThermalConductivity, InCON.ChannelInfo);
@@ -99,30 +98,11 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void CondenserXtra()
 		{
-            // Fluid data at the condensing pressure and the water mean temperature, film
-            // coefficients, Reynolds numbers and port data.
-            TPCircuit k = Circuit;
-            double t2m = (EWT + LWT) / 2.0;
-            FluidInfoType fi = new FluidInfoType();
-            fi.ReferenceTemp = new double[] { Tcon, t2m };
-            fi.Viscosity = new SideType { RefLiquid = MUf(0, Tcon, 0), RefVapor = MUg(0, Tcon), Side2 = MU(t2m) };
-            fi.Density = new SideType { RefLiquid = RHOf(0, Tcon), RefVapor = RHOg(0, Tcon, k.P), Side2 = RHO(t2m) };
-            fi.SpecificHeat = new SideType { RefLiquid = CPf(0, Tcon), RefVapor = CPg(0, Tcon, k.P), Side2 = CP(t2m) };
-            fi.Conductivity = new SideType { RefLiquid = LAMf(0, Tcon), RefVapor = LAMg(0, Tcon), Side2 = LAM(t2m) };
-            fi.LatentHeat = Hfg(0, Tcon);
+            // Fluid data at the condensing temperature and the water mean temperature, film
+            // coefficients, Reynolds numbers and port data; the water is coldest at its inlet.
+            FluidInfoType fi; ExtraInfoType x;
+            TwoPhaseZoneModel.Extra(this, Circuit, Tcon, (EWT + LWT) / 2.0, EWT, out fi, out x);
             OutCON.FluidInfo = fi;
-            ExtraInfoType x = new ExtraInfoType();
-            double alpharef = 0;
-            foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
-            x.ReferenceTemp = new double[] { Tcon, t2m };
-            x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
-            double gref = k.MRef / MAX(1.0, k.ChRef) / Ah, gsec = M2 / MAX(1.0, k.ChSec) / Ah;
-            x.ReynoldsNumber = new double[] { f_Re(gref / fi.Density.RefLiquid, Dh, fi.Viscosity.RefLiquid, fi.Density.RefLiquid), k.ReSec };
-            x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
-            x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
-            x.ChannelVelocity = new double[] { gref / fi.Density.RefVapor, gsec / fi.Density.Side2 };
-            x.MeanWallTemp = new double[] { (Tcon + t2m) / 2.0, (Tcon + t2m) / 2.0 };
-            x.MinWallTempSecondary = (EWT * k.AlphaSecMean + Tcon * alpharef) / (k.AlphaSecMean + alpharef);
             OutCON.ExtraInfo = x;
 		}
 
@@ -193,23 +173,10 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void ObtainTemperatureProfiles()
 		{
-            // Condensation graph: local quality (X), condensing film coefficient (Y1) and clean
-            // overall coefficient (Y2), W/(m² K), along the two-phase zone.
-            foreach (TPZone z in Circuit.Zones)
-            {
-                if (!z.TwoPhase || z.X == null) continue;
-                OutCON.X = (double[])z.X.Clone();
-                OutCON.Y1 = (double[])z.Alpha.Clone();
-                OutCON.Y2 = new double[z.X.Length];
-                for (int i = 0; i < z.X.Length; i++) OutCON.Y2[i] = 1.0 / (1.0 / z.Alpha[i] + 1.0 / z.AlphaSec + Rt);
-                Qsh = 0; Qsc = 0;
-            }
-            foreach (TPZone z in Circuit.Zones)
-            {
-                if (z.TwoPhase) continue;
-                if (z.HIn > Circuit.Ref.VapourEnthalpy(Circuit.P) - 1e-6) { Qsh = z.Q / 1000.0; Ash_clean = z.Aclean; Ash_req = z.Areq; }
-                else { Qsc = z.Q / 1000.0; Asc_clean = z.Aclean; Asc_req = z.Areq; }
-            }
+            // Condensation graph along the two-phase zone.
+            double[] x, y1, y2;
+            TwoPhaseZoneModel.Graph(this, Circuit, out x, out y1, out y2);
+            OutCON.X = x; OutCON.Y1 = y1; OutCON.Y2 = y2;
 		}
 
 		/// <summary>
@@ -259,15 +226,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
 		private void CopyStateofFluidObjects(InputCONType InData)
 		{
-            int n = InData.FluidObject.Length;
-            InitPressure = new double[n]; InitConc = new double[n]; InitIsGas = new bool[n];
-            for (int i = 0; i < n; i++)
-            {
-                if (InData.FluidObject[i] == null) continue;
-                InitPressure[i] = InData.FluidObject[i].Pressure;
-                InitConc[i] = InData.FluidObject[i].Concentration;
-                InitIsGas[i] = InData.FluidObject[i].PhaseID == ALDEFEN.Fluids.FluidPhaseEnum.SuperheatedVapour;
-            }
+            InitPressure = System.Array.ConvertAll(InData.FluidObject, f => f == null ? 0.0 : f.Pressure);
 		}
 
 		[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]

@@ -143,16 +143,10 @@ namespace ALDEFEN.CBEEngine.CBEREF
         [MethodImpl(MethodImplOptions.NoInlining)]
         private void ObtaineTemperatureProfiles()
         {
-            // Boiling graph: local quality (X), boiling film coefficient (Y1) and clean overall
-            // coefficient (Y2), both W/(m² K), along the two-phase zone of the first circuit.
-            foreach (TPZone z in Circuits[0].Zones)
-            {
-                if (!z.TwoPhase || z.X == null) continue;
-                OutVAP.X = (double[])z.X.Clone();
-                OutVAP.Y1 = (double[])z.Alpha.Clone();
-                OutVAP.Y2 = new double[z.X.Length];
-                for (int i = 0; i < z.X.Length; i++) OutVAP.Y2[i] = 1.0 / (1.0 / z.Alpha[i] + 1.0 / z.AlphaSec + Rt);
-            }
+            // Boiling graph along the two-phase zone of the first circuit.
+            double[] x, y1, y2;
+            TwoPhaseZoneModel.Graph(this, Circuits[0], out x, out y1, out y2);
+            OutVAP.X = x; OutVAP.Y1 = y1; OutVAP.Y2 = y2;
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -199,11 +193,9 @@ namespace ALDEFEN.CBEEngine.CBEREF
         [MethodImpl(MethodImplOptions.NoInlining)]
         private void InitCalcData(InputVAPType InVAP)
         {
-            // Fluids (primary refrigerant, secondary, auxiliary = second circuit), geometry and the
-            // design values in SI.
+            // Geometry and the design values in SI (CheckInputVAP has set the fluids: primary
+            // refrigerant, secondary, auxiliary = second circuit).
             VAPTempProgramType TP = InVAP.VAPTempProgram;
-            myFluid = new Fluid[] { InVAP.FluidObject[0], InVAP.FluidObject[1],
-                InVAP.FluidObject.Length > 2 && InVAP.FluidObject[2] != null ? InVAP.FluidObject[2] : InVAP.FluidObject[0] };
             for (int i = 0; i < 3; i++) FluidName[i] = myFluid[i].Name;
             Vtype = true;
             SetCBEdata(InVAP.CBEInfo, InVAP.ChannelFluidFactors, InVAP.WallThermalConductivity, InVAP.ChannelInfo);
@@ -272,15 +264,7 @@ namespace ALDEFEN.CBEEngine.CBEREF
         [MethodImpl(MethodImplOptions.NoInlining)]
         private void CopyStateofFluidObjects(InputVAPType InData)
         {
-            int n = InData.FluidObject.Length;
-            InitPressure = new double[n]; InitConc = new double[n]; InitIsGas = new bool[n];
-            for (int i = 0; i < n; i++)
-            {
-                if (InData.FluidObject[i] == null) continue;
-                InitPressure[i] = InData.FluidObject[i].Pressure;
-                InitConc[i] = InData.FluidObject[i].Concentration;
-                InitIsGas[i] = InData.FluidObject[i].PhaseID == FluidPhaseEnum.SuperheatedVapour;
-            }
+            InitPressure = System.Array.ConvertAll(InData.FluidObject, f => f == null ? 0.0 : f.Pressure);
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -308,30 +292,11 @@ namespace ALDEFEN.CBEEngine.CBEREF
         [MethodImpl(MethodImplOptions.NoInlining)]
         private void EvaporatorExtra()
         {
-            // Fluid data at the evaporating pressure and the secondary mean temperature, and the
-            // film coefficients, Reynolds numbers and port data of both sides.
-            TPCircuit k = Circuits[0];
-            double t2m = (EWT + LWT) / 2.0;
-            FluidInfoType fi = new FluidInfoType();
-            fi.ReferenceTemp = new double[] { Tvap, t2m };
-            fi.Viscosity = new SideType { RefLiquid = MUf(0, Tvap, 0), RefVapor = MUg(0, Tvap), Side2 = MU(t2m) };
-            fi.Density = new SideType { RefLiquid = RHOf(0, Tvap), RefVapor = RHOg(0, Tvap, k.P), Side2 = RHO(t2m) };
-            fi.SpecificHeat = new SideType { RefLiquid = CPf(0, Tvap), RefVapor = CPg(0, Tvap, k.P), Side2 = CP(t2m) };
-            fi.Conductivity = new SideType { RefLiquid = LAMf(0, Tvap), RefVapor = LAMg(0, Tvap), Side2 = LAM(t2m) };
-            fi.LatentHeat = Hfg(0, Tvap);
+            // Fluid data at the evaporating temperature and the secondary mean temperature, film
+            // coefficients, Reynolds numbers and port data; the secondary is coldest at its outlet.
+            FluidInfoType fi; ExtraInfoType x;
+            TwoPhaseZoneModel.Extra(this, Circuits[0], Tvap, (EWT + LWT) / 2.0, LWT, out fi, out x);
             OutVAP.FluidInfo = fi;
-            ExtraInfoType x = new ExtraInfoType();
-            double alpharef = 0;
-            foreach (TPZone z in k.Zones) alpharef += z.AlphaRef * z.Q / k.Q;
-            x.ReferenceTemp = new double[] { Tvap, t2m };
-            x.FilmCoefficient = new double[] { alpharef, k.AlphaSecMean };
-            double gref = k.MRef / MAX(1.0, k.ChRef) / Ah, gsec = M2 / MAX(1.0, k.ChSec) / Ah;
-            x.ReynoldsNumber = new double[] { f_Re(gref / fi.Density.RefLiquid, Dh, fi.Viscosity.RefLiquid, fi.Density.RefLiquid), k.ReSec };
-            x.PortPressureDrop = new double[] { k.PortDPRef / 1000.0, k.PortDPSec / 1000.0 };
-            x.PortVelocity = new double[] { k.PortVelocityRef, k.PortVelocitySec };
-            x.ChannelVelocity = new double[] { gref / fi.Density.RefVapor, gsec / fi.Density.Side2 };
-            x.MeanWallTemp = new double[] { (Tvap + t2m) / 2.0, (Tvap + t2m) / 2.0 };
-            x.MinWallTempSecondary = Tvap + (LWT - Tvap) * k.AlphaSecMean / (k.AlphaSecMean + alpharef);
             OutVAP.ExtraInfo = x;
         }
 
