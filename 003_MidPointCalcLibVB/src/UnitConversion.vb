@@ -24,7 +24,7 @@ Public Class UnitConversion
         Dim dblResult As Double
 
         Select Case conv
-            Case UConversion.F_To_K, UConversion.Fahrenheit_To_Kelvin
+            Case UConversion.F_To_K
                 dblResult = (value - 32) / 1.8 + 273.15
             Case UConversion.K_To_F, UConversion.Kelvin_To_Fahrenheit
                 dblResult = 1.8 * (value - 273.15) + 32
@@ -34,8 +34,6 @@ Public Class UnitConversion
                 dblResult = value - 273.15
             Case UConversion.Fahrenheit_To_Celcius
                 dblResult = (value - 32) / 1.8
-            Case UConversion.Celcius_To_Fahrenheit
-                dblResult = 1.8 * value + 32
             Case UConversion.PSI_To_PA
                 dblResult = value * 6894.7572932
             Case UConversion.PA_To_PSI
