@@ -1,6 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports PerfdllNet
 
 ''' <summary>
 ''' Loads the property engine, picks R-404A, prints a few saturation properties and one
