@@ -9,13 +9,12 @@ Namespace Global.EngineeringLibrary.CommonUtility
         Public RefrigerantName As String
     End Structure
 
-    ''' <summary>Temperature range (application) of a compressor, as the selector's criteria name them.</summary>
+    ''' <summary>
+    ''' Temperature range (application) of a compressor. The selector names only the type (it copies the
+    ''' value from one result row to the next), so only its default member is declared.
+    ''' </summary>
     Public Enum EnumCompressorTempRange
         All
-        Low
-        Medium
-        High
-        Extended
     End Enum
 
 End Namespace

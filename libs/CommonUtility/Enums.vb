@@ -91,7 +91,6 @@ Public Enum UConversion
     DeltaTemperature
     delT
     DiffTemp
-    CDifftoFDiff
     Pressure
     PsiToPascal
     PascalToPsi

@@ -60,7 +60,7 @@ Public Class UnitConversion
                 Return If(blnToSI, Value / 1.8, Value * 1.8)
             Case UConversion.TEMPDIFF_F_C
                 Return Value / 1.8
-            Case UConversion.CDifftoFDiff, UConversion.DT_C_F
+            Case UConversion.DT_C_F
                 Return Value * 1.8
             ' --- pressure ---
             Case UConversion.Pressure

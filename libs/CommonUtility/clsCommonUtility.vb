@@ -9,7 +9,7 @@ Partial Public Class clsCommonUtility
 
 #Region "Connection strings"
     ''' <summary>Folder of the suite's databases: Data beside the application.</summary>
-    Public Shared ReadOnly DataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data")
+    Private Shared ReadOnly DataFolder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data")
 
     ''' <summary>Ratings database: CompressorList, dbo_Rating, dbo_RatingVapor, ProductType, PublicationCode, Application.</summary>
     Public Shared ConnectionStringRatings As String = JetConnectionString("Ratings")
