@@ -9,10 +9,10 @@ Module Program
 
     ''' <summary>Model name, heat-transfer area per plate (ft2), most plates, channel pressure-drop factor, height x width (mm), connections.</summary>
     Private ReadOnly Models As Object()() = {
-        New Object() {"B8T", 0.09, 40, 0.0001, "190x73", "3/4 in. Solder"},
-        New Object() {"B16", 0.2, 60, 0.00004, "289x94", "7/8 in. Solder"},
-        New Object() {"B26", 0.3, 100, 0.00002, "310x113", "1-1/8 in. Solder"},
-        New Object() {"B56", 0.55, 150, 0.000008, "526x118", "1-5/8 in. Solder"}}
+        New Object() {"BP10", 0.09, 40, 0.0001, "180x70", "3/4 in. Solder"},
+        New Object() {"BP20", 0.2, 60, 0.00004, "280x100", "7/8 in. Solder"},
+        New Object() {"BP30", 0.3, 100, 0.00002, "320x120", "1-1/8 in. Solder"},
+        New Object() {"BP50", 0.55, 150, 0.000008, "500x125", "1-5/8 in. Solder"}}
 
     Private Const UValue As Double = 350.0 ' Btu/h ft2 F, plate exchanger liquid / evaporating refrigerant
 

@@ -7,6 +7,6 @@ CREATE TABLE AEBulletinTitle_Portugues (
     SubSectionNo INT,
     FileName TEXT
 );
-INSERT INTO AEBulletinTitle_Portugues VALUES ('AE4-1301', 'Proteção do compressor contra retorno de líquido', 4, 1, 'C:\Program Files\Default Company Name\PSSAutoUpdateDBSetup\AEBFiles\AE4-1301.pdf');
-INSERT INTO AEBulletinTitle_Portugues VALUES ('AE4-1322', 'Aquecedores de cárter: aplicação e instalação', 4, 2, 'C:\Program Files\Default Company Name\PSSAutoUpdateDBSetup\AEBFiles\AE4-1322.pdf');
-INSERT INTO AEBulletinTitle_Portugues VALUES ('AE8-1410', 'Limites de temperatura de descarga', 8, 1, 'C:\Program Files\Default Company Name\PSSAutoUpdateDBSetup\AEBFiles\AE8-1410.pdf');
+INSERT INTO AEBulletinTitle_Portugues VALUES ('AE4-2001', 'Proteção do compressor contra retorno de líquido', 2, 1, 'C:\Program Files\Default Company Name\PSSAutoUpdateDBSetup\AEBFiles\AE4-2001.pdf');
+INSERT INTO AEBulletinTitle_Portugues VALUES ('AE4-1002', 'Aquecedores de cárter: aplicação e instalação', 1, 2, 'C:\Program Files\Default Company Name\PSSAutoUpdateDBSetup\AEBFiles\AE4-1002.pdf');
+INSERT INTO AEBulletinTitle_Portugues VALUES ('AE4-2002', 'Limites de temperatura de descarga', 2, 2, 'C:\Program Files\Default Company Name\PSSAutoUpdateDBSetup\AEBFiles\AE4-2002.pdf');
