@@ -25,7 +25,7 @@ namespace ALDEFEN.Fluids
         #endregion
 
         #region Constructors
-        /// <summary>Creates a fluid by name at 20 °C and 1 atm (see FluidNames).</summary>
+        /// <summary>Creates a fluid by name at 20 °C and 1 atm.</summary>
         public Fluid(string name) : this(name, 0.0) { }
 
         /// <summary>Creates a fluid by name; concentration is the glycol mass fraction of "EG".</summary>
@@ -46,19 +46,12 @@ namespace ALDEFEN.Fluids
             geometry = source.geometry.Copy();
             UpdateGrid();
         }
-
-        /// <summary>Names the layer knows.</summary>
-        public static string[] FluidNames
-        {
-            get { return new[] { "WATER", "EG", "R134a", "R32", "R125", "R143a", "R22", "R744", "R717", "R290", "R1234yf", "R1234ze", "R404A", "R407C", "R410A", "R507A", "R448A" }; }
-        }
         #endregion
 
         #region Fluid constants and saturation
         public string Name { get { return model.Name; } }
         public double Concentration { get { return concentration; } }
         public bool CanBoil { get { return model.CanBoil; } }
-        public double MolarMass { get { return model.MolarMass; } }
         public double CriticalTemperature { get { return model.Tcrit; } }
         public double CriticalPressure { get { return model.Pcrit; } }
         public double MinimumTemperature { get { return model.Tmin; } }
@@ -268,8 +261,6 @@ namespace ALDEFEN.Fluids
             gengrid[GPropConstants.PROP_CP] = cp;
             gengrid[GPropConstants.PROP_LAMBDA] = lam;
             gengrid[GPropConstants.PROP_PR] = mu * cp / lam;
-            gengrid[GPropConstants.PROP_H] = enthalpy;
-            gengrid[GPropConstants.PROP_T] = temperature;
         }
 
         private void Properties(out double rho, out double mu, out double cp, out double lam)

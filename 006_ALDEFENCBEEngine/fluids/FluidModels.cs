@@ -60,7 +60,6 @@ namespace ALDEFEN.Fluids
             MolarMass = xg * 0.06207 + (1 - xg) * 0.018015;
         }
 
-        public double GlycolMassFraction { get { return w; } }
         public override bool CanBoil { get { return false; } }
         public override double Tcrit { get { return 647.096; } }
         public override double Pcrit { get { return 22.064e6; } }

@@ -10,34 +10,25 @@ namespace ALDEFEN.Fluids
     /// </summary>
     public class SSPRPGridFluid : Fluid
     {
-        private PVContentEnum content = PVContentEnum.HP;
         private double h = double.NaN, p = double.NaN;
 
         public SSPRPGridFluid(string name) : base(name) { }
         public SSPRPGridFluid(string name, double concentration) : base(name, concentration) { }
-        private SSPRPGridFluid(SSPRPGridFluid source) : base(source) { content = source.content; h = source.h; p = source.p; }
+        private SSPRPGridFluid(SSPRPGridFluid source) : base(source) { Content = source.Content; h = source.h; p = source.p; }
 
         /// <summary>Which pair the H and P setters describe (HP: enthalpy J/kg and pressure Pa).</summary>
-        public PVContentEnum Content { get { return content; } set { content = value; } }
+        public PVContentEnum Content { get; set; }
 
-        /// <summary>Enthalpy (Content HP) or temperature (Content TP) of the next state.</summary>
+        /// <summary>Enthalpy of the next state, J/kg.</summary>
         public double H
         {
-            get { return content == PVContentEnum.HP ? Enthalpy : Temperature; }
-            set { h = value; if (!double.IsNaN(p)) Apply(); }
+            set { h = value; if (!double.IsNaN(p)) HP(h, p); }
         }
 
         /// <summary>Pressure of the next state, Pa; the state is set once both values are known.</summary>
         public double P
         {
-            get { return Pressure; }
-            set { p = value; if (!double.IsNaN(h)) Apply(); }
-        }
-
-        private void Apply()
-        {
-            if (content == PVContentEnum.HP) HP(h, p);
-            else TP(h, p);
+            set { p = value; if (!double.IsNaN(h)) HP(h, p); }
         }
 
         /// <summary>Saturated vapour (dew point) at the current pressure.</summary>

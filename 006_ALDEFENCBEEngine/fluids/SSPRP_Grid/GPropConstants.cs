@@ -19,21 +19,15 @@ namespace ALDEFEN.Fluids.SSPRP_Grid
         public const int PROP_MU = 5;
         /// <summary>Prandtl number.</summary>
         public const int PROP_PR = 6;
-        /// <summary>Specific enthalpy, J/kg.</summary>
-        public const int PROP_H = 7;
-        /// <summary>Temperature, K.</summary>
-        public const int PROP_T = 8;
         /// <summary>Length of the GenGrid vector.</summary>
-        public const int COUNT = 9;
+        public const int COUNT = 7;
     }
 
     /// <summary>Which pair of state variables the H/P setters of SSPRPGridFluid hold.</summary>
     public enum PVContentEnum
     {
         /// <summary>Enthalpy and pressure.</summary>
-        HP = 0,
-        /// <summary>Temperature and pressure.</summary>
-        TP = 1
+        HP = 0
     }
 
     /// <summary>
