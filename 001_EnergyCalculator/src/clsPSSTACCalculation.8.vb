@@ -17,9 +17,9 @@ Partial Public Class clsPSSTACCalculation
 
     ''' <summary>
     ''' LT pass. Sets RG_desired, tmpAdjMdot (LT compressor flow at that suction), tmpSubPower,
-    ''' tmpMeLT (flow the LT load needs), tmpLTLoaded, tmpSubCriticalSH, EvapCapLT, the LT discharge
-    ''' (tmpLTWtDLT, h_lt_wt_dis_adj) and lstMeLT_Booster, which the MT pass reads. Returns the annual
-    ''' LT power: the compressors cycle to the load in every bin.
+    ''' tmpMeLT (flow the LT load needs), tmpLTLoaded, tmpSubCriticalSH, EvapCapLT and the LT discharge
+    ''' (tmpLTWtDLT, h_lt_wt_dis_adj), which the MT pass reads. Returns the annual LT power: the
+    ''' compressors cycle to the load in every bin.
     ''' </summary>
     Public Function Fill_BoosterCalLTPower() As Double
         Dim dblTotal As Double = 0
@@ -52,19 +52,10 @@ Partial Public Class clsPSSTACCalculation
             tmpLTWtDLT = CalculateDLTEst(dblTe, dblTe_MT, RG_desired, 0, tmpAdjMdot * (hRG - hLiquidMT), tmpSubPower, 11)
             h_lt_wt_dis_adj = objPerfDll.E_tp(tmpLTWtDLT, dblPMT, "R744")
 
-            lsth4a_Booster.Clear()
-            lsthESH_Booster.Clear()
-            lstMeLT_Booster.Clear()
-            lstLTPower_Booster.Clear()
             For intBin As Integer = 0 To lstIntBinHours.Count - 1
-                lsth4a_Booster.Add(hLiquid)
-                lsthESH_Booster.Add(hSuperHeat)
-                lstMeLT_Booster.Add(tmpMeLT)
                 ' Power scaled by the share of the compressor flow the load needs, e.g. 100 of 125 lb/h
                 ' at 10000 W gives 8000 W.
                 Dim dblBinPower As Double = Math.Round(tmpMeLT / tmpAdjMdot * tmpSubPower)
-                lstLTPower_Booster.Add(dblBinPower)
-                tmpPeakPwr_Booster = dblBinPower / 1000
                 dblTotal += dblBinPower * lstIntBinHours(intBin)
             Next
             Return Math.Round(dblTotal / 1000 / 1000, 3)
@@ -76,14 +67,12 @@ Partial Public Class clsPSSTACCalculation
     ''' <summary>
     ''' First MT step: per-bin gas cooler approach (subcritical or transcritical), the MT power and
     ''' mass-flow fits of the first MT row, the optimal gas cooler pressure at the design gas cooler
-    ''' temperature (dblOptimumPressure unless given as input) and the gas cooler outlet enthalpies
-    ''' lstMTh2_Booster(0) and lstMTh2a_Booster(0). Returns that outlet enthalpy.
+    ''' temperature (dblOptimumPressure unless given as input) and the gas cooler outlet enthalpy there,
+    ''' which it returns.
     ''' </summary>
     Public Function Fill_BoosterCalMTh2a() As Double
         Try
             lstCondDeltaT.Clear()
-            lstMTh2_Booster.Clear()
-            lstMTh2a_Booster.Clear()
             For intBin As Integer = 0 To lstIntMidPtCondTemp.Count - 1
                 If lstIntMidPtCondTemp(intBin) + dblSubCritical > co2CriticalTemperature AndAlso lstIntMidPtCondTemp(intBin) + dblTransCritical > co2CriticalTemperature Then
                     lstCondDeltaT.Add(dblTransCritical)
@@ -105,8 +94,6 @@ Partial Public Class clsPSSTACCalculation
             tmpOptimumPressure = CalculateOptimalP(dblTe_MT, tmpMTGasCooler, dblTe_MT + 18, lstDblDefaultCompPow_BoosterMT, lstDblDefaultMassFlow_BoosterMT)
             If Not OptimumPressureAsInput Then dblOptimumPressure = tmpOptimumPressure
             Dim h2 As Double = Math.Round(GetGasCoolerOutletEnthalpy(dblOptimumPressure), 2)
-            lstMTh2_Booster.Add(h2)
-            lstMTh2a_Booster.Add(h2)
             Return h2
         Catch ex As Exception
             clsErrorHandler.LogError(ex)
@@ -137,20 +124,12 @@ Partial Public Class clsPSSTACCalculation
 
             tmpAnnualCondFanPower = 0
             HeatReclaimAnlPumpPower = 0
-            lstOptimumPressure.Clear()
-            lstMTGasCooler_Booster.Clear()
-            lstTransPower_Booster.Clear()
-            lstTransPower_Booster_PC.Clear()
             For intBin As Integer = 0 To lstIntBinHours.Count - 1
                 ' Gas cooler outlet: bin temperature plus its approach, floored at dblMinCond.
                 tmpMTGasCooler = Math.Max(lstIntMidPtCondTemp(intBin) + lstCondDeltaT(intBin), dblMinCond)
-                lstMTGasCooler_Booster.Add(tmpMTGasCooler)
                 tmpOptimumPressure = If(OptimumPressureAsInput, dblOptimumPressure, CalculateOptimalP(dblTe_MT, tmpMTGasCooler, dblTe_MT + EvapSuperHeat, lstdblCompPow_BoosterMT, lstDblMassFlow_BoosterMT))
-                lstOptimumPressure.Add(tmpOptimumPressure)
 
                 CalcBoosterPoint(tmpMTGasCooler, tmpOptimumPressure, hLineMT, dblPMT, dblMTPower, dblPCPower)
-                lstTransPower_Booster.Add(dblMTPower)
-                lstTransPower_Booster_PC.Add(dblPCPower)
                 dblTotal += (dblMTPower + dblPCPower) * lstIntBinHours(intBin)
                 tmpAnnualCondFanPower += (dblMTPower + dblPCPower) * dblCondPwrPercent * lstIntBinHours(intBin)
                 If clsHeatReclaimInputsFromBL.pumpPower <> 0 Then HeatReclaimAnlPumpPower += clsHeatReclaimInputsFromBL.pumpPower * lstIntBinHours(intBin)
@@ -160,7 +139,6 @@ Partial Public Class clsPSSTACCalculation
 
             ' Reported state: the design gas cooler outlet at the reported optimal pressure.
             CalcBoosterPoint(dblGasCooler, dblOptimumPressure, hLineMT, dblPMT, dblMTPower, dblPCPower)
-            tmpPeakPwr_Booster = (dblMTPower + dblPCPower) / 1000
             Return Math.Round(dblTotal / 1000 / 1000, 3)
         Catch ex As Exception
             clsErrorHandler.LogError(ex)
@@ -191,7 +169,6 @@ Partial Public Class clsPSSTACCalculation
             dblTe_MT = EvapTempMT
             If strSystem.ToLower() = "booster" Then
                 dblAmbTD = 0
-                dblNonUsefulSH_PC = _NonUsefulSH
             Else
                 dblTe = _Te
                 dblAmbTD = _dblDeltaT
@@ -219,10 +196,9 @@ Partial Public Class clsPSSTACCalculation
     ''' <summary>
     ''' CO2 enthalpy at the gas cooler outlet (tmpMTGasCooler) at the given pressure: saturated liquid
     ''' when both are subcritical, otherwise the enthalpy at that temperature and pressure. Kept in
-    ''' gasCoolerVaporEnthalpy with its pressure.
+    ''' gasCoolerVaporEnthalpy.
     ''' </summary>
     Public Function GetGasCoolerOutletEnthalpy(ByVal Pressure As Double) As Double
-        gasCoolerOptimumPressureAtGivenGasCoolerExitTemp = Pressure
         If tmpMTGasCooler < co2CriticalTemperature AndAlso Pressure < co2CriticalPressure Then
             gasCoolerVaporEnthalpy = objPerfDll.Enthalpy_L_("R744", tmpMTGasCooler)
         Else
@@ -285,8 +261,6 @@ Partial Public Class clsPSSTACCalculation
             For Each strDetails As String In PC_ModelDetails
                 dblPCPower += CDbl(strDetails.Split("|")(2))
             Next
-            tmpOptimumPressurePC = dblPgc
-            dblOptimumPressurePC = dblPgc
             Q_gc_PC = TotalFlowRatePC * (h_pc_wt_dis_adj - hGasCoolerOut)
         End If
 
