@@ -116,7 +116,6 @@ namespace ALDEFEN.CBEEngine.CBESPC
                 double dblDpTotal = dblDpChannel + dblDpPort;
 
                 SPCChannelResult r = new SPCChannelResult();
-                r.TemperatureIn = new FluidState(dblTin[i], dblPin[i], dblHin[i], 0);
                 r.TemperatureOut = new FluidState(dblTout[i], dblPin[i] - dblDpTotal, fluids[i].Enthalpy, fluids[i].Quality);
                 r.ReynoldsMean = fluids[i].ReynoldsNumber;
                 r.MassVelocityMean = fluids[i].MassFlux;

@@ -78,7 +78,6 @@ namespace ALDEFEN.CBEEngine.CBESPC
     /// <summary>Results of one side (channel group) of a rated exchanger (SI units).</summary>
     public class SPCChannelResult
     {
-        public FluidState TemperatureIn { get; set; }
         public FluidState TemperatureOut { get; set; }
         public double ReynoldsMean { get; set; }
         public double MassVelocityMean { get; set; }

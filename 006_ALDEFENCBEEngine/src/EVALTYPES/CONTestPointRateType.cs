@@ -115,10 +115,7 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
         [MethodImpl(MethodImplOptions.NoInlining)]
         private ALDEFEN.CBEEngine.CBEREF.ChannelFluidFactorsType CreateCorrectionFactors()
         {
-            // No fluid-specific correction of the fitted channel correlations.
-            ALDEFEN.CBEEngine.CBEREF.ChannelFluidFactorsType f = new ALDEFEN.CBEEngine.CBEREF.ChannelFluidFactorsType();
-            f.cNuCorr = 1.0; f.xNuCorr = 0.0; f.cNuNoPCorr = 1.0; f.cNuNoPRef = m_HeatExchanger.Geometry.NoOfPlates; f.cNuMaxNoP = m_HeatExchanger.Geometry.NoOfPlates;
-            return f;
+            return TestPointChannels.CreateCorrectionFactors(m_HeatExchanger.Geometry);
         }
 
         /// <summary>In order to calculate a condenser a reference implementation is

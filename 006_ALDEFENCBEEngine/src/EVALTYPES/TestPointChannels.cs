@@ -67,6 +67,14 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
             return channels;
         }
 
+        /// <summary>No fluid-specific correction of the fitted channel correlations.</summary>
+        internal static ChannelFluidFactorsType CreateCorrectionFactors(General.CBEGeometry geo)
+        {
+            ChannelFluidFactorsType f = new ChannelFluidFactorsType();
+            f.cNuCorr = 1.0; f.xNuCorr = 0.0; f.cNuNoPCorr = 1.0; f.cNuNoPRef = geo.NoOfPlates; f.cNuMaxNoP = geo.NoOfPlates;
+            return f;
+        }
+
         /// <summary>A value of the thermal input, or the default when the key is absent.</summary>
         internal static double Input(Hashtable input, string key, double dflt)
         {

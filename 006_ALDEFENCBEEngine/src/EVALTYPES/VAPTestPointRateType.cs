@@ -130,10 +130,7 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
         /// <returns>Reynoldszahlkorrekturfaktoren</returns>
         private ChannelFluidFactorsType CreateCorrectionFactors()
         {
-            // No fluid-specific correction of the fitted channel correlations.
-            ChannelFluidFactorsType f = new ChannelFluidFactorsType();
-            f.cNuCorr = 1.0; f.xNuCorr = 0.0; f.cNuNoPCorr = 1.0; f.cNuNoPRef = m_HeatExchanger.Geometry.NoOfPlates; f.cNuMaxNoP = m_HeatExchanger.Geometry.NoOfPlates;
-            return f;
+            return TestPointChannels.CreateCorrectionFactors(m_HeatExchanger.Geometry);
         }
         /// <summary>
         /// Initialisierung des CBE Objektes aus den VAP Eingabeparametern.
