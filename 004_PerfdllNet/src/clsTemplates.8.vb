@@ -309,7 +309,6 @@ Partial Public Class clsTemplates
     ''' before its other 134a model rules.
     ''' </summary>
     Public Function CheckForSpecter(ByVal Model As String) As Boolean
-        If Model Is Nothing Then Return False
         Return Model.Trim.ToUpper.StartsWith("ZSP")
     End Function
 
