@@ -15,8 +15,7 @@ Public Class Common
         If strName.Length < 3 Then Return 0
         Dim dtfi As DateTimeFormatInfo = CultureInfo.InvariantCulture.DateTimeFormat
         For intMonth As Integer = 1 To 12
-            If dtfi.GetMonthName(intMonth).StartsWith(strName, StringComparison.OrdinalIgnoreCase) OrElse
-               strName.StartsWith(dtfi.GetAbbreviatedMonthName(intMonth), StringComparison.OrdinalIgnoreCase) Then
+            If dtfi.GetMonthName(intMonth).StartsWith(strName, StringComparison.OrdinalIgnoreCase) Then
                 Return intMonth
             End If
         Next
