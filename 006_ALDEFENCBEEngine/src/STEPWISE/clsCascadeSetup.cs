@@ -27,10 +27,9 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             ContinueCalculation = false;
             try
             {
-                string strError = this.SetupError();
-                if (strError != null)
+                if (!this.IsValidInput())
                 {
-                    this.cMessage = new MessageType { Number = 1, Info = "Cascade input", DetailedInformation = strError };
+                    this.cMessage = new MessageType { Number = 1, Info = "Cascade input", DetailedInformation = "Invalid input." };
                     return false;
                 }
                 SSPRPGridFluid F1 = (SSPRPGridFluid)FluidObject[0];
@@ -194,19 +193,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         {
             [MethodImpl(MethodImplOptions.NoInlining)]
             get { return Topology; }
-        }
-
-        private string SetupError()
-        {
-            if (InputCascade == null) return "No cascade input.";
-            if (FluidObject == null || FluidObject.Length < 2 || !(FluidObject[0] is SSPRPGridFluid) || !(FluidObject[1] is SSPRPGridFluid))
-                return "Two SSPRPGridFluid fluids (primary, secondary) are needed.";
-            if (CBEInfo == null || ChannelInfo == null || ChannelInfo.Length < 2 || ChannelInfo[0] == null || ChannelInfo[1] == null)
-                return "Exchanger and two channel descriptions are needed.";
-            if (Sections < 2) return "At least two sections are needed.";
-            if (!FluidObject[0].CanBoil || !FluidObject[1].CanBoil) return "Both circuits must carry a refrigerant.";
-            if (!this.IsValidInput()) return "Invalid input.";
-            return null;
         }
 
         private static void SetNode(FluidNode node, Fluid F)
