@@ -1,6 +1,8 @@
 Option Strict Off
 Option Explicit On
 
+' The clsTemplates members that clsPerfdll and clsCalculations call but no other piece declares:
+' the remaining *_Sort template lookups, the model-box voltage lines and the envelope test.
 Partial Public Class clsTemplates
 
 #Region "Template Data"
