@@ -21,7 +21,6 @@ namespace ALDEFEN.CBEEngine.CBESPC
         /// </summary>
         internal static ChannelInfoType[] ConstructChannel(General.CBEGeometry geometry, HeatExchanger hx)
         {
-            if (hx.Geometry == null) hx.Geometry = geometry;
             int intChannels = Math.Max(1, geometry.NoOfPlates - 1);
             ChannelInfoType[] objChannels = new ChannelInfoType[2];
             for (int i = 0; i < 2; i++)

@@ -7,21 +7,19 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
     internal partial class HeatExchanger
     {
         private General.CBEGeometry m_Geometry;
-        private bool m_Complex;
         private double m_HeatFlow;
         private double m_HotInletTemperature, m_ColdInletTemperature;
-        private double m_HotInletPressure, m_HotOutletPressure, m_ColdInletPressure, m_ColdOutletPressure;
+        private double m_HotInletPressure, m_ColdInletPressure;
 
         /// <summary>
-        /// Loads model modelid from the data link. complex: the full plate and channel description is
-        /// used (stepwise/CBE evaluation); usestock: stock units are preferred. The model's
+        /// Loads model modelid from the data link; usestock: stock units are preferred (complex, the
+        /// full plate and channel description, is what the data link always gives). The model's
         /// configuration string becomes the current General.ConfigurationString.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
         internal HeatExchanger(int modelid, bool complex, bool usestock)
         {
             m_ModelID = modelid;
-            m_Complex = complex;
             m_UseStock = usestock;
             m_Geometry = new General.CBEGeometry(modelid);
             m_Alias = m_Geometry.ModelName;
@@ -29,7 +27,8 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
         }
 
         /// <summary>
-        /// Test point: heat flow W, inlet temperatures K, pressures in atm (stored in Pa).
+        /// Test point: heat flow W, inlet temperatures K, inlet pressures in atm (stored in Pa); the
+        /// outlet pressures are not used by the ratings.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
         internal void CreateConfiguration(double heatflow, double hotinlettemp, double coldinlettemp,
@@ -39,20 +38,15 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
             m_HotInletTemperature = hotinlettemp;
             m_ColdInletTemperature = coldinlettemp;
             m_HotInletPressure = hotinletpressure * 101325.0;
-            m_HotOutletPressure = hotoutletpressure * 101325.0;
             m_ColdInletPressure = coldinletpressure * 101325.0;
-            m_ColdOutletPressure = coldoutletpressure * 101325.0;
         }
 
-        internal General.CBEGeometry Geometry { get { return m_Geometry; } set { m_Geometry = value; } }
-        internal bool Complex { get { return m_Complex; } }
+        internal General.CBEGeometry Geometry { get { return m_Geometry; } }
         internal double HeatFlow { get { return m_HeatFlow; } }
         internal double HotInletTemperature { get { return m_HotInletTemperature; } }
         internal double ColdInletTemperature { get { return m_ColdInletTemperature; } }
         internal double HotInletPressure { get { return m_HotInletPressure; } }
-        internal double HotOutletPressure { get { return m_HotOutletPressure; } }
         internal double ColdInletPressure { get { return m_ColdInletPressure; } }
-        internal double ColdOutletPressure { get { return m_ColdOutletPressure; } }
 
         /// <summary>Character 4 of the configuration string: 'Y' for counter-current flow.</summary>
         internal bool CounterCurrent
