@@ -272,8 +272,8 @@ namespace ALDEFEN.CBEEngine.CBEREF
         {
             // The secondary goes back to its initial pressure at its outlet temperature; the
             // refrigerant is left at its outlet state.
-            if (InData.FluidObject[1] != null && InitPressure != null && InitPressure[1] > 0)
-                InData.FluidObject[1].TP((ErrNo == 0 && Circuits != null ? LWT : InData.FluidObject[1].Temperature - Kelvin) + Kelvin, InitPressure[1]);
+            if (InitPressure != null && InitPressure[1] > 0)
+                InData.FluidObject[1].TP(ErrNo == 0 && Circuits != null ? LWT + Kelvin : InData.FluidObject[1].Temperature, InitPressure[1]);
             if (ErrNo == 0 && Circuits != null)
                 InData.FluidObject[0].HP(Circuits[0].HRefOut, Circuits[0].P);
         }

@@ -88,7 +88,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
                 dblU = 1.0 / (1.0 / dblAlpha[0] + 1.0 / dblAlpha[1] + dblWall + dblSlit);
                 double dblCmin = Math.Min(dblC[0], dblC[1]), dblCr = dblCmin / Math.Max(dblC[0], dblC[1]);
                 dblNTU = dblU * dblArea / dblCmin;
-                double dblEps = Effectiveness(dblNTU, dblCr, blnCounter);
+                double dblEps = SPCChannelModel.Effectiveness(dblNTU, dblCr, blnCounter);
                 dblQprev = dblQ;
                 dblQ = 0.5 * dblQ + 0.5 * dblEps * dblCmin * (dblTin[0] - dblTin[1]);
                 if (Math.Abs(dblQ - dblQprev) < 1e-7 * Math.Max(1.0, dblQ)) break;
@@ -97,7 +97,6 @@ namespace ALDEFEN.CBEEngine.CBESPC
             // Final outlet states and hydraulics.
             OutputSPCType objOut = new OutputSPCType();
             objOut.Channel = new SPCChannelResult[2];
-            double dblLmtd = Lmtd(dblTin[0], dblTout[0], dblTin[1], dblTout[1], blnCounter);
             for (int i = 0; i < 2; i++)
             {
                 double dblHout = dblHin[i] + (i == 0 ? -dblQ : dblQ) / dblM[i];
@@ -143,9 +142,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
             {
                 TotalHeatDuty = dblQ,
                 IterationDifference = hx.HeatFlow > 0 ? (dblQ - hx.HeatFlow) / hx.HeatFlow : (dblQ - dblQprev) / Math.Max(dblQ, 1e-12),
-                PlateHTC = dblU,
-                LMTD = dblLmtd,
-                Area = dblArea
+                PlateHTC = dblU
             };
             objOut.COMMAXCALC_Primary = dblU * (dblTin[0] - dblTin[1]);
             objOut.COMPLEXCONCENTRIC_Primary = complexconcentric;
@@ -166,27 +163,6 @@ namespace ALDEFEN.CBEEngine.CBESPC
             Fluid objTmp = new Fluid(f.Name, f.Concentration);
             objTmp.TP(t, p);
             return objTmp.Enthalpy;
-        }
-
-        /// <summary>Effectiveness of a counter- or parallel-flow exchanger.</summary>
-        internal static double Effectiveness(double ntu, double cr, bool countercurrent)
-        {
-            if (countercurrent)
-            {
-                if (Math.Abs(1 - cr) < 1e-9) return ntu / (1 + ntu);
-                double e = Math.Exp(-ntu * (1 - cr));
-                return (1 - e) / (1 - cr * e);
-            }
-            return (1 - Math.Exp(-ntu * (1 + cr))) / (1 + cr);
-        }
-
-        /// <summary>Log-mean temperature difference of the terminal differences.</summary>
-        internal static double Lmtd(double thin, double thout, double tcin, double tcout, bool countercurrent)
-        {
-            double dt1 = countercurrent ? thin - tcout : thin - tcin;
-            double dt2 = countercurrent ? thout - tcin : thout - tcout;
-            if (Math.Abs(dt1 - dt2) < 1e-9) return dt1;
-            return (dt1 - dt2) / Math.Log(dt1 / dt2);
         }
     }
 }

@@ -112,7 +112,5 @@ namespace ALDEFEN.CBEEngine.CBESPC
         public double IterationDifference { get; set; }
         /// <summary>Overall heat transfer coefficient of the plate, W/(m² K).</summary>
         public double PlateHTC { get; set; }
-        public double LMTD { get; set; }
-        public double Area { get; set; }
     }
 }

@@ -196,16 +196,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
         private void CopyStateofFluidObjects(Fluid[] fluidobject)
 		{
-            InitPressure = new double[fluidobject.Length];
-            InitConc = new double[fluidobject.Length];
-            InitIsGas = new bool[fluidobject.Length];
-            for (int i = 0; i < fluidobject.Length; i++)
-            {
-                if (fluidobject[i] == null) continue;
-                InitPressure[i] = fluidobject[i].Pressure;
-                InitConc[i] = fluidobject[i].Concentration;
-                InitIsGas[i] = fluidobject[i].PhaseID == FluidPhaseEnum.SuperheatedVapour;
-            }
+            InitPressure = System.Array.ConvertAll(fluidobject, f => f == null ? 0.0 : f.Pressure);
 		}
 
         /// <summary>
