@@ -23,12 +23,12 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         /// (thickness / conductivity) and half the slit resistance. A positive flowfraction is the
         /// ratio of the current to the previous primary flow and scales the primary row (row 1) by
         /// flowfraction^0.8 (turbulent film); -1 (or a non-finite ratio) leaves the flow as it was.
-        /// With allcolumns the further columns of each row (circular sections) get the same value.
+        /// The cascade calls it for concentric steps only, whose table has just these two columns.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
         public static void AnnularTubeML1(double[,] htc, double thickness, double conductivity, double slitresistance, double flowfraction, bool allcolumns)
         {
-            int rows = htc.GetLength(0), cols = htc.GetLength(1);
+            int rows = htc.GetLength(0);
             double dblHalfWall = (conductivity > 0 ? thickness / conductivity : 0.0) / 2.0 + slitresistance / 2.0;
             for (int r = 0; r < rows; r++)
             {
@@ -39,8 +39,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                 double dblWeight = htc[r, 0] > 0 ? htc[r, 0] : 1.0;
                 dblH = dblWeight / (dblWeight / dblH + dblHalfWall);
                 htc[r, 1] = dblH;
-                if (allcolumns)
-                    for (int c = 2; c < cols; c++) if (htc[r, c] == 0) htc[r, c] = dblH;
             }
         }
     }
@@ -97,15 +95,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             : this(fluidelementprimary, fluidelementsecondary, wall)
         {
             this.countercurrent = countercurrent;
-        }
-
-        /// <summary>True when the two sides of this step flow in opposite directions.</summary>
-        public bool CounterCurrent
-        {
-            [MethodImpl(MethodImplOptions.NoInlining)]
-            get { return countercurrent; }
-            [MethodImpl(MethodImplOptions.NoInlining)]
-            set { countercurrent = value; }
         }
 
         /// <summary>Channel items of the step: [0] the primary channel, [1] the secondary, each with two half-channel elements.</summary>
