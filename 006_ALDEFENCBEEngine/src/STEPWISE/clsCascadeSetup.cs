@@ -74,8 +74,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                 m1 = Q / dh1;
                 m2 = Q / dh2;
                 this.TotalHeatLoad = Q;
-                this.InletEnthalpy = new[] { h1in, h2in };
-                this.OutletEnthalpy = new[] { h1out, h2out };
                 InputCascade.PrimaryInletFlow = m1;
                 InputCascade.SecondaryInletFlow = m2;
                 if (InputCascade.PrimaryInletPressure <= 0) InputCascade.PrimaryInletPressure = pressureinlet1;
@@ -89,7 +87,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                 if (ChannelInfo[1].nChannels <= 0) ChannelInfo[1].nChannels = intPlates / 2;
                 ChannelInfo[0].PerChannelFlow = m1 / intUnits / dblHalf / ChannelInfo[0].nChannels;
                 ChannelInfo[1].PerChannelFlow = m2 / intUnits / dblHalf / ChannelInfo[1].nChannels;
-                this.nChannels = new[] { ChannelInfo[0].nChannels, ChannelInfo[1].nChannels };
                 if (ChannelInfo[0].nChannels < 2 || ChannelInfo[0].nChannels > Sections)
                 {
                     this.cMessage = new MessageType { Number = 4, Info = "Cascade input", DetailedInformation = "The primary channel count must be between 2 and the number of sections." };
@@ -120,9 +117,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                     Topology.WNMatrix[j, 0].Temperature = dblTw; Topology.WNMatrix[j, 0].TemperaturePrev = dblTw;
                     Topology.WNMatrix[j, 1].Temperature = dblTw; Topology.WNMatrix[j, 1].TemperaturePrev = dblTw;
                 }
-                this.InletTemperature = new[] { Topology.PrimaryInletNode.Temperature, Topology.SecondaryInletNode.Temperature };
-                this.OutletTemperature = new[] { Topology.PrimaryOutletNode.Temperature, Topology.SecondaryOutletNode.Temperature };
-                if (InputCascade.PrimaryInletTemperature <= 0) InputCascade.PrimaryInletTemperature = InletTemperature[0];
+                if (InputCascade.PrimaryInletTemperature <= 0) InputCascade.PrimaryInletTemperature = Topology.PrimaryInletNode.Temperature;
 
                 // Channel geometry of the fluids: one step is a section of the plate length.
                 PrepareFluid(F1, ChannelInfo[0], InputCascade.Primaryheatflux);
@@ -132,8 +127,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                 this.CalculatedChannelPressureDrop = new double[Sections];
                 this.dpPortCond = new double[Sections];
                 this.dpPortEvap = new double[Sections];
-                this.Tmean = new double[2];
-                this.Hmean = new double[] { h1in + dh1 / 2, h2out + dh2 / 2 };
                 double[] dblMass = { m1, m2 };
                 for (int i = 0; i < Sections; i++)
                 {
@@ -159,12 +152,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                         };
                     }
                     MassFlux[i] = m1;
-                }
-                for (int s = 0; s < 2; s++)
-                {
-                    double dblT = 0;
-                    for (int i = 0; i < Sections; i++) dblT += Topology.ChannelSteps[i].FluidElements[s].TemperatureMean / Sections;
-                    Tmean[s] = dblT;
                 }
 
                 // Port velocities at the inlets (primary: liquid-rich inlet, secondary: gas inlet).

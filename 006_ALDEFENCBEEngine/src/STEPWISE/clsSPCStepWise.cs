@@ -64,7 +64,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             TPout.NoOfPasses = (int[])outputspc.NoOfPasses.Clone();
             TPout.NoOfChannels = (int[,])outputspc.NoOfChannels.Clone();
             MassFlux = TPout.MassFlux;
-            TotalNoOfChannelsBoth = outputspc.NoOfChannels[0, 0] + outputspc.NoOfChannels[1, 0];
             pressureinlet1 = FluidObject[0].Pressure > 0 ? FluidObject[0].Pressure : FluidAccess.Atmosphere;
             pressureinlet2 = FluidObject[1].Pressure > 0 ? FluidObject[1].Pressure : FluidAccess.Atmosphere;
         }
@@ -119,8 +118,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             ChannelInfoType[] ch = { SPCChannelModel.Channel(CBEInfo, 0), SPCChannelModel.Channel(CBEInfo, 1) };
             WallResistance = (CBEInfo.WallThermalConductivity > 0 ? CBEInfo.PlateThickness / CBEInfo.WallThermalConductivity : 0) + ch[0].SlitResistance + ch[1].SlitResistance;
             Rf = TPout.FoulingFactorSet ? TPout.FoulingFactor / 1000.0 : 0.0;
-            Tmean = new double[2]; Hmean = new double[2];
-            PressureDependency = new bool[] { false, false };
+            Tmean = new double[2];
             for (int j = 0; j < Sections; j++)
             {
                 ChannelStep step = Topology.ChannelSteps[j];
@@ -159,7 +157,6 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                     lp.Conductivity = side[i].Mean.Lam; lp.SpecificHeat = side[i].Mean.Cp;
                     e.FluidProp = lp;
                     Tmean[i] += side[i].Tmean / Sections;
-                    Hmean[i] += e.EnthalpyMean / Sections;
                 }
                 step.Wall.WallProp = new WallProperties(CBEInfo.PlateThickness, CBEInfo.WallThermalConductivity, ch[0].SlitResistance + ch[1].SlitResistance);
                 step.Wall.NodeLeft.Temperature = tw; step.Wall.NodeRight.Temperature = tw;
@@ -185,12 +182,8 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             HeatLoadPerSection = TotalHeatLoad / Sections;
             int hot = TPout.InletTemp[0] > TPout.InletTemp[1] ? 0 : 1;
             double[] p = { pressureinlet1, pressureinlet2 };
-            InletEnthalpy = new double[2]; OutletEnthalpy = new double[2];
-            for (int i = 0; i < 2; i++)
-            {
-                InletEnthalpy[i] = FluidAccess.Liquid(FluidObject[i], TPout.InletTemp[i]).H;
-                OutletEnthalpy[i] = InletEnthalpy[i] + (i == hot ? -1.0 : 1.0) * TotalHeatLoad / MassFlux[i];
-            }
+            InletEnthalpy = new double[2];
+            for (int i = 0; i < 2; i++) InletEnthalpy[i] = FluidAccess.Liquid(FluidObject[i], TPout.InletTemp[i]).H;
             for (int j = 0; j <= Sections; j++)
             {
                 for (int i = 0; i < 2; i++)
@@ -214,12 +207,10 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             // Channel drops summed over the sections, port drops from the single-pass ports; the
             // node pressures fall along each side's flow direction.
             ChannelPressureDrop = new double[2]; PortPressureDrop = new double[2]; TotalPressureDrop = new double[2];
-            PortVelocity = new double[2];
             for (int i = 0; i < 2; i++)
             {
                 foreach (ChannelStep step in Topology.ChannelSteps) ChannelPressureDrop[i] += step.FluidElements[i].LocalPressureDrop;
                 PortPressureDrop[i] = outputspc.Extra.PortPressureDrop[i] * 1000.0;
-                PortVelocity[i] = outputspc.Extra.PortVelocity[i];
                 TotalPressureDrop[i] = ChannelPressureDrop[i] + PortPressureDrop[i];
             }
             SetMissingValues(new double[] { pressureinlet1, pressureinlet2 },
