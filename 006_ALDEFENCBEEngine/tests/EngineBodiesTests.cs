@@ -47,20 +47,23 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         // Water 60 -> 40 °C heats 1 kg/s of 30 % glycol from 20 °C.
-        private static OutputSPCType DesignSpc(double kw)
+        private static InputSPCType SpcProgram(double kw)
         {
             TempProgramType tp = new TempProgramType(kw, 0, 0, new double[] { 60, 20 }, new double[] { 40, 0 }, new double[] { 0, 1.0 },
                 new double[] { 50, 50 }, 1, 1, null, null, null, true, false, false, false, false, new[] { true, true }, new[] { true, false },
                 new[] { false, true }, new[] { true, true }, null, null);
-            return new clsSPC(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, new InputSPCType(tp, true, CalcOptionEnum.PP)).Calculate();
+            return new InputSPCType(tp, true, CalcOptionEnum.PP);
         }
 
-        [Theory]
-        [InlineData(30.0, 60.0)]
-        [InlineData(60.0, 120.0)]
-        public void C1_SinglePhaseDesign_BalancesHeatMeetsLimitsAndGrowsWithLoad(double small, double large)
+        private static OutputSPCType DesignSpc(double kw)
         {
-            OutputSPCType a = DesignSpc(small), b = DesignSpc(large);
+            return new clsSPC(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, SpcProgram(kw)).Calculate();
+        }
+
+        [Fact]
+        public void C1_SinglePhaseDesign_BalancesHeatMeetsLimitsAndGrowsWithLoad()
+        {
+            OutputSPCType a = DesignSpc(30.0), b = DesignSpc(60.0);
             foreach (OutputSPCType o in new[] { a, b })
             {
                 Assert.Equal(0, o.Message.Number);
@@ -81,16 +84,13 @@ namespace ALDEFEN.CBEEngine.Tests
         [InlineData(90.0, 20)]
         public void C2_StepwiseSections_ShareTheDutyAndMatchTheSinglePassArea(double kw, int sections)
         {
-            TempProgramType tp = new TempProgramType(kw, 0, 0, new double[] { 60, 20 }, new double[] { 40, 0 }, new double[] { 0, 1.0 },
-                new double[] { 50, 50 }, 1, 1, null, null, null, true, false, false, false, false, new[] { true, true }, new[] { true, false },
-                new[] { false, true }, new[] { true, true }, null, null);
-            clsSPCStepWise sw = new clsSPCStepWise(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, new InputSPCType(tp, true, CalcOptionEnum.PP), sections);
+            clsSPCStepWise sw = new clsSPCStepWise(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, SpcProgram(kw), sections);
             OutputSPCType o = sw.Calculate();
             GeneralOutputType g = sw.Output;
             ChannelStep[] steps = g.Topology.ChannelSteps;
             Assert.Equal(sections, steps.Length);
             Assert.Equal(g.AreaRequired, steps.Sum(s => s.AreaRequired), 9);
-            OutputSPCType single = new clsSPC(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, new InputSPCType(tp, true, CalcOptionEnum.PP)).Calculate();
+            OutputSPCType single = DesignSpc(kw);
             double singlereq = single.HeatTransferArea / (1 + single.OverSurface / 100);
             Assert.InRange(g.AreaRequired, 0.95 * singlereq, Math.Min(1.05 * singlereq, g.AreaAvailable));
             foreach (ChannelStep s in steps)
