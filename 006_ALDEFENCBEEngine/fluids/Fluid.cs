@@ -384,18 +384,11 @@ namespace ALDEFEN.Fluids
         public double ChargeFactor { get { return result.StretchFactor; } }
         /// <summary>Mass flux in the channel, kg/(m² s).</summary>
         public double MassFlux { get { return result.MassFlux; } }
-        /// <summary>Mean velocity in the channel, m/s.</summary>
-        public double Velocity { get { return result.MassFlux / DensityMass; } }
 
-        /// <summary>Friction factor: n = 1 Fanning, 2 twice Fanning, 3 Darcy (four times Fanning).</summary>
+        /// <summary>Friction factor: n = 1 Fanning, 3 Darcy (four times Fanning).</summary>
         public double FricFactorMulti(int n)
         {
-            switch (n)
-            {
-                case 1: return result.Fanning;
-                case 2: return 2 * result.Fanning;
-                default: return 4 * result.Fanning;
-            }
+            return n == 1 ? result.Fanning : 4 * result.Fanning;
         }
         #endregion
     }
