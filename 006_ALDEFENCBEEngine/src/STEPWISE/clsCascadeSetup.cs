@@ -22,7 +22,7 @@ namespace ALDEFEN.CBEEngine.STEPWISE
         /// inputs cannot describe a cascade.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
-        public bool InitializeRating()
+        private bool InitializeRating()
         {
             ContinueCalculation = false;
             try
