@@ -60,13 +60,6 @@ namespace ALDEFEN.CBEEngine.GENERAL
             return v;
         }
 
-        /// <summary>Dew pressure at tc °C, Pa.</summary>
-        internal static double DewPressure(Fluid f, double tc) { return f.DewPressure(tc + Kelvin); }
-        /// <summary>Bubble temperature at p Pa, °C.</summary>
-        internal static double BubbleT(Fluid f, double p) { return f.BubbleTemperature(p) - Kelvin; }
-        /// <summary>Dew temperature at p Pa, °C.</summary>
-        internal static double DewT(Fluid f, double p) { return f.DewTemperature(p) - Kelvin; }
-
         /// <summary>
         /// Temperature (°C) at which the liquid of Liquid(f, t) has enthalpy h J/kg (Newton steps on
         /// its specific heat, starting from tguess °C).
