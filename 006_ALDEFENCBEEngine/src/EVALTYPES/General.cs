@@ -100,13 +100,12 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
             public CBEGeometry(int modelid)
             {
                 DataRow drModel = DataExchange.Row("Models", "ModelID", modelid);
-                ModelID = modelid;
                 ModelName = Convert.ToString(drModel["ModelName"], CultureInfo.InvariantCulture);
-                CBEID = Convert.ToInt32(drModel["CBEID"], CultureInfo.InvariantCulture);
+                int intCBEID = Convert.ToInt32(drModel["CBEID"], CultureInfo.InvariantCulture);
                 NoOfPlates = Convert.ToInt32(drModel["NoOfPlates"], CultureInfo.InvariantCulture);
                 Configuration = Convert.ToString(drModel["Configuration"], CultureInfo.InvariantCulture);
                 ChannelIDs = new[] { Convert.ToInt32(drModel["HotChannelID"], CultureInfo.InvariantCulture), Convert.ToInt32(drModel["ColdChannelID"], CultureInfo.InvariantCulture) };
-                PlateRow = DataExchange.Row("CBE", "ID", CBEID);
+                PlateRow = DataExchange.Row("CBE", "ID", intCBEID);
                 FlowWidth = DataExchange.ConvertToDouble(PlateRow["FlowWidth"]);
                 Dh = DataExchange.ConvertToDouble(PlateRow["Dh"]);
                 PlateThickness = DataExchange.ConvertToDouble(PlateRow["PlateThickness"]);
@@ -119,9 +118,7 @@ namespace ALDEFEN.CBEEngine.EVALTYPES
                 for (int i = 0; i < 2; i++) ChannelRows[i] = DataExchange.Row("Channels", "ChannelID", ChannelIDs[i]);
             }
 
-            public int ModelID { get; private set; }
             public string ModelName { get; private set; }
-            public int CBEID { get; private set; }
             public int NoOfPlates { get; private set; }
             public string Configuration { get; private set; }
             /// <summary>Channel IDs of the hot [0] and cold [1] side.</summary>
