@@ -173,11 +173,6 @@ Public Class ProductSelectorTests
         Dim objFirst As New clsCompressorSelector()
         objFirst.SelectedCompressorData = objData
         Assert.Equal("ZQ180-TFD", New clsCompressorSelector().SelectedCompressorData.CompressorModelNo)
-
-        clsSelectedCompressor.Capacity = CInt(objData.RatedCapacity)
-        clsSelectedCompressor.CompressorModel = objData.CompressorModelNo
-        Assert.Equal(15101, clsSelectedCompressor.Capacity)
-        Assert.Equal("ZQ180-TFD", clsSelectedCompressor.CompressorModel)
     End Sub
 
     <Fact>

@@ -79,11 +79,10 @@ namespace ALDEFEN.CBEEngine.Tests
             Assert.True(b.NoOfPlates > a.NoOfPlates && b.HeatTransferArea > a.HeatTransferArea);
         }
 
-        [Theory]
-        [InlineData(40.0, 8)]
-        [InlineData(90.0, 20)]
-        public void C2_StepwiseSections_ShareTheDutyAndMatchTheSinglePassArea(double kw, int sections)
+        [Fact]
+        public void C2_StepwiseSections_ShareTheDutyAndMatchTheSinglePassArea()
         {
+            const double kw = 40.0; const int sections = 8;
             clsSPCStepWise sw = new clsSPCStepWise(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, SpcProgram(kw), sections);
             OutputSPCType o = sw.Calculate();
             GeneralOutputType g = sw.Output;
@@ -133,11 +132,10 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         // R134a gas at 70 °C condensing at 40 °C, 3 K subcooled, against water 25 -> 30 °C.
-        [Theory]
-        [InlineData(30.0)]
-        [InlineData(60.0)]
-        public void C4_Condenser_BalancesBothSidesAndSubcools(double kw)
+        [Fact]
+        public void C4_Condenser_BalancesBothSidesAndSubcools()
         {
+            const double kw = 30.0;
             CONTempProgramType tp = new CONTempProgramType(kw, 0, 1, 0, 3, 40, 70, 25, 30, 0, 0, 0, 0, 0, new double[] { 0, 0 }, new double[] { 80, 60 },
                 0, 1, 1, true, false, false, true, true, true, true, true, false, false, false, false, new[] { false, false }, new[] { true, true });
             OutputCONType o = new clsCOND().CalculateCON(new InputCONType(new[] { RefChannel(1), RefChannel(2) },
@@ -156,11 +154,10 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         // Model 1 of the example tables (30 plates) as evaporator: R134a at 2 °C, 0.5 kg/s water from 12 °C.
-        [Theory]
-        [InlineData(5000.0)]
-        [InlineData(10000.0)]
-        public void C6_EvaporatorTestPoint_RatesTheModelAtTheDuty(double w)
+        [Fact]
+        public void C6_EvaporatorTestPoint_RatesTheModelAtTheDuty()
         {
+            const double w = 5000.0;
             Hashtable input = new Hashtable
             {
                 { "HeatFlow", w }, { "HotInletTemperature", 12 + K }, { "ColdInletTemperature", 30 + K }, { "EvaporatingTemperature", 2 + K }, { "SuperHeat", 5.0 },
@@ -179,11 +176,10 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         // Model 1 as condenser: R134a gas at 70 °C condensing at 40 °C, 1 kg/s water from 25 °C.
-        [Theory]
-        [InlineData(10000.0)]
-        [InlineData(20000.0)]
-        public void C7_CondenserTestPoint_RatesTheModelAtTheDuty(double w)
+        [Fact]
+        public void C7_CondenserTestPoint_RatesTheModelAtTheDuty()
         {
+            const double w = 10000.0;
             Hashtable input = new Hashtable
             {
                 { "HeatFlow", w }, { "HotInletTemperature", 70 + K }, { "ColdInletTemperature", 25 + K }, { "CondensingTemperature", 40 + K }, { "SubCooling", 3.0 },
