@@ -983,7 +983,7 @@ Public Class clsPSSLogic
     ''' <summary>
     ''' Copies its arguments into fields and runs one pass. "lt" loads the bin lists and the LT
     ''' coefficient rows, then runs the LT power step. "mt" stores the MT rows and runs the two MT
-    ''' steps. Results are left in fields.
+    ''' steps. Returns the pass's power rounded to 1 decimal; other results are left in fields.
     ''' </summary>
     Public Function CalcGraphParameters_BoosterPSS(ByVal _strCountry As String, ByVal _strCity As String, ByVal _strState As String, ByVal _dblDesignLoad As Double, ByVal _strSystem As String, ByVal _strRef As String, ByVal _strAppTemp As String, ByVal _Te As Double, ByVal _MinCondTemp As Double, ByVal _dblDeltaT As Double, ByVal _Subcooling As Double, ByVal _sprHeat As Double, ByVal _usrevapSuperHeat As Double, ByVal _leakRate As Double, ByVal _refCharge As Double, ByVal _egf As Double, ByVal _condFanPwr As Double, ByVal _pumpPwr As Double, ByVal _NonUsefulSH As Double, ByVal _SubCritical As Double, ByVal _TransCritical As Double, ByVal _GasCooler As Double, ByVal _FlashTankP As Double, ByVal ArrBinHrs() As String, ByVal ArrBaseCompressorCoeffData() As String) As String
         Dim strError As String
@@ -1069,6 +1069,7 @@ Public Class clsPSSLogic
                 Fill_BoosterCalMTh2a()
                 dblResult = Fill_BoosterCalMTh2a_tmp()
             End If
+            CalcGraphParameters_BoosterPSS = Math.Round(dblResult, 1)
 
 exit_function:
         Catch ex As Exception

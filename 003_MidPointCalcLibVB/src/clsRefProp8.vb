@@ -2480,7 +2480,7 @@ Err_Router:
                 Return ("NA")
             Else
                 If units = "E" Then
-                    tcx1 = dbltcx * 1000.0
+                    tcx1 = dbltcx
                     Return UnitConversion.UnitConvert(tcx1, UConversion.WMK_To_BTUHFtF, 9)
                 Else
                     ' W/(m·K) × 1000 gives mW/(m·K): 0.085 becomes 85.

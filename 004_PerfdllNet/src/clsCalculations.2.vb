@@ -701,6 +701,8 @@ Partial Public Class clsCalculations
                 Flow_empir = 95 ' set flow eff at a maximum value of 95 
             End If
 
+            blnIsMetricForDischargeTemp = UseMetric
+            MFUnitsForDischargeTemp = MFUnits
             If UseMetric = True Then
                 ' Only watts and kcal/hr are accepted. Other capacity units return the error
                 ' result.
@@ -728,9 +730,6 @@ Partial Public Class clsCalculations
                 End Select
 
                 answerstring_(5) = myRound(objclsRefrigProps.Cnvrt(EER_, "EERtoCOP"), 4, RoundingMethod)
-
-                blnIsMetricForDischargeTemp = UseMetric
-                MFUnitsForDischargeTemp = MFUnits
 
                 If blnIncDLT = True And blnFromRatingTable = True Then
                     answerstring_(6) = CalcDischargeTemp_(refr, Te, Tc, RG_Gas, SC, answerstring_(4), answerstring_(1), answerstring_(2), ProdType, AmbientTemp, AppCode, Model, False, 0, 0, 0, 0)

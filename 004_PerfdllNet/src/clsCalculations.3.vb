@@ -575,6 +575,8 @@ Partial Public Class clsCalculations
                     CC_Mass = 95
                 End If
 
+                blnIsMetricForDischargeTemp = UseMetric
+                MFUnitsForDischargeTemp = MFUnits
                 'if metric then convert
                 If UseMetric = True Then
                     ' CapUnits must be "watts" or "kcal/hr" and MFUnits must be "g/s" or "kg/hr",
@@ -601,10 +603,6 @@ Partial Public Class clsCalculations
                     End Select
                     PerfVals(5) = myRound(objclsRefrigProps.Cnvrt(EERatUE, "EERtoCOP"), 4, RoundingMethod)
 
-                    ' These public fields are written only on metric calls, so after an English
-                    ' call they keep the last metric values.
-                    blnIsMetricForDischargeTemp = UseMetric
-                    MFUnitsForDischargeTemp = MFUnits
                     ' Discharge temperature replaces CC_Mass only when both flags are True. It is
                     ' fed the already rounded outputs 4, 1 and 2.
                     If blnIncDLT = True And blnFromRatingTable = True Then 'need to calc disch temp separately for metric and english

@@ -307,6 +307,8 @@ Partial Public Class clsCalculations
             CalcRec(2) = myRound(Tdis, 9, RoundingMethod)
             CalcRec(3) = myRound(Power, 12, RoundingMethod)
 
+            blnIsMetricForDischargeTemp = UseMetric
+            MFUnitsForDischargeTemp = MFUnits
             If UseMetric = True Then
                 If CalcRec(0) <> 3 Then
                     CalcRec(0) = 1
@@ -353,9 +355,6 @@ Partial Public Class clsCalculations
                 End If
                 CalcRec(17) = System.Math.Round(objclsRefrigProps.Cnvrt(DischTempBasedOnSat, "FtoC"), 1)
                 CalcRec(19) = System.Math.Round(DischHT, 1)
-
-                blnIsMetricForDischargeTemp = UseMetric
-                MFUnitsForDischargeTemp = MFUnits
 
                 ' This replaces field 6 with the discharge temperature. It needs fields 1, 2, 4,
                 ' 9, 11 and 17 already filled and converted, so it must stay after them.

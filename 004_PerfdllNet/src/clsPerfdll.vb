@@ -578,7 +578,7 @@ strReturn:
     End Function
     Public Function Quality(ByVal P As Double, ByVal E As Double, ByVal refr As String) As Double
         If blnMetricUnits Then
-            E = E
+            E = objclsRefrigProps.Cnvrt(E, "KJKGtoBTULB")
             P = objclsRefrigProps.Cnvrt(P, "PAtoPSI")
             P = P * 100 * 1000
         End If
