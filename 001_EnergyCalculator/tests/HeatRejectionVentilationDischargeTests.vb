@@ -94,6 +94,10 @@ Public Class HeatRejectionVentilationDischargeTests
         Dim dblHermetic As Double = CDbl(objDLT.CalcDischargeTemp_Hermetic("R404A", 20, 110, 65, 250, 1743))
         Assert.InRange(dblScroll, dblIsentropic + 5, dblIsentropic + 60)
         Assert.InRange(dblHermetic, dblIsentropic + 5, dblIsentropic + 60)
+        ' The discus D3M-0500-TFD (RR20101) at 20/110 with its rated power and mass flow, and the vapour-injected
+        ' ZV20L-TFD (RR30101) at -25/105 injecting 50 lb/h at 70 psig (SIT 29 F): both ratings are found in CPSEC.
+        Assert.InRange(CDbl(objDLT.CalcDischargeTemp("R-404A", 20, 110, 65, 15, 1508, 73760, 11618, "RR20101")), dblIsentropic + 5, dblIsentropic + 60)
+        Assert.InRange(CDbl(objDLT.CalcDischargeTemp("R-404A", -25, 105, 65, 15, 188, 12056, 2652, "RR30101", True, 29, 10, 50, 70)), 180.0, 260.0)
 
         objEngine.SetRefrigerant("R744")
         Dim dblTrans As Double = objDLT.calcCO2DischargeTemp(20, 40, 5000, 500, 1300)
