@@ -10,9 +10,10 @@ namespace ALDEFEN.CBEEngine.Example
     {
         /// <summary>
         /// A 41-plate cascade exchanger: R717 evaporating at -10 °C (primary, liquid from 30 °C, 5 K
-        /// superheat) against R744 condensing at -5 °C (secondary, gas at 20 °C, 2 K subcooling).
+        /// superheat) against R744 condensing at -5 °C (secondary, gas at 20 °C, 2 K subcooling);
+        /// tvap gives another evaporating temperature, °C.
         /// </summary>
-        public static clsCascade Cascade(double heatload)
+        public static clsCascade Cascade(double heatload, double tvap = -10)
         {
             ChannelInfoType[] channels = new ChannelInfoType[2];
             for (int i = 0; i < 2; i++)
@@ -36,7 +37,7 @@ namespace ALDEFEN.CBEEngine.Example
             cbe.Max_Avg_Friction = 1000.0;
 
             // heat load W, Xin1, TLiqExp °C, Xout1, Xin2, Xout2, Tvap °C, Tcon °C, Tsh K, Tsc K, Tin2 °C, flows, plates, units
-            CascadeInputType input = new CascadeInputType(heatload, 0, 30, 1, 0, 0, -10, -5, 5, 2, 20, null, null, 41, 1);
+            CascadeInputType input = new CascadeInputType(heatload, 0, 30, 1, 0, 0, tvap, -5, 5, 2, 20, null, null, 41, 1);
             input.PlateEffectiveArea = 0.25;
             input.dpvRingDefault = 5000;
             input.dpCompressDefault = 2000;

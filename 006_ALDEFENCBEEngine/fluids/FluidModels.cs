@@ -129,6 +129,7 @@ namespace ALDEFEN.Fluids
         public double Tc, Pc, Omega, M;          // K, Pa, -, kg/mol
         public double Cp300, dCp;                // ideal-gas cp = Cp300 + dCp (T - 300), J/(mol K)
         public double Zra = double.NaN;          // Rackett parameter where the acentric-factor estimate is poor
+        public double LamF = 1.0;                // liquid conductivity over the Sato-Riedel estimate where that is poor
 
         public Component(string name, double tc, double pcMPa, double omega, double mgmol, double cp300, double dcp)
         {
@@ -141,15 +142,16 @@ namespace ALDEFEN.Fluids
     /// no interaction parameters) with linear ideal-gas heat capacities. Saturation of blends by
     /// bubble and dew point iterations (fugacity equality), so blends show their glide. Liquid density
     /// by the Rackett equation, transport properties by corresponding states (Letsou-Stiel and
-    /// Yoon-Thodos viscosity, Sato-Riedel and modified Eucken conductivity). Enthalpy reference:
-    /// 200 kJ/kg for saturated liquid at 0 °C.
+    /// Yoon-Thodos viscosity, Sato-Riedel and modified Eucken conductivity). Sato-Riedel is low for
+    /// hydrogen-bonded ammonia and for CO2 (no liquid at 1 atm): their liquid conductivity is scaled
+    /// (LamF) to the saturated liquid at 0 °C. Enthalpy reference: 200 kJ/kg for saturated liquid at 0 °C.
     /// </summary>
     internal sealed class CubicModel : FluidModel
     {
         private readonly Component[] comp;
         private readonly double[] z;             // overall mole fractions
         private readonly double[] ac, bi, kappa;
-        private readonly double tcm, pcm, omm, zra, tb;
+        private readonly double tcm, pcm, omm, zra, tb, lamf;
         private double hoffset;
         private readonly Dictionary<long, double> cache = new Dictionary<long, double>();
 
@@ -172,6 +174,7 @@ namespace ALDEFEN.Fluids
                 MolarMass += z[i] * comp[i].M;
                 tcm += z[i] * comp[i].Tc; pcm += z[i] * comp[i].Pc; omm += z[i] * comp[i].Omega;
                 zra += z[i] * (double.IsNaN(comp[i].Zra) ? 0.29056 - 0.08775 * comp[i].Omega : comp[i].Zra);
+                lamf += z[i] * (comp[i].LamF - 1);
             }
             tb = BubbleT(101325.0);
             hoffset = 0;
@@ -418,7 +421,7 @@ namespace ALDEFEN.Fluids
             if (RootIsLiquid(T, P, liquid))
             {
                 double tr = Math.Min(T / tcm, 0.99), tbr = tb / tcm;
-                return 1.11 / Math.Sqrt(MolarMass * 1000) * (3 + 20 * Math.Pow(1 - tr, 2.0 / 3)) / (3 + 20 * Math.Pow(1 - tbr, 2.0 / 3));
+                return (1 + lamf) * 1.11 / Math.Sqrt(MolarMass * 1000) * (3 + 20 * Math.Pow(1 - tr, 2.0 / 3)) / (3 + 20 * Math.Pow(1 - tbr, 2.0 / 3));
             }
             double cv = IdealCp(T) - R;
             return Mu(T, P, false) / MolarMass * cv * (1.32 + 1.77 * R / cv);
@@ -437,8 +440,8 @@ namespace ALDEFEN.Fluids
             { "R125",    new Component("R125",    339.17, 3.6177, 0.3052, 120.02, 95.0, 0.22) },
             { "R143A",   new Component("R143A",   345.86, 3.7610, 0.2615,  84.04, 79.0, 0.19) },
             { "R22",     new Component("R22",     369.30, 4.9900, 0.2208,  86.47, 57.0, 0.12) },
-            { "R744",    new Component("R744",    304.13, 7.3773, 0.2239,  44.01, 37.1, 0.040) },
-            { "R717",    new Component("R717",    405.40, 11.333, 0.2560,  17.03, 35.6, 0.035) { Zra = 0.2465 } },
+            { "R744",    new Component("R744",    304.13, 7.3773, 0.2239,  44.01, 37.1, 0.040) { LamF = 1.22 } },
+            { "R717",    new Component("R717",    405.40, 11.333, 0.2560,  17.03, 35.6, 0.035) { Zra = 0.2465, LamF = 2.25 } },
             { "R290",    new Component("R290",    369.89, 4.2512, 0.1521,  44.10, 73.6, 0.21) },
             { "R1234YF", new Component("R1234YF", 367.85, 3.3822, 0.2760, 114.04, 99.0, 0.20) },
             { "R1234ZE", new Component("R1234ZE", 382.51, 3.6349, 0.3130, 114.04, 98.0, 0.20) },

@@ -130,6 +130,8 @@ namespace ALDEFEN.CBEEngine.Tests
             Assert.Equal(7.0, o.OutletTemp[dual ? 2 : 0], 2);
             Assert.Equal(p / 1000, o.VapPressure, 3);
             Assert.True(o.OverSurface >= 10 && o.PressureDrop[0] > 0 && o.PressureDrop[1] > 0 && o.U_clean > o.U_Required);
+            tp.SuperHeating = 12;   // refrigerant out at 14 °C against water in at 12 °C: crossed, no design
+            if (!dual) Assert.False(new clsVAP().CalculateVAP(input).Exist);
         }
 
         // R134a gas at 70 °C condensing at 40 °C, 3 K subcooled, against water 25 -> 30 °C.
@@ -153,6 +155,9 @@ namespace ALDEFEN.CBEEngine.Tests
             Assert.Equal(3.0, o.SubCooling, 2);
             Assert.InRange(o.OutletTemp[0], 30, 40);
             Assert.True(o.OverSurface >= 0 && o.PressureDrop[0] > 0 && o.PressureDrop[1] > 0 && o.CondensingPressureOut < p / 1000);
+            tp.SubCooling = 12; tp.EWT = 30; tp.LWT = 35;   // liquid out at 28 °C against water in at 30 °C: crossed, no design
+            Assert.False(new clsCOND().CalculateCON(new InputCONType(new[] { RefChannel(1), RefChannel(2) },
+                new[] { new Fluid("R134a"), new Fluid("WATER"), null }, tp, RefPlate(), new PortInfoType(), null, true, 15)).Exist);
         }
 
         // Model 1 of the example tables (30 plates) as evaporator: R134a at 2 °C, 0.5 kg/s water from 12 °C.

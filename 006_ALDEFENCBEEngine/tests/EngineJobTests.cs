@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Data;
+using System.Linq;
 using ALDEFEN.CBEEngine.CBESPC;
 using ALDEFEN.CBEEngine.Example;
 using ALDEFEN.CBEEngine.EVALTYPES;
@@ -29,16 +30,25 @@ namespace ALDEFEN.CBEEngine.Tests
             double p1 = nh3.DewPressure(-10 + K);
             nh3.TP(nh3.DewTemperature(p1) + 5, p1); double h1out = nh3.Enthalpy;
             Assert.Equal(100000.0, o["PrimaryMassFlow"] * (h1out - h1in), 0);
+            nh3.TQ(K, 0); Assert.InRange(nh3.ThermalConductivity, 0.52, 0.56);   // saturated liquid at 0 °C
             // Circuit 2: CO2 gas at 20 °C condensing at -5 °C, 2 K subcooled.
             var co2 = new Fluid("R744");
             double p2 = co2.DewPressure(-5 + K);
             co2.TP(20 + K, p2); double h2in = co2.Enthalpy;
             co2.TP(co2.BubbleTemperature(p2) - 2, p2); double h2out = co2.Enthalpy;
             Assert.Equal(100000.0, o["SecondaryMassFlow"] * (h2in - h2out), 0);
+            co2.TQ(K, 0); Assert.InRange(co2.ThermalConductivity, 0.10, 0.12);
             Assert.True(o["AreaRequired"] > 0 && o["HTCHot"] > 500 && o["HTCCold"] > 500);
             // Every step sees a positive mean temperature difference between its nodes.
             foreach (ChannelStep step in cascade.CascadeTopology.ChannelSteps)
                 Assert.InRange(step.LMTD, 0.1, 40.0);
+            // A warning for each step and side whose friction per plate area (0.25 m²) exceeds Max_Avg_Friction (1000).
+            Assert.Equal(o.Count(kv => kv.Key.Contains("_AvgFriction_Step_") && kv.Value / 0.25 > 1000.0), cascade.CascadeWarnings.Count);
+            Assert.NotEmpty(cascade.CascadeWarnings);
+            // Ammonia evaporating at 0 °C cannot cool CO2 condensing at -5 °C: no area does it.
+            clsCascade crossed = ExampleData.Cascade(100000.0, 0.0);
+            crossed.CalculateRating();
+            Assert.Equal(double.PositiveInfinity, crossed.OutputCascade["AreaRequired"]);
         }
 
         [Fact]

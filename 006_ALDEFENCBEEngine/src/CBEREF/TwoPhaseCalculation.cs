@@ -424,9 +424,10 @@ namespace ALDEFEN.CBEEngine.CBEREF
         internal double LMTD(double Tv1, double Tv2, double Tc1, double Tc2)
         {
             // Log-mean of the end differences Tv1-Tc1 and Tv2-Tc2 (the caller pairs the temperatures
-            // met at each end of the zone).
-            double dt1 = System.Math.Abs(Tv1 - Tc1), dt2 = System.Math.Abs(Tv2 - Tc2);
-            if (dt1 <= 0 || dt2 <= 0) return 0;
+            // met at each end of the zone); differences of opposite sign (crossed) give 0.
+            double dt1 = Tv1 - Tc1, dt2 = Tv2 - Tc2;
+            if (dt1 * dt2 <= 0) return 0;
+            dt1 = System.Math.Abs(dt1); dt2 = System.Math.Abs(dt2);
             if (System.Math.Abs(dt1 - dt2) < 1e-9 * System.Math.Max(dt1, 1.0)) return dt1;
             return (dt1 - dt2) / System.Math.Log(dt1 / dt2);
         }

@@ -92,8 +92,10 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             // infinity.
             Rf = 1 / ((Arequired / Aavaliable - 1) * (1 / OutputCascade["HTCHot"] + 1 / OutputCascade["HTCCold"] + WallResistance));
 
-            // Runs last because it copies Rf and both area values into OutputCascade.
+            // Runs after Rf because it copies Rf and both area values into OutputCascade.
             this.setBoundaryValues();
+            // Reads the per-step friction and DiffCapacityRate that setBoundaryValues leaves.
+            this.CasacadeWarnings();
         }
 
         [MethodImpl(MethodImplOptions.NoInlining)]

@@ -237,11 +237,15 @@ namespace ALDEFEN.CBEEngine.STEPWISE
             return Topology.ChannelSteps[0].FluidElements[0].f_CBE(Re, ChannelInfo[0], CBEInfo);
         }
 
-        /// <summary>Mean temperature difference of a step (positive, K).</summary>
+        /// <summary>
+        /// Mean temperature difference of a step (positive, K): the secondary must be above the primary
+        /// at both ends, else 0 as for a zero difference.
+        /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
         private double LMTDRate(int step)
         {
-            return Math.Abs(Topology.ChannelSteps[step].MTD());
+            ChannelStep s = Topology.ChannelSteps[step];
+            return s.DT1(true) < 0 && s.DT2(true) < 0 ? -s.MTD() : 0.0;
         }
     }
 }
