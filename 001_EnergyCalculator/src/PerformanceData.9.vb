@@ -140,8 +140,8 @@ Partial Public Class PerformanceData
 
             VI = CommonUtility.clsCommonUtility.objPerfDll.Vapor_Vol_(RefType.Split("-"c).GetValue(0).ToString, ReturnGasTemp, PressEvap) 'Specific Volume
 
-            ' Vapour enthalpy is taken at Te minus the superheat, at the evaporating pressure.
-            HI1 = CommonUtility.clsCommonUtility.objPerfDll.Enthalpy_V_(RefType.Split("-"c).GetValue(0).ToString, Val(PerfConditions.Te - EvapSuperheat), PressEvap) ' Enthalpy at Evpoarator saturation
+            ' Vapour enthalpy at the useful superheat: Te plus the superheat, at the evaporating pressure.
+            HI1 = CommonUtility.clsCommonUtility.objPerfDll.Enthalpy_V_(RefType.Split("-"c).GetValue(0).ToString, Val(PerfConditions.Te + EvapSuperheat), PressEvap) ' Enthalpy at the useful superheat
 
             RetTable = CommonUtility.clsCommonUtility.objPerfDll.CalcCustCap_FE(RefType.Split("-"c).GetValue(0).ToString, PerfConditions.Te, PerfConditions.Tc,
                                                                                 ReturnGasTemp, PerfConditions.SubcoolingTemp,

@@ -209,7 +209,7 @@ Public Class clsCalculateIsentropicEfficiency_VI
         ' assignment.
         EvaporatorTemperature = IIf(CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Standard, EvaporatorTemperature, CommonUtility.UnitConversion.UnitConvert(EvaporatorTemperature, CommonUtility.UConversion.Temperature, 0))
         CondensingTemperature = IIf(CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Standard, CondensingTemperature, CommonUtility.UnitConversion.UnitConvert(CondensingTemperature, CommonUtility.UConversion.Temperature, 0))
-        SaturatedInjectionTemp = IIf(CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Standard, SaturatedInjectionTemp, CommonUtility.UnitConversion.UnitConvert(SaturatedInjectionTemp, CommonUtility.UConversion.Temperature, 1))
+        SaturatedInjectionTemp = IIf(CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Standard, SaturatedInjectionTemp, CommonUtility.UnitConversion.UnitConvert(SaturatedInjectionTemp, CommonUtility.UConversion.Temperature, 0))
         EconomizerSuperheat = IIf(CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Standard, EconomizerSuperheat, CommonUtility.UnitConversion.UnitConvert(EconomizerSuperheat, CommonUtility.UConversion.TemperatureDifference, 0))
         ReturnGasTemp = IIf(CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Standard, ReturnGasTemp, CommonUtility.UnitConversion.UnitConvert(ReturnGasTemp, CommonUtility.UConversion.Temperature, 0))
 

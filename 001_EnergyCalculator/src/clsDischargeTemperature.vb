@@ -266,7 +266,7 @@ Public Class clsDischargeTemperature
                 EvapTemp = (EvapTemp * 9 / 5) + 32
 
                 dblRG = (dblRG * 9 / 5) + 32
-                dblOPtGasCoolerPress = UnitConversion.UnitConvert(dblOPtGasCoolerPress, CommonUtility.UConversion.Pressure, 1)
+                dblOPtGasCoolerPress = UnitConversion.UnitConvert(dblOPtGasCoolerPress, CommonUtility.UConversion.Pressure, 2)
             End If
 
             Dim dblMyEvapPressure As Double
@@ -399,7 +399,7 @@ Public Class clsDischargeTemperature
         dblEvapTemp = CommonUtility.UnitConversion.UnitConvert(dblEvapTemp, CommonUtility.UConversion.Temperature, 0)
         dblCondTemp = CommonUtility.UnitConversion.UnitConvert(dblCondTemp, CommonUtility.UConversion.Temperature, 0)
         dblRG = CommonUtility.UnitConversion.UnitConvert(dblRG, CommonUtility.UConversion.Temperature, 0)
-        dblRefrigerantMassFlowRate = CommonUtility.UnitConversion.UnitConvert(dblRefrigerantMassFlowRate, CommonUtility.UConversion.Lb_Hr, 0)
+        dblRefrigerantMassFlowRate = CommonUtility.UnitConversion.UnitConvert(dblRefrigerantMassFlowRate, If(CommonUtility.clsCommonUtility.UUnitMassFlow.ToLower().Contains("kg/hr"), CommonUtility.UConversion.Kg_Hr, CommonUtility.UConversion.Lb_Hr), 0)
 
       End If
 

@@ -34,8 +34,8 @@ Public Class clsMechanicalRoomVentilation
             Dim dblSystemTCap As Integer
             ' The library field is stored as an Integer, so any fraction is rounded off. A failed
             ' lookup returns Nothing, which becomes 0, and the method then returns 0. True loads
-            ' non-metric envelopes and calls the non-CO2 paths with metric off, so dblTe and dblTc
-            ' are read on the English scale.
+            ' non-metric envelopes and calls the engine with metric off, so dblTe and dblTc are
+            ' read on the English scale.
             dblSystemTCap = GetCapacity_Power_EER(dblTe, dblTc, strRatingRefNo, strRefrigerant, True)
             dblPowerPerSquareFoot = (-0.01704 * dblTc) + (0.0000561 * dblTc ^ 2) + 1.314
             dblSystemHeatTransferRate = dblSystemTCap * dblPowerPerSquareFoot
@@ -205,6 +205,14 @@ Public Class clsMechanicalRoomVentilation
                 FillResultBoxData(RatingRefNo, "", False)
             End If
             GetInputParamters()
+            If blnForceEnglish And clsCommonUtility.Unit = EnumUnit.Metric Then
+                ' The engine is called in English below, so the return gas (a superheat unless
+                ' constant return gas), subcooling and evaporator superheat taken from the metric
+                ' performance conditions are converted to F.
+                InputSystem.ReturnGasTemp = UnitConversion.UnitConvert(InputSystem.ReturnGasTemp, If(PerformanceData.GlobalPerfConditions.SuctionCondition = PerformanceData.enumSuctionCondition.ConstantReturnGas, UConversion.Temperature, UConversion.TemperatureDifference), 0)
+                InputSystem.Subcool = UnitConversion.UnitConvert(InputSystem.Subcool, UConversion.TemperatureDifference, 0)
+                InputSystem.EvapSuperHeat = UnitConversion.UnitConvert(InputSystem.EvapSuperHeat, UConversion.TemperatureDifference, 0)
+            End If
             TeString = EvapTemp
             TcString = CondTemp
             If PerformanceData.GlobalPerfConditions.IsCompressor Then
@@ -383,7 +391,7 @@ Public Class clsMechanicalRoomVentilation
                             pressure = UnitConversion.UnitConvert(PerformanceData.GlobalPerfConditions.DischPress, UConversion.Pressure, 2)
 
                         End If
-                        PerfValsResults = CommonUtility.clsCommonUtility.objPerfDll.PerfVals_CO2(InputSystem.TestedVolts, Convert.ToInt32(InputSystem.Frequency), UseVoltCodes, Convert.ToInt32(InputSystem.Phase), InputSystem.ProdType, Convert.ToDouble(InputSystem.RG_File), Convert.ToDouble(InputSystem.SH_File), InputSystem.ConstSuperHeat, TeString, TcString, Convert.ToDouble(InputSystem.ReturnGasTemp), Convert.ToDouble(InputSystem.ReturnGasTemp) + TeString, Convert.ToDouble(InputSystem.Subcool), InputSystem.PowerCoeff, InputSystem.CurrentCoeff, InputSystem.MFCoeff, Convert.ToDouble(InputSystem.EvapSuperHeat), InputSystem.EnvString, InputSystem.RestrictEnvString, PerformanceData.GlobalPerfConditions.IsTranscritical, pressure, CommonUtility.clsCommonUtility.UseMetric, CommonUtility.clsCommonUtility.UUnitCapacity, CommonUtility.clsCommonUtility.UUnitMassFlow, False)
+                        PerfValsResults = CommonUtility.clsCommonUtility.objPerfDll.PerfVals_CO2(InputSystem.TestedVolts, Convert.ToInt32(InputSystem.Frequency), UseVoltCodes, Convert.ToInt32(InputSystem.Phase), InputSystem.ProdType, Convert.ToDouble(InputSystem.RG_File), Convert.ToDouble(InputSystem.SH_File), InputSystem.ConstSuperHeat, TeString, TcString, Convert.ToDouble(InputSystem.ReturnGasTemp), Convert.ToDouble(InputSystem.ReturnGasTemp) + TeString, Convert.ToDouble(InputSystem.Subcool), InputSystem.PowerCoeff, InputSystem.CurrentCoeff, InputSystem.MFCoeff, Convert.ToDouble(InputSystem.EvapSuperHeat), InputSystem.EnvString, InputSystem.RestrictEnvString, PerformanceData.GlobalPerfConditions.IsTranscritical, pressure, False, CommonUtility.clsCommonUtility.UUnitCapacity, CommonUtility.clsCommonUtility.UUnitMassFlow, False)
                     Else
                         Dim StrProdType As String
                         StrProdType = InputSystem.ProdType

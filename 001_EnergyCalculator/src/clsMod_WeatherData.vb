@@ -288,11 +288,11 @@ Public Class clsMod_WeatherData
             Next
         Else
             Rs.Fields("Country").Value = Country
-            For i = 1 To 39
+            For i = 1 To 36
                 If Buckets(i) > 0 Then
-                    ' International labels are 15 lower than domestic ones: bucket 15 (15 to 20)
-                    ' goes to "0F Bin". Only nonzero buckets are written.
-                    privBucketLabels(i) = i * 5 - 75
+                    ' The same labels as the domestic ones, which ReadDB_Inter reads: bucket 15
+                    ' (15 to 20) goes to "15F Bin". Only nonzero buckets are written.
+                    privBucketLabels(i) = i * 5 - 60
                     Rs.Fields(Trim(Str(privBucketLabels(i)) & "F Bin")).Value = Buckets(i)
                 End If
             Next

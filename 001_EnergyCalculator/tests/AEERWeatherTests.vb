@@ -148,6 +148,9 @@ Public Class AEERWeatherTests
         Assert.Equal("Test Station", clsMod_WeatherData.City)
         Assert.Equal({-55, 244}, {objRead.BucketLabel(0), objRead.BucketData(0)})
         Assert.Equal({120, 243}, {objRead.BucketLabel(35), objRead.BucketData(35)})
+        ' The same bins written as an international site are read back under the same labels.
+        clsMod_WeatherData.Country = "Testland" : objWeather.SetDB(False, True, New ADODB.Connection()) : objRead.ReadDB_Inter("Testland", "", "Test Station")
+        Assert.Equal({244, 243}, {objRead.BucketData(11), objRead.BucketData(35)})   ' 0F and 120F bins
         objRead.ReadDB_Inter("USA", "AZ", "Phoenix")
         Assert.Equal(-7.0F, clsMod_WeatherData.TimeZone)
         Assert.Equal({1000, 7}, {objRead.BucketData(25), objRead.BucketData(35)})   ' 70F and 120F bins

@@ -74,6 +74,12 @@ Public Class HeatRejectionVentilationDischargeTests
         Assert.Equal(dblRoomHeat / (1.085 * 10), intForced10, 2.0)
         Assert.Equal(intForced10 / 2, intForced20, 1.0)
         Assert.Equal(dblRoomHeat / 5, objVent.CalculateNaturalConvectionMethod(20, 110, "RR10101"), 2.0)
+        ' A metric user (return gas 18.3 C, subcooling 8.3 K) gets the same air: Te and Tc are given in F.
+        clsCommonUtility.Unit = EnumUnit.Metric : clsCommonUtility.UseMetric = True : clsCommonUtility.objPerfDll.MetricUnits = True
+        PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions With {.IsCompressor = True, .ReturnGasTemp = 18.3333, .SubcoolingTemp = 8.3333}
+        Dim intNaturalSI As Integer = objVent.CalculateNaturalConvectionMethod(20, 110, "RR10101")
+        clsCommonUtility.Unit = EnumUnit.English : clsCommonUtility.UseMetric = False : clsCommonUtility.objPerfDll.MetricUnits = False
+        Assert.Equal(dblRoomHeat / 5, intNaturalSI, 2.0)
     End Sub
 
     ''' <summary>
@@ -101,6 +107,11 @@ Public Class HeatRejectionVentilationDischargeTests
         Assert.True(objDLT.calcCO2DischargeTemp(20, 40, 6000, 500, 1300) > dblTrans)
         Dim dblSub70 As Double = objDLT.calcCO2SubcriticalDischargeTemp(20, 70, 40, 70)
         Assert.True(dblSub70 > 80 AndAlso dblSub70 > objDLT.calcCO2SubcriticalDischargeTemp(20, 70, 40, 100))
+        ' SI: the same transcritical point in C, kg/h and bar (1300 psig = 90.645 bar absolute).
+        clsCommonUtility.Unit = EnumUnit.SI : clsCommonUtility.UUnitMassFlow = "kg/hr"
+        Dim dblTransSI As Double = objDLT.calcCO2DischargeTemp(-6.6667, 4.4444, 5000, 226.796, 90.645)
+        clsCommonUtility.Unit = EnumUnit.English : clsCommonUtility.UUnitMassFlow = "lbs/hr" : objEngine.MetricUnits = False
+        Assert.Equal((dblTrans - 32) / 1.8, dblTransSI, 0.2)
     End Sub
 
     ''' <summary>
@@ -111,11 +122,13 @@ Public Class HeatRejectionVentilationDischargeTests
     Public Sub S8_MetricUserStaysMetricAfterADischargeTemperature()
         Dim objDLT As New clsDischargeTemperature()
         Dim dblEnglish As Double = CDbl(objDLT.CalcDischargeTemp("R-404A", 20, 110, 65, 15, 250, 12378, 1743, "PS90101"))
+        Dim dblHermetic As Double = CDbl(objDLT.CalcDischargeTemp_Hermetic("R404A", 20, 110, 65, 250, 1743))
         Try
             clsCommonUtility.Unit = EnumUnit.SI : clsCommonUtility.UUnitMassFlow = "kg/hr"
             clsCommonUtility.objPerfDll.MetricUnits = True
             Dim strMetric As String = objDLT.CalcDischargeTemp("R-404A", -6.6667, 43.3333, 18.3333, 8.3333, 113.398, 12378, 1743, "PS90101")
             Assert.Equal((dblEnglish - 32) / 1.8, CDbl(strMetric), 0.6)
+            Assert.Equal((dblHermetic - 32) / 1.8, CDbl(objDLT.CalcDischargeTemp_Hermetic("R404A", -6.6667, 43.3333, 18.3333, 113.398, 1743)), 0.2)
             Assert.True(clsCommonUtility.objPerfDll.MetricUnits)
             Assert.Equal("NA", objDLT.CalcDischargeTemp("R-404A", 7.2, 26.7, 12.8, 8.3, 181, 12378, 300, "PS90101"))
             Assert.True(clsCommonUtility.objPerfDll.MetricUnits)

@@ -95,6 +95,11 @@ Public Class RackTests
         Dim dblEffHalfPower As Double = objVI.CalcIsentropicEfficiencyVI("R404A", -20, 105, 65, 35, 10, 250, 60, 8000, "E", "A")
         Assert.InRange(dblEff, 40.0, 90.0)
         Assert.Equal(dblEff / 2, dblEffHalfPower, 0.1)
+        ' The same point for a metric user (C, K, kg/h) gives the same efficiency.
+        clsCommonUtility.Unit = EnumUnit.Metric : clsCommonUtility.UUnitMassFlow = "kg/hr"
+        Dim dblEffSI As Double = objVI.CalcIsentropicEfficiencyVI("R404A", -28.8889, 40.5556, 18.3333, 1.6667, 5.5556, 113.398, 27.2155, 4000, "E", "A")
+        clsCommonUtility.Unit = EnumUnit.English : clsCommonUtility.UUnitMassFlow = "lbs/hr" : clsCommonUtility.objPerfDll.MetricUnits = False
+        Assert.Equal(dblEff, dblEffSI, 0.2)
         ' Economizer balance: 250 lb/h of 90 F liquid cooled to 45 F needs a positive injection flow.
         Assert.InRange(objVI.InjMassFlow_DownStreamExtraction("R-404A", -20, 105, 15, 250, 35, 10, 0, "E", "A"), 10.0, 120.0)
     End Sub

@@ -155,8 +155,10 @@ Public Class RatingTableTests
         PerformanceData.GlobalPerfConditions.ReturnGasTemp = 65
         Dim strResult() As String = New PerformanceData().CalculateCapacityEER(dtRating, New PerformanceData.PerformanceConditions With {.Te = 20, .Tc = 120, .SubcoolingTemp = 15})
         ' At the rating's own return gas and subcooling the result is the coefficient polynomial:
-        ' (0) capacity, (1) the engine's EER, (3) capacity / EER = power.
+        ' (0) capacity, (1) the engine's EER, (3) capacity / EER = power; (2) the capacity at the useful
+        ' superheat, here the return gas's own, so the capacity.
         Assert.Equal(Poly(dtRating, "C"c, 20, 120), CDbl(strResult(0)), 50.0)
+        Assert.Equal(CDbl(strResult(0)), CDbl(strResult(2)), 50.0)
         Assert.Equal(Poly(dtRating, "C"c, 20, 120) / Poly(dtRating, "W"c, 20, 120), CDbl(strResult(1)), 0.05)
         Assert.Equal(Poly(dtRating, "W"c, 20, 120), CDbl(strResult(3)), 30.0)
     End Sub
