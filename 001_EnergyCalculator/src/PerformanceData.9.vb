@@ -39,6 +39,7 @@ Partial Public Class PerformanceData
         Dim RetTable() As Double
         Dim cur_string As String
         Dim Cur_column As DataColumn
+        Dim blnMetricUnits As Boolean = CommonUtility.clsCommonUtility.objPerfDll.MetricUnits
 
         Try
 
@@ -86,6 +87,18 @@ Partial Public Class PerformanceData
                 End If
             End If
 
+            ' CalcCustCap_FE evaluates the rating polynomials in F and IP units, so a metric caller's
+            ' temperatures and differences go to F and the properties are taken with MetricUnits off
+            ' until the end; UseMetric still brings the results back in the user's units.
+            Dim TeF As Double = PerfConditions.Te, TcF As Double = PerfConditions.Tc, SubcoolF As Double = PerfConditions.SubcoolingTemp
+            If CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Metric Then
+                TeF = CommonUtility.UnitConversion.UnitConvert(TeF, CommonUtility.UConversion.Temperature, 0)
+                TcF = CommonUtility.UnitConversion.UnitConvert(TcF, CommonUtility.UConversion.Temperature, 0)
+                SubcoolF = CommonUtility.UnitConversion.UnitConvert(SubcoolF, CommonUtility.UConversion.TemperatureDifference, 0)
+                ReturnGasTemp = CommonUtility.UnitConversion.UnitConvert(ReturnGasTemp, CommonUtility.UConversion.Temperature, 0)
+                EvapSuperheat = CommonUtility.UnitConversion.UnitConvert(EvapSuperheat, CommonUtility.UConversion.TemperatureDifference, 0)
+                CommonUtility.clsCommonUtility.objPerfDll.MetricUnits = False
+            End If
             RefType = dtInput.Rows(0).Item("FC_Refrigerant").ToString
             Frequency = dtInput.Rows(0).Item("FC_frequency").ToString
 
@@ -124,27 +137,27 @@ Partial Public Class PerformanceData
             '**********LINE2 END HERE**********
 
             '*************LINE 3 START HERE*****************
-            PressCon = CommonUtility.clsCommonUtility.objPerfDll.P_Dew_(RefType.Split("-"c).GetValue(0).ToString, PerfConditions.Tc)
+            PressCon = CommonUtility.clsCommonUtility.objPerfDll.P_Dew_(RefType.Split("-"c).GetValue(0).ToString, TcF)
 
             ' Only the text before the first hyphen of the refrigerant is passed. For example,
             ' "X-Y" passes "X".
-            PressEvap = CommonUtility.clsCommonUtility.objPerfDll.P_Dew_(RefType.Split("-"c).GetValue(0).ToString, PerfConditions.Te)
+            PressEvap = CommonUtility.clsCommonUtility.objPerfDll.P_Dew_(RefType.Split("-"c).GetValue(0).ToString, TeF)
 
             Hi = CommonUtility.clsCommonUtility.objPerfDll.Enthalpy_V_(RefType.Split("-"c).GetValue(0).ToString, ReturnGasTemp, PressEvap) 'Enthalpy condition
 
             ' Liquid temperature is condensing temperature minus subcooling. For example, Tc
             ' 120 minus 10 gives 110.
-            LiquidTemp = Val(PerfConditions.Tc - PerfConditions.SubcoolingTemp)
+            LiquidTemp = Val(TcF - SubcoolF)
 
             Hig = CommonUtility.clsCommonUtility.objPerfDll.Enthalpy_L_(RefType.Split("-"c).GetValue(0).ToString, LiquidTemp) 'Liquid Enhalpy Condition
 
             VI = CommonUtility.clsCommonUtility.objPerfDll.Vapor_Vol_(RefType.Split("-"c).GetValue(0).ToString, ReturnGasTemp, PressEvap) 'Specific Volume
 
             ' Vapour enthalpy at the useful superheat: Te plus the superheat, at the evaporating pressure.
-            HI1 = CommonUtility.clsCommonUtility.objPerfDll.Enthalpy_V_(RefType.Split("-"c).GetValue(0).ToString, Val(PerfConditions.Te + EvapSuperheat), PressEvap) ' Enthalpy at the useful superheat
+            HI1 = CommonUtility.clsCommonUtility.objPerfDll.Enthalpy_V_(RefType.Split("-"c).GetValue(0).ToString, Val(TeF + EvapSuperheat), PressEvap) ' Enthalpy at the useful superheat
 
-            RetTable = CommonUtility.clsCommonUtility.objPerfDll.CalcCustCap_FE(RefType.Split("-"c).GetValue(0).ToString, PerfConditions.Te, PerfConditions.Tc,
-                                                                                ReturnGasTemp, PerfConditions.SubcoolingTemp,
+            RetTable = CommonUtility.clsCommonUtility.objPerfDll.CalcCustCap_FE(RefType.Split("-"c).GetValue(0).ToString, TeF, TcF,
+                                                                                ReturnGasTemp, SubcoolF,
                                                                                  0, 0, "A", Frequency, Tcd, Ted,
                                                                                  CapacityCond, WflasEvap, CommonUtility.clsCommonUtility.UseMetric, CommonUtility.clsCommonUtility.UUnitCapacity, CommonUtility.clsCommonUtility.UUnitMassFlow,
                                                                                 EvapSuperheat, PressCon, PressEvap, Hi, Hig, VI, HI1, 0, "", 0)
@@ -165,6 +178,8 @@ Partial Public Class PerformanceData
 
         Catch ex As Exception
             Throw ex
+        Finally
+            CommonUtility.clsCommonUtility.objPerfDll.MetricUnits = blnMetricUnits
         End Try
         Return FinalArray
 

@@ -14,6 +14,7 @@ Public Class RatingTableTests
     Public Sub Dispose() Implements IDisposable.Dispose
         clsCommonUtility.Unit = EnumUnit.English
         clsCommonUtility.UseMetric = False
+        clsCommonUtility.UUnitCapacity = "Btu/hr" : clsCommonUtility.UUnitMassFlow = "lbs/hr" : clsCommonUtility.objPerfDll.MetricUnits = False
         clsCommonUtility.NewSITRatingRefNumbers = ""
         clsRack.SubcoolingTempModulation = 0
         PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions
@@ -161,6 +162,13 @@ Public Class RatingTableTests
         Assert.Equal(CDbl(strResult(0)), CDbl(strResult(2)), 50.0)
         Assert.Equal(Poly(dtRating, "C"c, 20, 120) / Poly(dtRating, "W"c, 20, 120), CDbl(strResult(1)), 0.05)
         Assert.Equal(Poly(dtRating, "W"c, 20, 120), CDbl(strResult(3)), 30.0)
+        ' The same point in SI (-6.67/48.89 C, return gas 18.33 C, 8.33 K subcooling), with the engine's
+        ' MetricUnits on as clsDischargeTemperature leaves it: capacity and useful capacity in W, the EER as COP.
+        clsCommonUtility.Unit = EnumUnit.SI : clsCommonUtility.UseMetric = True : clsCommonUtility.UUnitCapacity = "Watts" : clsCommonUtility.UUnitMassFlow = "kg/hr"
+        clsCommonUtility.objPerfDll.MetricUnits = True
+        PerformanceData.GlobalPerfConditions.ReturnGasTemp = 18.33
+        strResult = New PerformanceData().CalculateCapacityEER(dtRating, New PerformanceData.PerformanceConditions With {.Te = -6.67, .Tc = 48.89, .SubcoolingTemp = 8.33})
+        Assert.Equal({4150.0, 1.81, 4150.0}, strResult.Take(3).Select(Function(x) CDbl(x)))
     End Sub
 
     <Fact>

@@ -1382,6 +1382,7 @@ exit_function:
     ''' lstMTh2_Booster(0), lstMTh2a_Booster(0) and lstCondDeltaT. Both must therefore run first.
     ''' This step sets tmpNewRG, tmpMTSuperheat and tmpTransLoaded, which PerformTACCalculations_PSS
     ''' reports.
+    ''' It returns the MT annual power, MWh.
     ''' </summary>
     Public Function Fill_BoosterCalMTh2a_tmp() As Double
         ' Same scaling as the LT pass, e.g. 40 gives 580.
@@ -1464,6 +1465,11 @@ exit_function:
 
             Dim tmpTransPower As Double = CalculateTransPower(dblTe_MT, lstMTGasCooler_Booster(index), 18 + dblTe_MT, tmpNewRG)
             lstTransPower_Booster.Add(tmpTransPower)
+            ' Required flow over the transcritical flow, times its power, plus 6 percent, times the
+            ' bin's hours.
+            Dim tmpMT As Double = Mmocflar / tmpTransMdot * tmpTransPower
+            Dim dblCompCapI As Double = Math.Round((tmpMT + Math.Round(tmpMT * 0.06, 2)) * lstIntBinHours(index))
+            Fill_BoosterCalMTh2a_tmp += dblCompCapI
         Next
 
         ' Evaluated once, after the loop, at the design dblGasCooler rather than per bin. Xmt and
@@ -1472,7 +1478,7 @@ exit_function:
         ' Percentage by which the compressor mass flow exceeds the required Mmocflar, e.g. 130
         ' against 100 gives 30. It is negative when the flow falls short.
         tmpTransLoaded = (tmpTransLoaded - Mmocflar) / Mmocflar * 100
-        Fill_BoosterCalMTh2a_tmp = 807.8
+        Fill_BoosterCalMTh2a_tmp = Math.Round((Fill_BoosterCalMTh2a_tmp / 1000) / 1000, 3)
 
 
     End Function

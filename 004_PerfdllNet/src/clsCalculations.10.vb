@@ -144,11 +144,12 @@ Partial Public Class clsCalculations
             'convert to Watts
             strUnits = LCase(CapUnits)
             ' CapUnits is compared in lower case. Any other unit leaves arrTemp(1) and arrTemp(4)
-            ' at 0. arrTemp(9) is filled only for "kcal/hr", so with "watts" it stays 0.
+            ' at 0. arrTemp(9), the useful capacity, is converted to the same unit.
             Select Case strUnits
                 Case "watts"
                     arrTemp(4) = objclsRefrigProps.Cnvrt(Capacity, "BTUHtoW")
                     arrTemp(1) = myRound(arrTemp(4), 3, RoundingMethod)
+                    arrTemp(9) = myRound(objclsRefrigProps.Cnvrt(mydT, "BTUHtoW"), 3, RoundingMethod)
                 Case "kcal/hr"
                     arrTemp(4) = objclsRefrigProps.Cnvrt(Capacity, "BTUHtokCalh")
                     arrTemp(1) = myRound(arrTemp(4), 2, RoundingMethod)
