@@ -77,6 +77,10 @@ namespace ALDEFEN.CBEEngine.Tests
                 Assert.True(o.PressureDrop.All(dp => dp > 0 && dp <= 50) && o.OverSurface >= 0 && o.Kpredicted >= o.Krequired);
             }
             Assert.True(b.NoOfPlates > a.NoOfPlates && b.HeatTransferArea > a.HeatTransferArea);
+            // 200 kW would heat the glycol past the water's inlet: no pack, and no result.
+            OutputSPCType none = DesignSpc(200.0);
+            Assert.False(none.Exist);
+            Assert.NotEqual(0, none.Message.Number);
         }
 
         [Fact]

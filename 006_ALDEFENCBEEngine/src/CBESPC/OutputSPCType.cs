@@ -241,7 +241,7 @@ namespace ALDEFEN.CBEEngine.CBESPC
         /// <value><c>true</c> if exist; otherwise, <c>false</c>.</value>
         public bool Exist
         {
-            get { return true; }
+            get { return exist; }
             set { exist = value; }
         }
 
