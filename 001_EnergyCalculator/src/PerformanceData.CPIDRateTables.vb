@@ -49,15 +49,15 @@ Partial Public Class PerformanceData
             ' changes made in G123 series code on 17/07/2023 and pasted here
             'changes regarding EVI and Swepg123 parent for RG
             If InputData.ConstSuperHeat.Trim.ToLower.StartsWith("y") Then  'The RG_SH value is supplied as Superheat
-                RG_SH = IIf(CommonUtility.clsCommonUtility.Unit = 1, InputData.SH_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SH_File), 3, 1))
-                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = 1, InputData.SC_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SC_File), 3, 1))
+                RG_SH = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, InputData.SH_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SH_File), UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
+                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, InputData.SC_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SC_File), UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
             ElseIf InputData.ConstRG.Trim.ToLower.StartsWith("y") Then  'The RG_SH is usually supplied as RG.  Most common
-                RG_SH = IIf(CommonUtility.clsCommonUtility.Unit = 1, InputData.RG_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.RG_File), 1, 1))
-                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = 1, InputData.SC_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SC_File), 3, 1))
+                RG_SH = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, InputData.RG_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.RG_File), UConversion.Temperature, UnitConversion.EnumUnitConversion.SI_To_IP))
+                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, InputData.SC_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SC_File), UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
             Else
                 'To accommodate 42Q data sent in 2010, we assume RG_SH if not flagged as RG or SH.
-                RG_SH = IIf(CommonUtility.clsCommonUtility.Unit = 1, InputData.RG_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.RG_File), 1, 1))
-                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = 1, InputData.SC_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SC_File), 3, 1))
+                RG_SH = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, InputData.RG_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.RG_File), UConversion.Temperature, UnitConversion.EnumUnitConversion.SI_To_IP))
+                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, InputData.SC_File, UnitConversion.UnitConvert(Convert.ToDouble(InputData.SC_File), UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
             End If
             FreqStr = GetUseVoltCode("")
             InputData.UseVoltCode = FreqStr
@@ -97,9 +97,9 @@ Partial Public Class PerformanceData
                 somValue = InputData.Subcool
                 ' Both subValue_F and subValue_C get the same value. Outside EVI they stay 0 and
                 ' EVI_Percent_Range stays empty.
-                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = 1, 10, UnitConversion.UnitConvert(10, 3, 1))
-                subValue_F = IIf(CommonUtility.clsCommonUtility.Unit = 1, 10, UnitConversion.UnitConvert(10, 3, 1))
-                subValue_C = IIf(CommonUtility.clsCommonUtility.Unit = 1, 10, UnitConversion.UnitConvert(10, 3, 1))
+                InputData.Subcool = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, 10, UnitConversion.UnitConvert(10, UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
+                subValue_F = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, 10, UnitConversion.UnitConvert(10, UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
+                subValue_C = IIf(CommonUtility.clsCommonUtility.Unit = EnumUnit.Ip, 10, UnitConversion.UnitConvert(10, UConversion.TempDiff, UnitConversion.EnumUnitConversion.SI_To_IP))
                 EVI_Percent_Range = "Auto"
             Else
                 somValue = InputData.Subcool

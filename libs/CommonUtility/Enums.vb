@@ -62,8 +62,7 @@ End Enum
 ''' <summary>
 ''' Conversion kinds of UnitConversion.UnitConvert. A kind whose name states a direction converts that
 ''' way; the others (Temperature, TempDiff, Pressure, Capacity, ...) convert in the direction given by
-''' UnitConvert's 3rd argument. Temperature = 1 and TempDiff = 3 because callers also pass these
-''' kinds as bare numbers (UnitConvert(x, 1, 1), UnitConvert(x, 3, 1)).
+''' UnitConvert's 3rd argument.
 ''' </summary>
 Public Enum UConversion
     Temperature = 1

@@ -8,8 +8,8 @@ Public Class UnitConversion
 
 #Region "Declarations"
     ''' <summary>
-    ''' Direction of a conversion, used as UnitConvert's 3rd argument. Its one caller (001's rating
-    ''' table, PerformanceData.4.vb) passes SI_To_IP to put the file's US-customary values into the SI
+    ''' Direction of a conversion, used as UnitConvert's 3rd argument. 001's rating tables
+    ''' (PerformanceData.RatingRefNoTables.vb, PerformanceData.CPIDRateTables.vb) pass SI_To_IP to put the file's US-customary values into the SI
     ''' user's units, so it takes the direction of EnumUnit.English: US-customary to SI.
     ''' </summary>
     Public Enum EnumUnitConversion
