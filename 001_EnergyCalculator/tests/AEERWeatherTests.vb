@@ -5,8 +5,8 @@ Imports CommonUtility
 Imports DataAccessLayer
 
 ''' <summary>
-''' AEER from weather bins and a project file (E4), weather-file processing (E5) and the LT-rack and
-''' mechanical-subcooling loads (E10), on the shipped Ratings and Weather data.
+''' AEER from weather bins and a project file, weather-file processing and the LT-rack and
+''' mechanical-subcooling loads, on the shipped Ratings and Weather data.
 ''' </summary>
 <Collection("EnergyCalculator")>
 Public Class AEERWeatherTests
@@ -26,7 +26,7 @@ Public Class AEERWeatherTests
     End Sub
 
     ''' <summary>
-    ''' A project file in the layout InitializeProjectDetails reads (Appendix A of the gaps file): an
+    ''' A project file in the layout InitializeProjectDetails reads: an
     ''' R-404A MT rack at Te 20 F / Tc 110 F with a 10 F condenser TD over the bin ambient, a 70 F
     ''' minimum condensing temperature and one ZQ26M-TFD. "-" lines are the lines the reader skips.
     ''' </summary>
@@ -57,13 +57,13 @@ Public Class AEERWeatherTests
     End Function
 
     ''' <summary>
-    ''' E4: the AEER of a ZQ26M-TFD in a city is the annual hours times the design capacity over the
+    ''' The AEER of a ZQ26M-TFD in a city is the annual hours times the design capacity over the
     ''' energy of the year, each bin running at Tc = ambient + 10 F (at least 70 F), its power cut in
     ''' proportion when it has more capacity than the design point. The expected value is worked out
     ''' here from the rating's coefficient polynomials and the city's shipped bins; a hotter city scores lower.
     ''' </summary>
     <Fact>
-    Public Sub E4_CalculateGivesTheAnnualEERForACity()
+    Public Sub CalculateGivesTheAnnualEERForACity()
         Dim dtInput As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text,
             "SELECT * FROM CompressorList INNER JOIN dbo_Rating ON CompressorList.FC_RatingRefNo = dbo_Rating.RT_RatingRefNo WHERE FC_Model = 'ZQ26M-TFD'")
         PerformanceData.GlobalPerfConditions = New PerformanceData.PerformanceConditions With {.Te = 20, .Tc = 110, .IsCompressor = True,
@@ -111,7 +111,7 @@ Public Class AEERWeatherTests
     End Sub
 
     ''' <summary>
-    ''' E5: an hourly AER file is counted into 5 F bins (GetAER), written to [Weather Data] through the
+    ''' An hourly AER file is counted into 5 F bins (GetAER), written to [Weather Data] through the
     ''' ADODB stand-in (SetDB) and read back by WBAN (ReadDB); a shipped city reads by name
     ''' (ReadDB_Inter). The file's year cycles through the 36 bins -55 F..120 F, so each bin holds 243
     ''' hours and the first twelve one more; the 120 F bin survives the round trip. GetAER looks in
@@ -119,7 +119,7 @@ Public Class AEERWeatherTests
     ''' is removed again.
     ''' </summary>
     <Fact>
-    Public Sub E5_AERFileToBinsToWeatherDatabaseAndBack()
+    Public Sub AERFileToBinsToWeatherDatabaseAndBack()
         Dim strFolder As String = Path.Combine(Application.StartupPath, "AER")
         Dim blnNewFolder As Boolean = Not Directory.Exists(strFolder)
         Directory.CreateDirectory(strFolder)
@@ -157,12 +157,12 @@ Public Class AEERWeatherTests
     End Sub
 
     ''' <summary>
-    ''' E10: the extra loads are the refrigerant flow times liquid enthalpy drops, R-404A, Te 20 F:
+    ''' The extra loads are the refrigerant flow times liquid enthalpy drops, R-404A, Te 20 F:
     ''' LT-rack subcooling from BPT 100 - 10 F down to 50 F, natural subcooling from 100 - 5 - 10 F down
     ''' to 60 F, and an LT rack of 60000 Btu/h (Te -20 F, Tc 100 F, return gas 40 F, liquid at 50 F).
     ''' </summary>
     <Fact>
-    Public Sub E10_LTRackAndMechanicalSubcoolingLoads()
+    Public Sub LTRackAndMechanicalSubcoolingLoads()
         Dim objAEER As New clsCalcAEER()
         Dim objEngine As PerfdllNet.clsPerfdll = clsCommonUtility.objPerfDll
         Dim H As Func(Of Double, Double) = Function(dblT) Math.Round(objEngine.Enthalpy_L_("R404A", dblT), 3)

@@ -1,7 +1,7 @@
 Imports CommonUtility
 
 ''' <summary>
-''' Condenser heat rejection (E6), mechanical-room ventilation (E7) and discharge line temperature (E8)
+''' Condenser heat rejection, mechanical-room ventilation and discharge line temperature
 ''' on the shipped R-404A scrolls, English units unless a test says otherwise.
 ''' </summary>
 <Collection("EnergyCalculator")>
@@ -27,12 +27,12 @@ Public Class HeatRejectionVentilationDischargeTests
     End Function
 
     ''' <summary>
-    ''' E6: ZQ26M-TFD at Te 20 F / Tc 110 F, liquid 10 F subcooled. The condenser rejects capacity plus
+    ''' ZQ26M-TFD at Te 20 F / Tc 110 F, liquid 10 F subcooled. The condenser rejects capacity plus
     ''' the power's heat, split by the enthalpy drops (two-phase largest, subcooling smallest); with the
     ''' forced-ventilation load included, the heat the room air carries away is taken off.
     ''' </summary>
     <Fact>
-    Public Sub E6_CondenserHeatRejectionIsCapacityPlusPowerSplitByEnthalpy()
+    Public Sub CondenserHeatRejectionIsCapacityPlusPowerSplitByEnthalpy()
         Dim objCHR As New clsCalcCondenserHeatRejection()
         Dim intCapPow() As Integer = objCHR.ReCalcFor0FSubcooling_Capacity("404A", 20, 110, 65, "RR10101")
         Assert.InRange(intCapPow(0), 13000, 15500)   ' Btu/h at 0 F subcooling
@@ -57,12 +57,12 @@ Public Class HeatRejectionVentilationDischargeTests
     End Sub
 
     ''' <summary>
-    ''' E7: ZQ26M-TFD at 20/110. The power polynomial and the rated power agree; the forced air flow
+    ''' ZQ26M-TFD at 20/110. The power polynomial and the rated power agree; the forced air flow
     ''' carries the room's share of the power's heat at 1.085 Btu/h per cfm and F, so halving the room
     ''' temperature rise doubles it; natural ventilation is that heat over 5.
     ''' </summary>
     <Fact>
-    Public Sub E7_VentilationAirCarriesTheCompressorHeat()
+    Public Sub VentilationAirCarriesTheCompressorHeat()
         Dim objVent As New clsMechanicalRoomVentilation()
         Dim intPower As Integer = objVent.CalculatePower(20, 110, "RR10101")
         Assert.InRange(intPower, 2000, 2400)
@@ -83,13 +83,13 @@ Public Class HeatRejectionVentilationDischargeTests
     End Sub
 
     ''' <summary>
-    ''' E8: ZQ130-TFD (CPSEC rating PS90101) at 20/110 with its own power and mass flow: the scroll and
+    ''' ZQ130-TFD (CPSEC rating PS90101) at 20/110 with its own power and mass flow: the scroll and
     ''' hermetic correlations land above the isentropic discharge temperature. CO2: the transcritical
     ''' discharge rises with the power and lies above the critical temperature; subcritically a less
     ''' efficient compression discharges hotter.
     ''' </summary>
     <Fact>
-    Public Sub E8_DischargeTemperatureLiesAboveIsentropicCompression()
+    Public Sub DischargeTemperatureLiesAboveIsentropicCompression()
         Dim objDLT As New clsDischargeTemperature()
         Dim objEngine = clsCommonUtility.objPerfDll
         Dim dblPc As Double = objEngine.P_Dew_("R404A", 110)
@@ -119,11 +119,11 @@ Public Class HeatRejectionVentilationDischargeTests
     End Sub
 
     ''' <summary>
-    ''' S8: a metric user gets the English result in degC, and the engine stays metric after every
+    ''' A metric user gets the English result in degC, and the engine stays metric after every
     ''' discharge-temperature call, also when the result is "NA" (a low-lift point, 300 W).
     ''' </summary>
     <Fact>
-    Public Sub S8_MetricUserStaysMetricAfterADischargeTemperature()
+    Public Sub MetricUserStaysMetricAfterADischargeTemperature()
         Dim objDLT As New clsDischargeTemperature()
         Dim dblEnglish As Double = CDbl(objDLT.CalcDischargeTemp("R-404A", 20, 110, 65, 15, 250, 12378, 1743, "PS90101"))
         Dim dblHermetic As Double = CDbl(objDLT.CalcDischargeTemp_Hermetic("R404A", 20, 110, 65, 250, 1743))

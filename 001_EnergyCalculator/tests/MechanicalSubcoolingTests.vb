@@ -3,12 +3,12 @@ Imports CommonUtility
 Public Class MechanicalSubcoolingTests
 
     ''' <summary>
-    ''' E9: an R-404A system at Te 20 F / Tc 110 F with 5 F condenser, 10 F natural and 15 F mechanical
+    ''' An R-404A system at Te 20 F / Tc 110 F with 5 F condenser, 10 F natural and 15 F mechanical
     ''' subcooling. Each stage's load is the refrigerant flow times the liquid enthalpy drop across it,
     ''' so the mechanical stage (15 F) carries more than the natural one (10 F), and the condenser (5 F) least.
     ''' </summary>
     <Fact>
-    Public Sub E9_ComputeSystemBreakDown_LoadsSplitsTheLoadByStage()
+    Public Sub ComputeSystemBreakDown_LoadsSplitsTheLoadByStage()
         clsCommonUtility.objPerfDll.InitializeRefProps()
         clsCommonUtility.objPerfDll.SetRefrigerant("R404A")
         clsCommonUtility.Unit = EnumUnit.English

@@ -54,12 +54,12 @@ Public Class PSSTACCalculationTests
     End Function
 
     ''' <summary>
-    ''' E20: annual LT and MT compressor energy of a booster over five weather bins (8760 h). The LT
+    ''' Annual LT and MT compressor energy of a booster over five weather bins (8760 h). The LT
     ''' compressors (3 x 1200 W at -20/20 F) cycle to the LT load all year; the MT stage lifts the
     ''' whole flow to the gas cooler and carries four fifths of the load, so it takes far more.
     ''' </summary>
     <Fact>
-    Public Sub E20_PerformTACCalculations_PSS_GivesAnnualLTAndMTPower()
+    Public Sub PerformTACCalculations_PSS_GivesAnnualLTAndMTPower()
         Dim dicResult As Dictionary(Of String, Double) = Run(False)
         Dim dblLT As Double = dicResult("LT Annual Power")     ' MWh
         Dim dblMT As Double = dicResult("MT Annual Power")
@@ -75,7 +75,7 @@ Public Class PSSTACCalculationTests
     ''' to the MT suction, so the MT plus PC energy is below the MT energy of the plain booster.
     ''' </summary>
     <Fact>
-    Public Sub E20_ParallelCompressionNeedsLessThanTheBooster()
+    Public Sub ParallelCompressionNeedsLessThanTheBooster()
         Dim dblBase As Double = Run(False)("MT Annual Power")
         Dim dicPC As Dictionary(Of String, Double) = Run(True)
         Assert.InRange(dicPC("MT Annual Power"), 0.5 * dblBase, 0.99 * dblBase)

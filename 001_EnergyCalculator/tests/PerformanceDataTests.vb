@@ -4,11 +4,11 @@ Imports DataAccessLayer
 Public Class PerformanceDataTests
 
     ''' <summary>
-    ''' E1: a shipped MT scroll (ZQ26M-TFD, R-404A) rated at Te 20 F / Tc 120 F with the rating's own
+    ''' A shipped MT scroll (ZQ26M-TFD, R-404A) rated at Te 20 F / Tc 120 F with the rating's own
     ''' return gas and subcooling, so capacity, power and EER are those of its coefficient polynomials.
     ''' </summary>
     <Fact>
-    Public Sub E1_GetCapacity_EER_RatesAShippedCompressorAtTeTc()
+    Public Sub GetCapacity_EER_RatesAShippedCompressorAtTeTc()
         clsCommonUtility.objPerfDll.InitializeRefProps()
         clsCommonUtility.Unit = EnumUnit.English
         Dim dtInput As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text,

@@ -2,8 +2,8 @@ Imports CommonUtility
 Imports DataAccessLayer
 
 ''' <summary>
-''' Compressor catalogue and rack combinations (E13), VI isentropic efficiency (E11) and user-defined
-''' ("non-Valrerix") compressors from the reports database (E12).
+''' Compressor catalogue and rack combinations, VI isentropic efficiency and user-defined
+''' ("non-Valrerix") compressors from the reports database.
 ''' </summary>
 <Collection("EnergyCalculator")>
 Public Class RackTests
@@ -33,7 +33,7 @@ Public Class RackTests
     End Sub
 
     <Fact>
-    Public Sub E13_RackPicksTheSmallestCombinationThatMeetsTheLoad()
+    Public Sub RackPicksTheSmallestCombinationThatMeetsTheLoad()
         ' Modulation table as the rack screen builds it: catalogue rows with their ratings.
         Dim dtModulation As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text,
             "SELECT *, NominalVoltage AS FC_NominalVoltage FROM CompressorList INNER JOIN dbo_Rating ON FC_RatingRefNo = RT_RatingRefNo WHERE FC_Application = 'MT' ORDER BY FC_RatingRefNo")
@@ -60,7 +60,7 @@ Public Class RackTests
     End Sub
 
     <Fact>
-    Public Sub E13_UserCompressorsCombineInARack()
+    Public Sub UserCompressorsCombineInARack()
         ' User compressors: their rating rows (application added by the rack screen) and coefficient lists.
         clsCommonUtility.CompManufacture = "User defined"
         Dim dtUser As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT *, 'MT' AS RT_Application FROM NonValrerixRating ORDER BY rt_Model DESC")
@@ -87,7 +87,7 @@ Public Class RackTests
     End Sub
 
     <Fact>
-    Public Sub E11_VIIsentropicEfficiencyAndInjectionFlow()
+    Public Sub VIIsentropicEfficiencyAndInjectionFlow()
         Dim objVI As New clsCalculateIsentropicEfficiency_VI
         ' Economized LT point: Te -20 F, Tc 105 F, return gas 65 F, injection at 35 F sat. + 10 F superheat,
         ' 250 lb/h evaporator side, 60 lb/h injected, 4000 W measured.
@@ -105,7 +105,7 @@ Public Class RackTests
     End Sub
 
     <Fact>
-    Public Sub E12_UserCompressorPerformanceFromTheReportsDatabase()
+    Public Sub UserCompressorPerformanceFromTheReportsDatabase()
         Dim dtUser As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT * FROM NonValrerixRating WHERE rt_Model = 'UC-MT30-TFD'")
         clsRack.SubcoolingTempModulation = 15
         Dim objUser As New clsNonValrerixPerformance

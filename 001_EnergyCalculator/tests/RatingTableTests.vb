@@ -2,9 +2,9 @@ Imports CommonUtility
 Imports DataAccessLayer
 
 ''' <summary>
-''' Rating jobs of PerformanceData on the shipped Ratings, Envelopes and Reports data: SIT limit (E2),
-''' default rating point (E3), rating tables to the reports database (E14) and as text (E15),
-''' capacity/EER from coefficients (E16), loading ratings (E17) and voltage helpers (E18).
+''' Rating jobs of PerformanceData on the shipped Ratings, Envelopes and Reports data: SIT limit,
+''' default rating point, rating tables to the reports database and as text,
+''' capacity/EER from coefficients, loading ratings and voltage helpers.
 ''' </summary>
 <Collection("EnergyCalculator")>
 Public Class RatingTableTests
@@ -56,13 +56,13 @@ Public Class RatingTableTests
     End Function
 
     <Fact>
-    Public Sub E2_SITLimit_FromTheVaporInjectionCoefficients()
+    Public Sub SITLimit_FromTheVaporInjectionCoefficients()
         ' SIT polynomial of RR30101 at -30 C / 40 C is -1.40 C (29.5 F); the limit adds the 10 F economizer difference.
         Assert.Equal(39.5, New PerformanceData().CalculateSITForLiquidTempVoilation("RR30101", -22, 104, 10), 0.1)
     End Sub
 
     <Fact>
-    Public Sub E2_SITLimit_IsTheSameInBothUnitSystems()
+    Public Sub SITLimit_IsTheSameInBothUnitSystems()
         Dim objPerf As New PerformanceData()
         Dim dblEnglish As Double = objPerf.CalculateSITForLiquidTempVoilation("RR30101", -22, 104, 18)   ' F, F diff
         clsCommonUtility.Unit = EnumUnit.Metric
@@ -75,7 +75,7 @@ Public Class RatingTableTests
     End Sub
 
     <Fact>
-    Public Sub E3_DefaultRatingPoint_ByApplicationAndFromTheInput()
+    Public Sub DefaultRatingPoint_ByApplicationAndFromTheInput()
         Dim objPerf As New PerformanceData()
         Assert.Equal({-25.0, 105.0}, objPerf.GetModel_Te_Tc_Conditions("LV", "ZV20L-TFD", "404A"))
         ' TC matches no rule: the point comes from the input table (the Application row of TC), in C for SI users.
@@ -87,7 +87,7 @@ Public Class RatingTableTests
     End Sub
 
     <Fact>
-    Public Sub E14_RatingTableIsWrittenToTheReportsDatabase()
+    Public Sub RatingTableIsWrittenToTheReportsDatabase()
         Call New PerformanceData().CreateTablesWithRatingRefNo(MT26(), NewModel:=True)
 
         Dim dtRows As DataTable = Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120")
@@ -130,7 +130,7 @@ Public Class RatingTableTests
     End Sub
 
     <Fact>
-    Public Sub E14_SIRatingTableLabelsTheFileConditionsInSIUnits()
+    Public Sub SIRatingTableLabelsTheFileConditionsInSIUnits()
         clsCommonUtility.Unit = EnumUnit.SI
         clsCommonUtility.UseMetric = True
         Call New PerformanceData().CreateTablesWithRatingRefNo(MT26(), NewModel:=True)
@@ -144,14 +144,14 @@ Public Class RatingTableTests
     End Sub
 
     <Fact>
-    Public Sub E15_RatingTableIsReturnedAsText()
+    Public Sub RatingTableIsReturnedAsText()
         Dim strTable As String = New PerformanceData().CreateTables(MT26())
         Dim strPoint As String = strTable.Split("|"c).First(Function(s) s.StartsWith("20;120;"))
         Assert.Equal(Poly(Rating("ZQ26M-TFD"), "C"c, 20, 120), CDbl(strPoint.Split(";"c)(2)), 100.0)
     End Sub
 
     <Fact>
-    Public Sub E16_CapacityAndEERFromCoefficients()
+    Public Sub CapacityAndEERFromCoefficients()
         Dim dtRating As DataTable = Rating("ZQ26M-TFD")
         PerformanceData.GlobalPerfConditions.ReturnGasTemp = 65
         Dim strResult() As String = New PerformanceData().CalculateCapacityEER(dtRating, New PerformanceData.PerformanceConditions With {.Te = 20, .Tc = 120, .SubcoolingTemp = 15})
@@ -172,7 +172,7 @@ Public Class RatingTableTests
     End Sub
 
     <Fact>
-    Public Sub E17_RatingsAreLoadedIntoInputData()
+    Public Sub RatingsAreLoadedIntoInputData()
         Dim objPerf As New PerformanceData()
         objPerf.GetRatings(New PerformanceData.PerformanceConditions With {.Model = "D3M-0500-TFD", .RatingRefNo = "RR20101", .ApplicationType = "MT"}, True)
         Assert.StartsWith("|104633|", PerformanceData.InputData.CapacityCoeff)
@@ -191,7 +191,7 @@ Public Class RatingTableTests
     End Sub
 
     <Fact>
-    Public Sub E18_VoltsAndVoltageValue()
+    Public Sub VoltsAndVoltageValue()
         Dim objPerf As New PerformanceData()
         Dim dtRating As DataTable = Rating("ZQ26M-TFD")
         Assert.Equal("460-3-60", objPerf.GetVolts("MT", , , dtRating))

@@ -6,11 +6,11 @@ Imports CommonUtility
 Public Class UtilityJobsTests
 
     ''' <summary>
-    ''' E19: the selection writes its input file, runs RunSELDALIX.exe in the working folder and reads
+    ''' The selection writes its input file, runs RunSELDALIX.exe in the working folder and reads
     ''' back one row per plate model, with the inlet quality computed by the engine.
     ''' </summary>
     <Fact>
-    Public Sub E19_SELDALIXCalculateReadsTheSelectedExchangers()
+    Public Sub SELDALIXCalculateReadsTheSelectedExchangers()
         clsCommonUtility.objPerfDll.InitializeRefProps()
         clsCommonUtility.objPerfDll.SetRefrigerant("R404A")
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
@@ -29,9 +29,9 @@ Public Class UtilityJobsTests
         Assert.True(objOutputs(0).Plates > objOutputs(3).Plates)
     End Sub
 
-    ''' <summary>E21: the overall AEER arithmetic chained as the mechanical-subcooling sheet does.</summary>
+    ''' <summary>The overall AEER arithmetic chained as the mechanical-subcooling sheet does.</summary>
     <Fact>
-    Public Sub E21_OverAllAEERArithmetic()
+    Public Sub OverAllAEERArithmetic()
         Dim objAEER As New clsOverAllAEER()
         Dim intGain As Integer = objAEER.ComputeCapacityGainFromMsc(150, 105.237, 95)
         Assert.Equal(1536, intGain)
@@ -43,20 +43,20 @@ Public Class UtilityJobsTests
         Assert.Equal(532, objAEER.ComputeAnnualEnergyUsed(120, intTotal))
     End Sub
 
-    ''' <summary>E22: box dimensions, inches to feet or centimetres to metres, added to the whole unit.</summary>
+    ''' <summary>Box dimensions, inches to feet or centimetres to metres, added to the whole unit.</summary>
     <Fact>
-    Public Sub E22_BoxDesignDimensions()
+    Public Sub BoxDesignDimensions()
         Dim objBox As New clsBoxDesign()
         Assert.Equal(6.5, objBox.GetBoxDesign_L_W_H(6, objBox.GetBoxDesign_In_cm(6, "True")))
         Assert.Equal(2.49, objBox.GetBoxDesign_L_W_H(2, objBox.GetBoxDesign_In_cm(49, "False")), 9)
     End Sub
 
     ''' <summary>
-    ''' E23: both mail paths deliver to an SMTP listener on this machine once the host settings point
+    ''' Both mail paths deliver to an SMTP listener on this machine once the host settings point
     ''' at it, and the connectivity check pings the configured host.
     ''' </summary>
     <Fact>
-    Public Sub E23_SendMailAndPingUseTheConfiguredHosts()
+    Public Sub SendMailAndPingUseTheConfiguredHosts()
         Dim objListener As New TcpListener(IPAddress.Loopback, 0)
         objListener.Start()
         Dim intPort As Integer = CType(objListener.LocalEndpoint, IPEndPoint).Port

@@ -3,14 +3,14 @@ Imports Ionic.Zip
 Public Class Form1Tests
 
     <Fact>
-    Public Sub D1_LoadWithHiddenCredentialsBlankClosesTheForm()
+    Public Sub LoadWithHiddenCredentialsBlankClosesTheForm()
         Dim frm As New Form1()
         frm.Show()
         Assert.True(frm.IsDisposed)
     End Sub
 
     <Fact>
-    Public Sub D2_UnzipFileUnpacksAndSkipsEntriesOutsideTheFolder()
+    Public Sub UnzipFileUnpacksAndSkipsEntriesOutsideTheFolder()
         Dim strRoot As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Dim strZip As String = Path.Combine(strRoot, "AEP.zip")
         Dim strTarget As String = Path.Combine(strRoot, "CommonFiles") & Path.DirectorySeparatorChar
@@ -29,7 +29,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub D3_DeleteZipfilesDeletesTheArchive()
+    Public Sub DeleteZipfilesDeletesTheArchive()
         Dim strZip As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "CommonFiles", "AEP.zip")
         Directory.CreateDirectory(Path.GetDirectoryName(strZip))
         File.WriteAllText(strZip, "archive")
@@ -40,7 +40,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub D4_EncryptThenDecryptGivesTheStringBack()
+    Public Sub EncryptThenDecryptGivesTheStringBack()
         Using frm As New Form1()
             Dim strCipher As String = frm.Encrypt("Compressor R-404A")
             Assert.NotEqual("Compressor R-404A", strCipher)
@@ -49,7 +49,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub D5_AebDBCorrectionPointsTheBulletinFilesAtCommonFiles()
+    Public Sub AebDBCorrectionPointsTheBulletinFilesAtCommonFiles()
         ' Form1 reads Data\P.mdb beside the program (under dotnet test: the test host's folder); it is rebuilt there
         ' from the SQL text the build ships.
         Dim strDb As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "Data", "P.mdb")

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs S1-S8 of the product selector on the shipped SQL data (CPSEC and Envelopes databases).
+''' Jobs of the product selector on the shipped SQL data (CPSEC and Envelopes databases).
 ''' The selector works on process-wide settings, so all tests sit in one class and run one after another.
 ''' </summary>
 Public Class ProductSelectorTests
@@ -64,7 +64,7 @@ Public Class ProductSelectorTests
     End Function
 
     <Fact>
-    Public Sub S1_SearchRatesMediumTempScrollsInsideTheEnvelopeAndCapacityWindow()
+    Public Sub SearchRatesMediumTempScrollsInsideTheEnvelopeAndCapacityWindow()
         Dim objSelector As clsCompressorSelector = NewSelector("all", "", 17500)
         Dim colRows As List(Of DataRow) = RunOnWorker(objSelector, AddressOf objSelector.Search)
 
@@ -80,7 +80,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S2_SearchByModelRatesEveryListedCompressor()
+    Public Sub SearchByModelRatesEveryListedCompressor()
         Dim objSelector As clsCompressorSelector = NewSelector("all", "ZQ1*", 0)
         objSelector.CompleteSearch()
         Dim colRows As List(Of DataRow) = RunOnWorker(objSelector, Sub() objSelector.FilterSearchResults_SearchByModel(objSelector.FilteredResults))
@@ -92,7 +92,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S3_GetTemplateByRatingRefNoAndByRow()
+    Public Sub GetTemplateByRatingRefNoAndByRow()
         Dim objSelector As clsCompressorSelector = NewSelector("all", "", 0)
         objSelector.GetTemplate("PS90106", "", "N", "NA", 1)
         Assert.Equal("ZQ_LT_404A", objSelector.CompressorTemplate)
@@ -103,7 +103,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S4_EnvelopeStringCornersAndRestrictedArea()
+    Public Sub EnvelopeStringCornersAndRestrictedArea()
         Dim objSelector As clsCompressorSelector = NewSelector("all", "", 0)
         objSelector.GetEnvelopeRestriction()
         Dim colEnvelope As Dictionary(Of String, String) = objSelector.GetEnvelopeString("ZQ_MT_404A")
@@ -119,7 +119,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S5_ResultTableHas118ColumnsEndingWithTheTemplate()
+    Public Sub ResultTableHas118ColumnsEndingWithTheTemplate()
         Dim objSelector As New clsCompressorSelector()
         objSelector.CreateCompressorListTable()
         Assert.Equal("FilteredResults", objSelector.CompressorList.TableName)
@@ -128,7 +128,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S6_VoltageModulationAndDiscusHelpers()
+    Public Sub VoltageModulationAndDiscusHelpers()
         Dim objSelector As clsCompressorSelector = NewSelector("non modulated", "", 0)
         Assert.Equal("208-230/460", objSelector.ConvertVoltageRange("208/230/460-3-60"))
         Assert.Equal("Modulated", clsCompressorSelector.GetModulationType("ZQD180-TFD", 0))
@@ -143,7 +143,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S7_BulletinTreesManualsAndKeywordSearch()
+    Public Sub BulletinTreesManualsAndKeywordSearch()
         Dim objBulletin As New clsAEBulletin()
         objBulletin.GetTreeContents()
         Assert.Equal({"AE4-1001", "AE4-1002", "AE4-2001", "AE4-2002"}, objBulletin.AEBulletinTitle.Rows.Cast(Of DataRow)().Select(Function(r) r("BulletinNo").ToString()).ToArray())
@@ -166,7 +166,7 @@ Public Class ProductSelectorTests
     End Sub
 
     <Fact>
-    Public Sub S8_SelectedCompressorStateIsSharedAcrossSelectors()
+    Public Sub SelectedCompressorStateIsSharedAcrossSelectors()
         Dim objData As New StructCompressorData()
         objData.CompressorModelNo = "ZQ180-TFD"
         objData.RatedCapacity = 15101.4

@@ -14,7 +14,7 @@ using CalcOptionEnum = ALDEFEN.CBEEngine.CBESPC.CalcOptionEnum;
 
 namespace ALDEFEN.CBEEngine.Tests
 {
-    /// <summary>Jobs C1-C4, C6 and C7: design and rating of single-phase, evaporator and condenser plate packs.</summary>
+    /// <summary>Design and rating of single-phase, evaporator and condenser plate packs.</summary>
     public class EngineBodiesTests
     {
         private const double K = 273.15;
@@ -61,7 +61,7 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         [Fact]
-        public void C1_SinglePhaseDesign_BalancesHeatMeetsLimitsAndGrowsWithLoad()
+        public void SinglePhaseDesign_BalancesHeatMeetsLimitsAndGrowsWithLoad()
         {
             OutputSPCType a = DesignSpc(30.0), b = DesignSpc(60.0);
             foreach (OutputSPCType o in new[] { a, b })
@@ -84,7 +84,7 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         [Fact]
-        public void C2_StepwiseSections_ShareTheDutyAndMatchTheSinglePassArea()
+        public void StepwiseSections_ShareTheDutyAndMatchTheSinglePassArea()
         {
             const double kw = 40.0; const int sections = 8;
             clsSPCStepWise sw = new clsSPCStepWise(SpcPlate(), new[] { new Fluid("WATER"), new Fluid("EG", 0.3) }, SpcProgram(kw), sections);
@@ -111,7 +111,7 @@ namespace ALDEFEN.CBEEngine.Tests
         [Theory]
         [InlineData(30.0, false)]
         [InlineData(60.0, true)]
-        public void C3_Evaporator_BalancesBothSidesIncludingTheTrueDual(double kw, bool dual)
+        public void Evaporator_BalancesBothSidesIncludingTheTrueDual(double kw, bool dual)
         {
             VAPTempProgramType tp = new VAPTempProgramType(kw, true, 0, false, 1, false, 2, true, 5, true, new double[] { 0, 0 }, new[] { false, false },
                 30, true, 12, true, 7, true, new double[] { 80, 60 }, new[] { true, true }, 10, true, 0, false, 0, false, false, 1, 1, 0, 0, 0);
@@ -139,7 +139,7 @@ namespace ALDEFEN.CBEEngine.Tests
 
         // R134a gas at 70 °C condensing at 40 °C, 3 K subcooled, against water 25 -> 30 °C.
         [Fact]
-        public void C4_Condenser_BalancesBothSidesAndSubcools()
+        public void Condenser_BalancesBothSidesAndSubcools()
         {
             const double kw = 30.0;
             CONTempProgramType tp = new CONTempProgramType(kw, 0, 1, 0, 3, 40, 70, 25, 30, 0, 0, 0, 0, 0, new double[] { 0, 0 }, new double[] { 80, 60 },
@@ -164,7 +164,7 @@ namespace ALDEFEN.CBEEngine.Tests
 
         // Model 1 of the example tables (30 plates) as evaporator: R134a at 2 °C, 0.5 kg/s water from 12 °C.
         [Fact]
-        public void C6_EvaporatorTestPoint_RatesTheModelAtTheDuty()
+        public void EvaporatorTestPoint_RatesTheModelAtTheDuty()
         {
             const double w = 5000.0;
             Hashtable input = new Hashtable
@@ -186,7 +186,7 @@ namespace ALDEFEN.CBEEngine.Tests
 
         // Model 1 as condenser: R134a gas at 70 °C condensing at 40 °C, 1 kg/s water from 25 °C.
         [Fact]
-        public void C7_CondenserTestPoint_RatesTheModelAtTheDuty()
+        public void CondenserTestPoint_RatesTheModelAtTheDuty()
         {
             const double w = 10000.0;
             Hashtable input = new Hashtable

@@ -15,9 +15,9 @@ namespace ALDEFEN.CBEEngine.Tests
     {
         private const double K = 273.15;
 
-        // C5: cascade rating of an NH3 (evaporating, primary) / CO2 (condensing, secondary) exchanger.
+        // Cascade rating of an NH3 (evaporating, primary) / CO2 (condensing, secondary) exchanger.
         [Fact]
-        public void C5_CascadeRating_DutyMatchesBothCircuitHeatBalances()
+        public void CascadeRating_DutyMatchesBothCircuitHeatBalances()
         {
             clsCascade cascade = ExampleData.Cascade(100000.0);
             cascade.CalculateRating();
@@ -52,7 +52,7 @@ namespace ALDEFEN.CBEEngine.Tests
         }
 
         [Fact]
-        public void C5_CascadeWithoutLoadOrFlow_IsNotRatedAndSaysWhy()
+        public void CascadeWithoutLoadOrFlow_IsNotRatedAndSaysWhy()
         {
             clsCascade cascade = ExampleData.Cascade(0.0);
             cascade.CalculateRating();
@@ -60,9 +60,9 @@ namespace ALDEFEN.CBEEngine.Tests
             Assert.Contains("heat load", cascade.CMessage.DetailedInformation);
         }
 
-        // C8: single-phase test point of a water/water plate exchanger from the model tables.
+        // Single-phase test point of a water/water plate exchanger from the model tables.
         [Fact]
-        public void C8_SinglePhaseTestPoint_HotLossEqualsColdGainAndOutletsBetweenInlets()
+        public void SinglePhaseTestPoint_HotLossEqualsColdGainAndOutletsBetweenInlets()
         {
             Fluid hot = new Fluid("WATER") { MassFlow = 0.8 };
             Fluid cold = new Fluid("WATER") { MassFlow = 1.0 };
@@ -85,9 +85,9 @@ namespace ALDEFEN.CBEEngine.Tests
             Assert.True((double)r["PlateAvgHTC"] > 0 && (double)r["HotpDMean"] > 0);
         }
 
-        // C9: counter- and parallel-flow sections and their mean temperature difference.
+        // Counter- and parallel-flow sections and their mean temperature difference.
         [Fact]
-        public void C9_MeanTemperatureDifference_CounterFlowBetweenTerminalsAndAboveParallel()
+        public void MeanTemperatureDifference_CounterFlowBetweenTerminalsAndAboveParallel()
         {
             double cc = OneSectionMtd(true), pf = OneSectionMtd(false);
             // Counter-current terminals 80-60 = 20 K and 70-45 = 25 K: log mean 22.41 K.
