@@ -39,7 +39,7 @@ Partial Public Class PerformanceData
             ElseIf InStr(1, "MT,MV,MM,ML,MD,M0,M5", Application, CompareMethod.Text) Then
                 dblConditions(0) = IIf(clsCommonUtility.Unit = EnumUnit.ENGLISHUnit, 20, UnitConvert(20, UConversion.Temperature, EnumUnit.ENGLISHUnit))
                 dblConditions(1) = IIf(clsCommonUtility.Unit = EnumUnit.ENGLISHUnit, 120, UnitConvert(120, UConversion.Temperature, EnumUnit.ENGLISHUnit))
-            ElseIf InStr(1, "LT,LV,X2,LL,LD,L0,L5,LM,X3,O4,O5", Application, CompareMethod.Text) Then
+            ElseIf InStr(1, "LT,LV,LL,LD,L0,L5,LM,X3,O4,O5", Application, CompareMethod.Text) Then
                 dblConditions(0) = IIf(clsCommonUtility.Unit = EnumUnit.ENGLISHUnit, -25, UnitConvert(-25, UConversion.Temperature, EnumUnit.ENGLISHUnit))
                 dblConditions(1) = IIf(clsCommonUtility.Unit = EnumUnit.ENGLISHUnit, 105, UnitConvert(105, UConversion.Temperature, EnumUnit.ENGLISHUnit))
             ElseIf InStr(1, "LC", Application, CompareMethod.Text) Then

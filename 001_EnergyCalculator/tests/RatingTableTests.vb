@@ -78,6 +78,7 @@ Public Class RatingTableTests
     Public Sub DefaultRatingPoint_ByApplicationAndFromTheInput()
         Dim objPerf As New PerformanceData()
         Assert.Equal({-25.0, 105.0}, objPerf.GetModel_Te_Tc_Conditions("LV", "ZV20L-TFD", "404A"))
+        Assert.Equal({0.0, 130.0}, objPerf.GetModel_Te_Tc_Conditions("X2", "ZF13K4E-TFD", "404A"))
         ' TC matches no rule: the point comes from the input table (the Application row of TC), in C for SI users.
         clsCommonUtility.Unit = EnumUnit.Metric
         Dim dtApplication As DataTable = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text, "SELECT * FROM Application WHERE ApplicationCode = 'TC'")
