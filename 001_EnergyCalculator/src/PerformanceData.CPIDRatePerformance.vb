@@ -45,9 +45,8 @@ Partial Public Class PerformanceData
             strCommand = strCommand & ","
 
             Str = ""
-            ' The quote flags are never reset. Only the first quoted field keeps its embedded
-            ' commas, and the comma right after its closing quote is skipped. A later quote
-            ' character ends a field just as a comma does.
+            ' The quote flags are reset by the comma right after a closing quote, which is
+            ' skipped, so every quoted field keeps its embedded commas.
             For CharIndex = 1 To Len(strCommand)
                 If Mid(strCommand, CharIndex, 1) = "," Or Mid(strCommand, CharIndex, 1) = Chr(34) Then
                     If Mid(strCommand, CharIndex, 1) = Chr(34) And QuoteFound = False Then
@@ -61,7 +60,8 @@ Partial Public Class PerformanceData
                     ElseIf QuoteFound = True And CommaFound = False Then
                         Str = Str & Mid(strCommand, CharIndex, 1)
                     ElseIf CommaFound = True And CommaBetweenQuotesFound = False Then
-                        CommaBetweenQuotesFound = True
+                        QuoteFound = False
+                        CommaFound = False
                     Else
                         Data(Token) = Str
                         Debug.Print(CStr(Token) & "  " & Data(Token))

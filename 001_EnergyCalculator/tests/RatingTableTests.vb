@@ -123,6 +123,15 @@ Public Class RatingTableTests
         Call New PerformanceData().CreateTables_FromCPIDRate(String.Join(",", strFields))
         Assert.Equal("ZQ38M-TFD", Reports("SELECT * FROM SampleRate1_Notes").Rows(0)("ModelNo"))
         Assert.Equal(Poly(Rating("ZQ38M-TFD"), "C"c, 20, 120), Val(Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120").Rows(0)("Capacity").ToString.Replace(",", "")), 100.0)
+        ' Two quoted text fields holding commas (fields 1 and 17) leave the later fields in place.
+        Dim drRating26 As DataRow = Rating("ZQ26M-TFD").Rows(0)
+        For i As Integer = 0 To 39
+            strFields(26 + i) = drRating26("RT_" & "CWAM"(i \ 10) & (i Mod 10)).ToString
+        Next
+        strFields(0) = "RR10101" : strFields(2) = "ZQ26M-TFD" : strFields(1) = """Scroll, MT""" : strFields(17) = """Zone 1, 2"""
+        Call New PerformanceData().CreateTables_FromCPIDRate(String.Join(",", strFields))
+        Assert.Equal("ZQ26M-TFD", Reports("SELECT * FROM SampleRate1_Notes").Rows(0)("ModelNo"))
+        Assert.Equal(Poly(Rating("ZQ26M-TFD"), "C"c, 20, 120), Val(Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120").Rows(0)("Capacity").ToString.Replace(",", "")), 100.0)
 
         ' And for a compressor of another make (non-Valrerix path), here the discus.
         Call New PerformanceData().CreateTables_NonValrerix(New PerformanceData.PerformanceConditions With {.Model = "D3M-0500-TFD", .RatingRefNo = "RR20101",
