@@ -380,8 +380,8 @@ Partial Public Class PerformanceData
                     Case "N" : Return 200
                     Case "L" : Return 220
                     Case "M" : Return 380
-                    Case "P" : Return 200
-                    Case "R" : Return 220
+                    Case "P" : Return 380
+                    Case "R" : Return 200
                     Case "4" : Return 100
                     Case "3" : Return 200
                     ' "5" at 50 Hz gives 220 only for product type "H" and 200 otherwise. "S"
@@ -398,7 +398,7 @@ Partial Public Class PerformanceData
                         Else
                             Return 240
                         End If
-                    Case "T" : Return 220
+                    Case "T" : Return 200
                     Case "X" : Return 220
                     Case "8" : Return 200
                     Case "Z" : Return 220
