@@ -77,7 +77,7 @@ Partial Public Class PerformanceData
       End If
 
     Catch ex As Exception
-
+      Throw
     End Try
   End Sub
   ''' <summary>
