@@ -58,7 +58,7 @@ Partial Public Class PerformanceData
             dtNotes = DataAccessLayer.clsDataAccessLayer.GetDatatable(CommonUtility.clsCommonUtility.ConnectionStringEnvelopes, CommandType.Text, " Select * from EnvRestrictionsNotes Where Template='" & Replace(Template, "'", "''") & "' and Metric=" & IIf(Metric.ToString = "True", 1, 0).ToString)
             If dtNotes.Rows.Count > 0 Then
                 ' Only the first matching notes row is used.
-                NoteData = dtNotes.Rows(0)("Notes")
+                NoteData = dtNotes.Rows(0)("Notes").ToString
             End If
             Values.Add("EnvRestrictNotes", NoteData)
         Else
@@ -74,7 +74,7 @@ Partial Public Class PerformanceData
             Dim dtRestrict As New DataTable
             EnvData = "|"
             i = 1
-            _drEnvelopeRestriction = _dtEnvelopeRestriction.Select("Template LIKE '" & Replace(Template, "'", "''") & "' and Metric=" & IIf(Metric.ToString = "True", 1, 0).ToString)
+            _drEnvelopeRestriction = _dtEnvelopeRestriction.Select("Template LIKE '" & Replace(Template, "'", "''") & "' and Metric=" & IIf(Metric.ToString = "True", 1, 0).ToString, "DataOrder")
             For Each drRestrictEnv In _drEnvelopeRestriction
                 EnvData = EnvData & i.ToString & ";" & drRestrictEnv("Te").ToString & ";" & drRestrictEnv("Tc").ToString & ";" & drRestrictEnv("EnvType").ToString & "|"
                 i += 1
@@ -105,7 +105,7 @@ Partial Public Class PerformanceData
         ' Val turns a non-numeric frequency into 0. Formatting with the invariant culture keeps a
         ' "." decimal point in the SQL text.
         CFH = DataAccessLayer.clsDataAccessLayer.ExecuteScalar(CommonUtility.clsCommonUtility.ConnectionStringRatings, CommandType.Text, "Select CFH From qryCompressors Where Model='" & Replace(Model, "'", "''") & "' and Frequency=" & Val(Frequency).ToString(Globalization.CultureInfo.InvariantCulture) & " and  Application='" & Replace(App, "'", "''") & "' and RefrigerantName='" & Replace(Refrigerant, "'", "''") & "'")
-        If IsDBNull(CFH) Then
+        If CFH Is Nothing OrElse IsDBNull(CFH) Then
             CFH = "0"
         Else
             If CFH.ToString = "" Then
@@ -163,6 +163,7 @@ Partial Public Class PerformanceData
             End If
             Return Volts
         Catch ex As Exception
+            Return "Error"
         End Try
     End Function
 
