@@ -154,11 +154,11 @@ Partial Public Class PerformanceData
 				strColumns = (strColumns & CC(index) & "|")
 			Next index
 
-			' strTCValue is built from TeString as it stands now, before the step arguments below
-			' may replace TeString. Empty pieces from leading or trailing pipes are skipped, and
+			' strTCValue is built from the evaporating string the table will use: strTempTeString
+			' when both steps are positive, else TeString. Empty pieces from leading or trailing pipes are skipped, and
 			' any other non-numeric piece makes CDbl throw. Example: "|20|-10|0|" gives
 			' "|-10|0|20|".
-			strTempTe = TeString.Split("|")
+			strTempTe = If(intEvapStep > 0 And intCondStep > 0, strTempTeString, TeString).Split("|")
 
 			Dim sorted As New System.Collections.ArrayList
 			Dim i As Integer
@@ -306,11 +306,11 @@ Partial Public Class PerformanceData
 
 				End If
 			Else
-				' The rating reference number matches only when followed by a comma, so the list
+				' The rating reference number matches only as a whole comma-separated entry, so the list
 				' needs a comma after every entry, including the last. UseNewSITEquation is set
 				' only on this non-TC path, so the TC path runs with whatever value was left from
 				' before.
-				If clsCommonUtility.NewSITRatingRefNumbers.Contains(Me.InputData.RatingRefNo + ",") Then
+				If ("," + clsCommonUtility.NewSITRatingRefNumbers).Contains("," + Me.InputData.RatingRefNo + ",") Then
 					clsCommonUtility.objPerfDll.UseNewSITEquation = True
 				Else
 					clsCommonUtility.objPerfDll.UseNewSITEquation = False
@@ -471,7 +471,7 @@ Partial Public Class PerformanceData
 			Dim cmdAccess As OleDb.OleDbCommand
 
 			' Both report tables are emptied on every run, so they only ever hold one rating
-			' table. Errors while clearing are ignored and the insert still runs.
+			' table. Errors while clearing are passed on and the insert does not run.
 			Try ' Clear out data
 
 				If cnAccess.State = ConnectionState.Closed Then cnAccess.Open()
@@ -483,6 +483,9 @@ Partial Public Class PerformanceData
 				cmdAccess.ExecuteNonQuery()
 				cnAccess.Close()
 			Catch ex As Exception
+				Throw
+			Finally
+				cnAccess.Close()
 			End Try
 
 			Try
@@ -536,13 +539,12 @@ Partial Public Class PerformanceData
 					If InputData.EnvRestrictNotes Is Nothing Then
 						strLine = "Null"
 					ElseIf InputData.EnvRestrictNotes.ToLower.Contains("border") Then
-						' The test ignores case but Replace does not. A note with "BORDER" matches
-						' here yet keeps its text unchanged.
-						strLine = InputData.EnvRestrictNotes.Replace("Border", "Blue")
+						' Both the test and the Replace ignore case.
+						strLine = Replace(InputData.EnvRestrictNotes, "Border", "Blue", 1, -1, CompareMethod.Text)
 					ElseIf InputData.EnvRestrictNotes.ToLower.Contains("boxed") Then
-						strLine = InputData.EnvRestrictNotes.Replace("Boxed", "Blue")
+						strLine = Replace(InputData.EnvRestrictNotes, "Boxed", "Blue", 1, -1, CompareMethod.Text)
 					ElseIf InputData.EnvRestrictNotes.ToLower.Contains("bold") Then
-						strLine = InputData.EnvRestrictNotes.Replace("Bold", "Blue")
+						strLine = Replace(InputData.EnvRestrictNotes, "Bold", "Blue", 1, -1, CompareMethod.Text)
 					Else
 						strLine = InputData.EnvRestrictNotes
 					End If
@@ -602,7 +604,7 @@ Partial Public Class PerformanceData
 
 
 			' Table data is transferred only after the notes row exists. strTCValue holds the
-			' sorted evaporating values built before any step override.
+			' sorted evaporating values of the string used for the table.
 			InitData(TcString, strTCValue, TeTc)
 			TransferDataToAccess(TeTc, PerfConditions.Model, PerfConditions.ModelType)
 		Catch ex As Exception
