@@ -25,7 +25,7 @@ Partial Public Class PerformanceData
         Dim OleDbConnection1 As OleDbConnection
         Dim dt As DataTable
         Dim e1HeadLeft, e3Head As String
-        ' The Catch at the end swallows every exception, so the caller gets no signal. The report
+        ' The Catch at the end passes every exception on to the caller. The report
         ' tables are only cleared further down, so a failure before that point leaves the previous
         ' report rows in place.
         Try
@@ -270,8 +270,8 @@ Partial Public Class PerformanceData
 
             'Delete the record in the database
             OleDbConnection1 = New OleDbConnection(clsCommonUtility.ConnectionStringReports)
-            ' A failed delete is ignored and the insert still runs, so old rows may remain beside
-            ' the new ones.
+            ' A failed delete stops the method before the insert, so old rows are not mixed with
+            ' new ones.
             Try
                 If OleDbConnection1.State = ConnectionState.Closed Then OleDbConnection1.Open()
                 OleDbCmd = OleDbConnection1.CreateCommand
@@ -281,6 +281,9 @@ Partial Public Class PerformanceData
                 OleDbCmd.ExecuteNonQuery()
                 OleDbConnection1.Close()
             Catch
+                Throw
+            Finally
+                OleDbConnection1.Dispose()
             End Try
 
 
@@ -336,14 +339,13 @@ Partial Public Class PerformanceData
                     End If
                 End If
                 If InputData.EnvRestrictFlag Then
-                    ' The test ignores case but Replace does not, so a note with "border" in lower
-                    ' case passes here and is stored unchanged.
+                    ' Both the test and the Replace ignore case.
                     If InputData.EnvRestrictNotes.ToLower.Contains("border") Then
-                        blueStr = InputData.EnvRestrictNotes.Replace("Border", "Blue")
+                        blueStr = Replace(InputData.EnvRestrictNotes, "Border", "Blue", 1, -1, CompareMethod.Text)
                     ElseIf InputData.EnvRestrictNotes.ToLower.Contains("boxed") Then
-                        blueStr = InputData.EnvRestrictNotes.Replace("Boxed", "Blue")
+                        blueStr = Replace(InputData.EnvRestrictNotes, "Boxed", "Blue", 1, -1, CompareMethod.Text)
                     ElseIf InputData.EnvRestrictNotes.ToLower.Contains("bold") Then
-                        blueStr = InputData.EnvRestrictNotes.Replace("Bold", "Blue")
+                        blueStr = Replace(InputData.EnvRestrictNotes, "Bold", "Blue", 1, -1, CompareMethod.Text)
                     Else
                         blueStr = InputData.EnvRestrictNotes
                     End If
@@ -398,6 +400,7 @@ Partial Public Class PerformanceData
             InitData(TcString, TeStrList_2, XDataArray)
             TransferDataToAccess(XDataArray, InputData.Model, "")
         Catch exp As Exception
+            Throw
         End Try
     End Sub
 
