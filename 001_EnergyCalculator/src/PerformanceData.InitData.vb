@@ -248,7 +248,7 @@ Partial Public Class PerformanceData
                 If (clsCommonUtility.Unit = EnumUnit.SI) Then
                     If clsCommonUtility.objPerfDll.IncludeDLT Then
 
-                        DefaultUnitsTextVal = "C: Capacidad (Btu / h), P: Potencia (W), A: corriente (amperios), H: flujo de masa (lb / h), E: COP, D: Temperatura de descarga (°C)"
+                        DefaultUnitsTextVal = "C: Capacidad (Btu / h), P: Potencia (W), A: corriente (amperios), H: flujo de masa (lb / h), E: EER (Btu/Wh), D: Temperatura de descarga (°F)"
                     ElseIf DefaultUnitsTextVal.ToLower.Contains("líquido") Then
 
                         DefaultUnitsTextVal = "C: Capacidad (Btu / h), P: Potencia (W), A: corriente (amperios), H: flujo de masa (lb / h), E: COP, L: Líquido Temp. (° F)"
@@ -313,9 +313,11 @@ Partial Public Class PerformanceData
                 End If
                 If (clsCommonUtility.Unit = EnumUnit.SI) Then
 
-                    ' In Portuguese with EnumUnit.SI, the choice rests only on the "liquid" test;
-                    ' IncludeDLT is not read here.
-                    If DefaultUnitsTextVal.ToLower.Contains("liquid") Then
+                    ' In Portuguese with EnumUnit.SI, IncludeDLT is checked before the "liquid" test.
+                    If clsCommonUtility.objPerfDll.IncludeDLT Then
+
+                        DefaultUnitsTextVal = "C: capacidad (Btu/hr), P: potencia (W), A: corriente (Amps), M: Fluxo de Massa (lb/hr), E: EER (Btu/Wh), D: Temperatura de descarga (°F)"
+                    ElseIf DefaultUnitsTextVal.ToLower.Contains("liquid") Then
 
                         DefaultUnitsTextVal = "C: capacidad (Btu/hr), P: potencia (W), A: corriente (Amps), M: Fluxo de Massa (lb/hr), E: EER (Btu/Wh), L: Temp. líquido (°F)"
 
