@@ -185,7 +185,7 @@ Partial Public Class PerformanceData
                 ' The list is comma-terminated, so the ref number only matches when followed by a
                 ' comma. The flag lives on the shared objPerfDll, and non-EVI models leave it as
                 ' the last EVI call set it.
-                If Not CommonUtility.clsCommonUtility.NewSITRatingRefNumbers.Contains(InputData.RatingRefNo & ",") Then
+                If Not ("," & CommonUtility.clsCommonUtility.NewSITRatingRefNumbers).Contains("," & InputData.RatingRefNo & ",") Then
                     CommonUtility.clsCommonUtility.objPerfDll.UseNewSITEquation = False
                 Else
                     CommonUtility.clsCommonUtility.objPerfDll.UseNewSITEquation = True
@@ -369,7 +369,7 @@ Partial Public Class PerformanceData
             Dim con As OleDbConnection = New OleDbConnection(CommonUtility.clsCommonUtility.ConnectionStringReports)
 
             ' Both report tables are cleared so the report holds only this table. Errors are
-            ' ignored, and the insert below still runs.
+            ' passed on, and the insert below does not run.
             Try
                 If con.State = ConnectionState.Closed Then
                     con.Open()
@@ -384,7 +384,9 @@ Partial Public Class PerformanceData
                 objComand.ExecuteNonQuery()
                 con.Close()
             Catch
-
+                Throw
+            Finally
+                con.Close()
             End Try
 
             Try
@@ -450,11 +452,11 @@ Partial Public Class PerformanceData
                     ' The first of border, boxed or bold found is swapped for "Blue". Without a
                     ' restriction the column stores the "NULL" placeholder.
                     If InputData.EnvRestrictNotes.ToLower.Contains("border") Then
-                        strERN = InputData.EnvRestrictNotes.Replace("Border", "Blue")
+                        strERN = Replace(InputData.EnvRestrictNotes, "Border", "Blue", 1, -1, CompareMethod.Text)
                     ElseIf InputData.EnvRestrictNotes.ToLower.Contains("boxed") Then
-                        strERN = InputData.EnvRestrictNotes.Replace("Boxed", "Blue")
+                        strERN = Replace(InputData.EnvRestrictNotes, "Boxed", "Blue", 1, -1, CompareMethod.Text)
                     ElseIf InputData.EnvRestrictNotes.ToLower.Contains("bold") Then
-                        strERN = InputData.EnvRestrictNotes.Replace("Bold", "Blue")
+                        strERN = Replace(InputData.EnvRestrictNotes, "Bold", "Blue", 1, -1, CompareMethod.Text)
                     Else
                         strERN = InputData.EnvRestrictNotes
                     End If
