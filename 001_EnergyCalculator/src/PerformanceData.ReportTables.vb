@@ -66,7 +66,7 @@ Partial Public Class PerformanceData
                 VoltCodeValueUsed = IIf(InputData.Refrigerant.Contains("407C"), True, False)
                 ' The list is searched as plain text for the number followed by a comma, so every
                 ' entry in it, including the last, must end with ",".
-                If NewSITRatingRefNumbers.Contains(InputData.RatingRefNo & ",") Then
+                If ("," & NewSITRatingRefNumbers).Contains("," & InputData.RatingRefNo & ",") Then
                     objPerfDll.UseNewSITEquation = True
                 Else
                     objPerfDll.UseNewSITEquation = False
@@ -91,7 +91,7 @@ Partial Public Class PerformanceData
     End Function
     ''' <summary>
     ''' Rows are "|" separated and fields within a row are ";" separated. Old data for the model is
-    ''' removed before the new header is inserted. All errors are swallowed.
+    ''' removed before the new header is inserted. Errors are passed on to the caller.
     ''' </summary>
     Private Sub TransferDataToAccess(ByVal ratingData As String, ByVal Model As String, ByVal modelType As String)
         ' ratingData = 1|2|3
@@ -105,6 +105,7 @@ Partial Public Class PerformanceData
             '' now we have to parse the data and create rows.
             Call CreateTempTable(strArr, Model)
         Catch ex As Exception
+            Throw
 
         End Try
     End Sub
@@ -298,7 +299,7 @@ Partial Public Class PerformanceData
                 End If
                 ' The engine takes the name without "R-", for example "R-404A" becomes "404A".
                 objPerfDll.SetRefrigerant(InputData.Refrigerant.Replace("R-", ""))
-                If NewSITRatingRefNumbers.Contains(InputData.RatingRefNo & ",") Then
+                If ("," & NewSITRatingRefNumbers).Contains("," & InputData.RatingRefNo & ",") Then
                     objPerfDll.UseNewSITEquation = True
                 Else
                     objPerfDll.UseNewSITEquation = False
@@ -373,8 +374,8 @@ Partial Public Class PerformanceData
                         End If
 
                     End If
-                    ' If an insert fails, the rest of that row's six inserts are skipped but the
-                    ' loop carries on. Rows already written are not rolled back.
+                    ' If an insert fails, the load stops and the error is passed on. Rows
+                    ' already written are not rolled back.
                     Try
                         'Capacity
                         objcmd = oleConn.CreateCommand
@@ -442,11 +443,13 @@ Partial Public Class PerformanceData
                         objcmd.ExecuteNonQuery()
 
                     Catch ex As Exception
+                        Throw
                     End Try
 
                 End If
             Next
         Catch ex As Exception
+            Throw
 
         Finally
             oleConn.Close()
@@ -487,10 +490,14 @@ Partial Public Class PerformanceData
                     oleConn.Dispose()
                     objcmd.Dispose()
                 Catch ex As Exception
+                    Throw
+                Finally
+                    oleConn.Dispose()
                 End Try
             End If
 
         Catch ex As Exception
+            Throw
 
         End Try
     End Sub
