@@ -187,7 +187,7 @@ Partial Public Class PerformanceData
 #End Region
 
     ''' <summary>
-    ''' An exception ends this method without being rethrown. InputData fields set before the
+    ''' An exception ends this method and is rethrown to the caller. InputData fields set before the
     ''' failure keep their new values.
     ''' </summary>
     Private Sub GetData(ByVal dtInput As DataTable)
@@ -309,6 +309,7 @@ Partial Public Class PerformanceData
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
