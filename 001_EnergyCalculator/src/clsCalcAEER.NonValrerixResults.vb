@@ -127,18 +127,21 @@ Partial Public Class clsCalcAEER
 
             ' The store is scoped to both the Windows user and the assembly, so another assembly
             ' or user sees a different file.
-            Dim isf As IsolatedStorageFile = IsolatedStorageFile.GetStore(IsolatedStorageScope.User _
+            Using isf As IsolatedStorageFile = IsolatedStorageFile.GetStore(IsolatedStorageScope.User _
                 Or IsolatedStorageScope.Assembly, Nothing, Nothing)
             Dim names As String() = isf.GetFileNames("User.txt")
             If names.Length > 0 Then
 
-                Dim isfs As New IsolatedStorageFileStream("User.txt", FileMode.Open, isf)
-                Dim sr As New StreamReader(isfs)
+                Using isfs As New IsolatedStorageFileStream("User.txt", FileMode.Open, isf)
+                Using sr As New StreamReader(isfs)
                 strUser = sr.ReadLine()
                 sr.Close()
                 isfs.Dispose()
                 isfs.Close()
+                End Using
+                End Using
             End If
+            End Using
         Catch ex As Exception
         End Try
 
