@@ -307,9 +307,8 @@ Partial Public Class clsCalcAEER
             Dim intNotes As Integer = 1
             dtEnvNotes = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringEnvelopes, CommandType.Text, " Select * from EnvRestrictionsNotes Where Template='" + Replace(Template, "'", "''") + "' and Metric=" + IIf(Metric.ToString() = "True", 1, 0).ToString())
             If dtEnvNotes.Rows.Count > 0 Then
-                ' A null Notes value cannot convert to String, so it throws and the function
-                ' returns Nothing.
-                strEnvNotes = dtEnvNotes.Rows(0)("Notes")
+                ' A null Notes value becomes an empty string.
+                strEnvNotes = dtEnvNotes.Rows(0)("Notes").ToString()
             End If
             EnvData.Add("EnvRestrictNotes", strEnvNotes)
 
