@@ -111,7 +111,7 @@ Partial Public Class clsCalcAEER
             Return mdblCapacity
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
