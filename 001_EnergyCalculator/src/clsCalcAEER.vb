@@ -112,7 +112,7 @@ Partial Public Class clsCalcAEER
 #Region "public calculate"
 
     Public Sub Calculate(ByVal blnIsNewFile As Boolean, ByVal ProjectFilePath As String, Optional ByVal strVISubcooling As String = "", Optional ByVal strRatingRefNo As String = "", Optional ByVal blnIsFromCapacitySetup As Boolean = False, Optional ByVal _objNonValrerix As Object = Nothing)
-        ' Any exception is swallowed. Because TotalAEER is reset to 0 first, a failure before
+        ' Any exception is passed on to the caller. Because TotalAEER is reset to 0 first, a failure before
         ' CalculateAEER leaves it at 0.
         Try
             Dim PublishedEERArray(2) As String
@@ -194,7 +194,7 @@ Partial Public Class clsCalcAEER
             Me.CalculateAEER()
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
