@@ -533,14 +533,14 @@ Public Class clsCalcCondenserHeatRejection
             TwoPhase1 = 0
             TotalValue = 0
             ' Returns a subcooling percentage that fills up to 100, or 0 when the three already
-            ' add up to 100. For example, 20, 70 and 9.9 give 10. With Subc 0, only TwoPhase is
-            ' subtracted, so 20, 70 and 0 give 30.
+            ' add up to 100. For example, 20, 70 and 9.9 give 10. With Subc 0, 20, 70 and 0 also
+            ' give 10.
             TotalVal = Dsuper + TwoPhase + Subc
 
             D_Super = Dsuper + TwoPhase
 
             If Subc = 0 And TotalVal <> 100 Then
-                Sub1 = 100 - TwoPhase
+                Sub1 = 100 - D_Super
             ElseIf TotalVal <> 100 Then
                 Sub1 = 100 - D_Super
             End If
@@ -560,8 +560,7 @@ Public Class clsCalcCondenserHeatRejection
 
 
             dtRatings = DataAccessLayer.clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text, "Select * from dbo_rating where rt_RatingRefNo='" & Replace(RatingRefNo, "'", "''") & "'")
-            ' An unknown ref no throws at Rows(0). The Catch swallows it and leaves InputSystem
-            ' filled only as far as it got.
+            ' An unknown ref no throws at Rows(0). The Catch passes it on to the caller.
             InputSystem.Model = dtRatings.Rows(0)("rt_Model")
 
             InputSystem.CapacityCoeff = "|"
@@ -659,6 +658,7 @@ Public Class clsCalcCondenserHeatRejection
             ' here and is caught below.
             InputSystem.EnvString = GetEnvData(UseTemplate, clsCommonUtility.UseMetric)("EnvData")
             InputSystem.RestrictEnvString = GetEnvData(UseTemplate, clsCommonUtility.UseMetric)("RestrictEnvData")
+            InputSystem.EnvRestrictNotes = GetEnvData(UseTemplate, clsCommonUtility.UseMetric)("EnvRestrictNotes")
 
             ' "|" is what GetEnvData returns when there are no restriction rows.
             If InputSystem.RestrictEnvString = "|" Then
@@ -679,6 +679,7 @@ Public Class clsCalcCondenserHeatRejection
 
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -761,7 +762,7 @@ Public Class clsCalcCondenserHeatRejection
             Dim Count2 As Integer = 1
             dtEnvNote = DataAccessLayer.clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringEnvelopes, CommandType.Text, " Select * from EnvRestrictionsNotes Where Template='" & Replace(Template, "'", "''") & "' and Metric=" & (IIf(Metric.ToString() = "True", 1, 0)).ToString())
             If dtEnvNote.Rows.Count > 0 Then
-                ResNotes = dtEnvNote.Rows(0)("Notes")
+                ResNotes = dtEnvNote.Rows(0)("Notes").ToString
             End If
             dict.Add("EnvRestrictNotes", ResNotes)
 

@@ -47,6 +47,8 @@ Public Class HeatRejectionVentilationDischargeTests
         Assert.Equal(100.0, dblPercent.Sum(), 0.2)
         Dim dblSubcoolPercent As Double = objCHR.CalcHeatRejecPercentageTotal(dblPercent(0), dblPercent(1), dblPercent(2))
         Assert.True(dblSubcoolPercent = 0 OrElse Math.Abs(dblSubcoolPercent - dblPercent(2)) <= 0.2)
+        ' Without a subcooling share it fills what desuperheat and two-phase leave: 20 and 70 leave 10.
+        Assert.Equal(10.0, objCHR.CalcHeatRejecPercentageTotal(20, 70, 0))
         Dim dblFromPercent() As Double = objCHR.CalcCHRvalues_Capacity_Power(0, 0, dblPercent(0), dblPercent(1), dblPercent(2), 0, intCapPow(0), intCapPow(1))
         Assert.Equal(dblTotal, dblFromPercent.Sum(), 1.0)
         Assert.Equal(dblParts(1), dblFromPercent(1), 30.0)
