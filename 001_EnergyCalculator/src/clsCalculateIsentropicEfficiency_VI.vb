@@ -204,6 +204,7 @@ Public Class clsCalculateIsentropicEfficiency_VI
             CommonUtility.clsCommonUtility.objPerfDll.MetricUnits = False
 
         End If
+        Try
         ' IIf evaluates both branches, so UnitConvert runs even in standard mode, but its result
         ' is kept only for metric. IIf returns Object, which is converted back to Double on
         ' assignment.
@@ -238,9 +239,11 @@ Public Class clsCalculateIsentropicEfficiency_VI
         Power7 = DetermineTotal_TheoreticalPower_VICycle()
         IsentropicEff = Determine_IsentropicEfficiency_VI(ActualPower)
 
+        Finally
         If CommonUtility.clsCommonUtility.Unit = CommonUtility.EnumUnit.Metric Then
             CommonUtility.clsCommonUtility.objPerfDll.MetricUnits = True
         End If
+        End Try
 
         ' A result of 100 or more is reported as 95, while 99.9 passes unchanged.
         If IsentropicEff >= 100 Then IsentropicEff = 95
@@ -367,7 +370,7 @@ Public Class clsCalculateIsentropicEfficiency_VI
         ''' Calcualte the Ieseentropic Efficiency of vapor at compressor at full load.
         ''' </summary>
 
-        dblIsentropicEfficiency = Format(Power_Step7 / ActualPowerofCompressor * 100, "#.#")
+        dblIsentropicEfficiency = Math.Round(Power_Step7 / ActualPowerofCompressor * 100, 1, MidpointRounding.AwayFromZero)
 
         Return dblIsentropicEfficiency
 
