@@ -175,10 +175,8 @@ Public Class clsComp
     End Function
     Public Function ModulationValue(ByVal Refrigerant As String, ByVal VoltCode As String, ByVal AppRange As String, ByVal Index As Integer) As Integer
         Dim j As Integer
-        Dim i As Integer = 0
         For j = 1 To CompRefCount
             If CompRef(j).Refrigerant = UCase(Refrigerant) Then
-                VoltCode = ModApprovedVoltageArray(i)
                 ModulationValue = CompRef(j).ModulationValue(VoltCode, AppRange, Index)
                 Exit For
             End If
