@@ -35,7 +35,7 @@ Public Class clsCompRef
                 PublicCode = UnitSimData.Rows(intCurrentComp)("fc_Pubcode").ToString.ToLower
                 ' TotalVoltCode is shortened each pass, so its first character is that of the code
                 ' currently being uploaded.
-                If Left$(TotalVoltCode, 1) = "T" Or Left$(TotalVoltCode, 1) = "E" Or Left$(TotalVoltCode, 1) = "F" Or TotalVoltCode = "42C" Or Left$(TotalVoltCode, 1) = "A" Or PublicCode = "e" Then
+                If Left$(TotalVoltCode, 1) = "T" Or Left$(TotalVoltCode, 1) = "E" Or Left$(TotalVoltCode, 1) = "F" Or Left$(TotalVoltCode, 3) = "42C" Or Left$(TotalVoltCode, 1) = "A" Or PublicCode = "e" Then
                     Replacement = "3"
                 Else
                     Replacement = "1"
