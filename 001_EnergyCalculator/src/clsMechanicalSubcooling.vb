@@ -211,13 +211,12 @@ Public Class clsMechanicalSubcooling
             dblBubblePointTemp = Math.Round(objPerfDll.BPT, 1)
             If IsVICompSelected = True Then
                 ' Example: bubble point 105.0, condenser subcool 5 and natural 10 give L1 100.0.
-                ' L2 is then 90.0 for the VI compressor, or 85.0 in the other branch, where the
-                ' subcool is taken off twice.
+                ' L2 is then 90.0 in either branch.
                 dblL1LiquidTemp = dblBubblePointTemp - dblCondSubcool_Val
                 dblL2LiquidTemp = dblBubblePointTemp - dblCondSubcool_Val - dblNaturalTemp
             Else
                 dblL1LiquidTemp = dblBubblePointTemp - dblCondSubcool_Val
-                dblL2LiquidTemp = dblL1LiquidTemp - dblCondSubcool_Val - dblNaturalTemp
+                dblL2LiquidTemp = dblL1LiquidTemp - dblNaturalTemp
             End If
             dblL3LiquidTemp = objPerfDll.LiquidTemp(dblCondTemp, dblEvapTemp, dblSubcoolingTemp, strRefgri)
             ' Enthalpies are rounded to three decimals before use, and the later loads are built
@@ -373,8 +372,8 @@ Public Class clsMechanicalSubcooling
                     MechanicalLoadEvap = 0
                     MechanicalLoad = 0
                 Else
-                    MechanicalLoadEvap = QmMechSCCap
-                    MechanicalLoad = QmeCapacityContributionFromMechSC
+                    MechanicalLoadEvap = QmeCapacityContributionFromMechSC
+                    MechanicalLoad = QmMechSCCap
                 End If
                 ' Condenser loads are zeroed only when the condensing temperature is exactly 0.
                 If dblCondTemp = 0 Then
@@ -413,8 +412,8 @@ Public Class clsMechanicalSubcooling
                     MechanicalLoadEvap = 0
                     MechanicalLoad = 0
                 Else
-                    MechanicalLoadEvap = QmMechSCCap
-                    MechanicalLoad = QmeCapacityContributionFromMechSC
+                    MechanicalLoadEvap = QmeCapacityContributionFromMechSC
+                    MechanicalLoad = QmMechSCCap
                 End If
                 If dblCondTemp = 0 Then
                     CondenserLoadEvap = 0
