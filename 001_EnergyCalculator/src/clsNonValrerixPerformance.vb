@@ -248,8 +248,8 @@ Public Class clsNonValrerixPerformance
             Dim CoeffName As String
             Dim tagName As String
             Dim sqlQuery As String
-            ' If the model is missing, Rows(0) throws. The error is only logged, so InputSystem
-            ' keeps whatever the previous model loaded.
+            ' If the model is missing, Rows(0) throws. The error is logged and passed on to the
+            ' caller.
             dt = GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "Select * from NonValrerixRating where RT_Model='" & Replace(strModel, "'", "''") & "'")
             InputSystem.Model = dt.Rows(0)("rt_Model")
             ' Each coefficient list starts and ends with "|", for example "|1.2|3.4|". A null cell
@@ -343,6 +343,7 @@ Public Class clsNonValrerixPerformance
             ' call.
             InputSystem.EnvString = GetEnvData(UseTemplate, clsCommonUtility.UseMetric)("EnvData")
             InputSystem.RestrictEnvString = GetEnvData(UseTemplate, clsCommonUtility.UseMetric)("RestrictEnvData")
+            InputSystem.EnvRestrictNotes = GetEnvData(UseTemplate, clsCommonUtility.UseMetric)("EnvRestrictNotes")
 
             ' "|" is what GetEnvData returns when there are no restriction rows.
             If InputSystem.RestrictEnvString = "|" Then
@@ -363,6 +364,7 @@ Public Class clsNonValrerixPerformance
             dt.Dispose()
         Catch ex As Exception
             ErrorManager.clsErrorHandler.LogError(ex)
+            Throw
         End Try
     End Sub
 
@@ -433,7 +435,7 @@ Public Class clsNonValrerixPerformance
             dt2 = GetDatatable(clsCommonUtility.ConnectionStringEnvelopes, CommandType.Text, " Select * from EnvRestrictionsNotes Where Template='" & Replace(Template, "'", "''") & "' and Metric=" & IIf(Metric.ToString = "True", 1, 0).ToString)
             If dt2.Rows.Count > 0 Then
                 ' Only the first notes row is used, and notes default to "".
-                str = dt2.Rows(0)("Notes")
+                str = dt2.Rows(0)("Notes").ToString
             End If
             dStr.Add("EnvRestrictNotes", str)
 

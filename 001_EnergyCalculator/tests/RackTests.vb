@@ -115,6 +115,8 @@ Public Class RackTests
         Dim strAll() As String = objUser.GetPerformance(20, 120, "UC-MT30-TFD")
         Assert.Equal(RatingTableTests.Poly(dtUser, "C"c, 20, 120), CDbl(strAll(2)), 100.0)
         Assert.Equal("UC-MT30-TFD", PerformanceData.InputData.Model)
+        ' A model missing from the table gives no result, not the previous model's.
+        Assert.Null(objUser.GetCapacity_Power_EER(20, 120, "UC-XX99-TFD", "c"))
     End Sub
 
 End Class
