@@ -36,7 +36,7 @@ Partial Public Class clsPSSTACCalculation
             ElseIf (units.ToLower() = "s") Then
                 strUnits = "S"
             Else
-                Throw New Exception("Unexpected unit value " & strUnits & ".")
+                Throw New Exception("Unexpected unit value " & units & ".")
             End If
 
             ' For a Double, Nothing is 0, so a zero pressure counts as not given.
@@ -198,6 +198,7 @@ Partial Public Class clsPSSTACCalculation
 
         Catch ex As Exception
             ex.ToString()
+            Me.errorMessageCo2Booster = ex.Message
 
             Return Nothing
         End Try
@@ -288,6 +289,7 @@ Partial Public Class clsPSSTACCalculation
 
         Catch ex As Exception
             ex.ToString()
+            Me.errorMessageCo2Booster = ex.Message
             Return Nothing
         End Try
 
@@ -363,6 +365,7 @@ Partial Public Class clsPSSTACCalculation
 
         Catch ex As Exception
             ex.ToString()
+            Me.errorMessageCo2Booster = ex.Message
             Return Nothing
         End Try
 
@@ -474,6 +477,7 @@ Partial Public Class clsPSSTACCalculation
 
         Catch ex As Exception
             ex.ToString()
+            Me.errorMessageCo2Booster = ex.Message
         End Try
 
     End Function
