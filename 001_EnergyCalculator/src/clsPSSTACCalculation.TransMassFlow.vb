@@ -281,11 +281,19 @@ Partial Public Class clsPSSTACCalculation
             totalMdot = 0.0
 
             ' The list is rebuilt on every call, so it only holds models from the latest run. If
-            ' an exception is thrown, the entries already added remain.
+            ' an exception is thrown, the list is cleared.
             MT_ModelDetails.Clear()
 
             totalloadMt = 0.0
             For lngloopindex = 0 To MT_BaseCompressorCoeffData.Length - 1
+                Me.lstDblMassFlow_BoosterMT.Clear()
+                Me.lstdblCompPow_BoosterMT.Clear()
+                For i = 25 To 34
+                    Me.lstDblMassFlow_BoosterMT.Add(CDbl(MT_BaseCompressorCoeffData(lngloopindex).Split("|")(i)))
+                Next
+                For i = 14 To 23
+                    Me.lstdblCompPow_BoosterMT.Add(CDbl(MT_BaseCompressorCoeffData(lngloopindex).Split("|")(i)))
+                Next
                 If Me.OptimumPressureAsInput = True Then
                     ipopt = Me.dblOptimumPressure
                 Else
@@ -376,6 +384,8 @@ Partial Public Class clsPSSTACCalculation
 
         Catch ex As Exception
             Call ErrorManager.clsErrorHandler.LogError(ex)
+            MT_ModelDetails.Clear()
+            Throw
         Finally
         End Try
     End Function
