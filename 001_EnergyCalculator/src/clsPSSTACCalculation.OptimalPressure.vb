@@ -127,7 +127,11 @@ Partial Public Class clsPSSTACCalculation
 
                 ' Power and mass flow are divided back by the count so calcCO2DischargeTemp works
                 ' on one unit.
-                MTDischargeTemp = calcCO2DischargeTemp(Te, NewRG, MTPower / CInt(MT_BaseCompressorCoeffData(j).Split("|")(0)), DisTemp / CInt(MT_BaseCompressorCoeffData(j).Split("|")(0)), tmpOptimumPressure)
+                If CInt(MT_BaseCompressorCoeffData(j).Split("|")(0)) = 0 Then
+                    MTDischargeTemp = 0.0
+                Else
+                    MTDischargeTemp = calcCO2DischargeTemp(Te, NewRG, MTPower / CInt(MT_BaseCompressorCoeffData(j).Split("|")(0)), DisTemp / CInt(MT_BaseCompressorCoeffData(j).Split("|")(0)), tmpOptimumPressure)
+                End If
 
                 Dim strMTDetails(14) As String
                 strMTDetails(0) = MT_BaseCompressorCoeffData(j).Split("|")(1)
@@ -185,7 +189,7 @@ Partial Public Class clsPSSTACCalculation
 
     ''' <summary>
     ''' Iterates MT suction temperature, then sums MT power and capacity and returns EER, with heat
-    ''' reclaim when pumpPower is nonzero. An exception makes it return 0 without logging.
+    ''' reclaim when pumpPower is nonzero. An exception is logged and makes it return 0.
     ''' </summary>
     Public Function CalcOptimalPressureAndMTRGT(ByVal Te As Double, ByVal Tgas As Double, ByVal MT_enthalpy As Double, ByVal h_ft_l As Double, ByVal h_ft_v As Double, ByRef tmpPgasB As Double, ByVal h_mte_suc As Double, ByVal tmpPe As Double, ByVal tmpvRG As Double, ByVal isAEER As Boolean) As Double
 
@@ -304,9 +308,9 @@ Partial Public Class clsPSSTACCalculation
                 PressureOfMTRecvFromSubcooler = 0.0
                 TotalMTExpValveFlashGas = 0.0
 
-                If clsHeatReclaimInputsFromBL.pumpPower <> 0 Then
+                If clsHeatReclaimInputsFromBL.pumpPower <> 0 AndAlso CInt(MT_BaseCompressorCoeffData(i).Split("|")(0)) <> 0 Then
 
-                    PressureOfMTRecvFromSubcooler = calcCO2DischargeTemp(Te, tmpNewRG, MTPower / CInt(MT_BaseCompressorCoeffData(i).Split("|")(0)), DisTemp / CInt(MT_BaseCompressorCoeffData(i).Split("|")(0)), tmpPgasB)
+                    PressureOfMTRecvFromSubcooler = calcCO2DischargeTemp(Te, tmpDisTemp, MTPower / CInt(MT_BaseCompressorCoeffData(i).Split("|")(0)), DisTemp / CInt(MT_BaseCompressorCoeffData(i).Split("|")(0)), tmpPgasB)
                     'get MTAdjEnthalpy
                     tmp_h_mt_wt_dis_adj = tmp_h_mt_wt_dis_adj + (DisTemp * MTAdjDischargeEnthalpy / tmpTotalMTWtMassFlow)
 
@@ -345,6 +349,7 @@ Partial Public Class clsPSSTACCalculation
             Return u
 
         Catch ex As Exception
+            ErrorManager.clsErrorHandler.LogError(ex)
         End Try
     End Function
 

@@ -68,6 +68,10 @@ Public Class PSSTACCalculationTests
         Assert.InRange(dblLT, dblLTExpected - 0.1, dblLTExpected + 0.1)
         Assert.InRange(dblMT, 5 * dblLT, 400.0)
         Assert.InRange(dicResult("Bipass Massflow Ratio"), 0.1, 0.9)
+        ' A model row with no units changes nothing.
+        Dim dicZero As Dictionary(Of String, Double) = Parse(New clsPSSTACCalculation().PerformTACCalculations_PSS(BaseInputs, LTRows,
+            {MTRows(0), MTRows(1), Row(0, "MT-CO2-C", {}, {700, 55, 5.2}, {760, 28, -0.1})}, MTDefault, BinHrs, "e", ByPassSH:=10))
+        Assert.Equal(dicResult("MT Wt. DLT"), dicZero("MT Wt. DLT"))
     End Sub
 
     ''' <summary>
