@@ -6,7 +6,7 @@ Partial Public Class clsPSSTACCalculation
 
     ''' <summary>
     ''' Returns the efficiency ratio. tmpPgasB may be replaced by the dew pressure. Any exception is
-    ''' caught and the function returns 0.
+    ''' logged and the function returns 0.
     ''' </summary>
     Public Function CalcOptimalPressureAndMTRGTWithPC(ByVal Te As Double, ByVal Tgas As Double, ByVal MT_enthalpy As Double, ByVal h_ft_l As Double, ByVal h_ft_v As Double, ByRef tmpPgasB As Double, ByVal h_mte_suc As Double, _
                                 ByVal tmpPe As Double, ByVal tmpvRG As Double, _
@@ -210,7 +210,7 @@ CheckLabel:
                 Z1 = Z1 + Q2
 
                 ' A nonzero pump power is the only switch that turns on heat reclaim here.
-                If clsHeatReclaimInputsFromBL.pumpPower <> 0 Then
+                If clsHeatReclaimInputsFromBL.pumpPower <> 0 AndAlso CInt(PC_BaseCompressorCoeffData(i).Split("|"c)(0)) <> 0 Then
 
                     dblDischargeTempPC = calcCO2DischargeTemp(T_ft, tmpCompSH1, Q2 / CInt(PC_BaseCompressorCoeffData(i).Split("|"c)(0)), Q1 / CInt(PC_BaseCompressorCoeffData(i).Split("|"c)(0)), tmpPgasB)
 
@@ -283,8 +283,8 @@ CheckLabel:
                 QGcDash = 0
 
                 ' HP With PC
-                If clsHeatReclaimInputsFromBL.pumpPower <> 0 Then
-                    dblDischargeTempMT = calcCO2DischargeTemp(Te, tmpNewRG, Q4 / CInt(MT_BaseCompressorCoeffData(i).Split("|"c)(0)), Q3 / CInt(MT_BaseCompressorCoeffData(i).Split("|"c)(0)), tmpPgasB)
+                If clsHeatReclaimInputsFromBL.pumpPower <> 0 AndAlso CInt(MT_BaseCompressorCoeffData(i).Split("|"c)(0)) <> 0 Then
+                    dblDischargeTempMT = calcCO2DischargeTemp(Te, Y, Q4 / CInt(MT_BaseCompressorCoeffData(i).Split("|"c)(0)), Q3 / CInt(MT_BaseCompressorCoeffData(i).Split("|"c)(0)), tmpPgasB)
 
                     dblTemp1 = dblTemp1 + (Q3 * MTAdjDischargeEnthalpy / Y1)
                 End If
@@ -325,7 +325,7 @@ CheckLabel:
             Exit Function
 
         Catch E As Exception
-
+            ErrorManager.clsErrorHandler.LogError(E)
         End Try
 
     End Function
