@@ -17,33 +17,33 @@ Partial Public Class clsPSSTACCalculation
             If (enumAddOrSubstract = EnumAddOrSubstract.Add) Then
                 If (Math.Abs(basis) > 1000) Then
                     inputValue = inputValue + 100
-                ElseIf ((Math.Abs(basis) > 500) And (Math.Abs(basis) < 1000)) Then
+                ElseIf ((Math.Abs(basis) > 500) And (Math.Abs(basis) <= 1000)) Then
                     inputValue = inputValue + 50
-                ElseIf ((Math.Abs(basis) > 100) And (Math.Abs(basis) < 500)) Then
+                ElseIf ((Math.Abs(basis) > 100) And (Math.Abs(basis) <= 500)) Then
                     inputValue = inputValue + 20
-                ElseIf ((Math.Abs(basis) > 50) And (Math.Abs(basis) < 100)) Then
+                ElseIf ((Math.Abs(basis) > 50) And (Math.Abs(basis) <= 100)) Then
                     inputValue = inputValue + 10
-                ElseIf ((Math.Abs(basis) > 20) And (Math.Abs(basis) < 50)) Then
+                ElseIf ((Math.Abs(basis) > 20) And (Math.Abs(basis) <= 50)) Then
                     inputValue = inputValue + 5
-                ElseIf ((Math.Abs(basis) > 10) And (Math.Abs(basis) < 20)) Then
+                ElseIf ((Math.Abs(basis) > 10) And (Math.Abs(basis) <= 20)) Then
                     inputValue = inputValue + 2
-                ElseIf ((Math.Abs(basis) < 10)) Then
+                ElseIf ((Math.Abs(basis) <= 10)) Then
                     inputValue = inputValue + 1
                 End If
             Else
                 If (Math.Abs(basis) > 1000) Then
                     inputValue = inputValue - 100
-                ElseIf ((Math.Abs(basis) > 500) And (Math.Abs(basis) < 1000)) Then
+                ElseIf ((Math.Abs(basis) > 500) And (Math.Abs(basis) <= 1000)) Then
                     inputValue = inputValue - 50
-                ElseIf ((Math.Abs(basis) > 100) And (Math.Abs(basis) < 500)) Then
+                ElseIf ((Math.Abs(basis) > 100) And (Math.Abs(basis) <= 500)) Then
                     inputValue = inputValue - 20
-                ElseIf ((Math.Abs(basis) > 50) And (Math.Abs(basis) < 100)) Then
+                ElseIf ((Math.Abs(basis) > 50) And (Math.Abs(basis) <= 100)) Then
                     inputValue = inputValue - 10
-                ElseIf ((Math.Abs(basis) > 20) And (Math.Abs(basis) < 50)) Then
+                ElseIf ((Math.Abs(basis) > 20) And (Math.Abs(basis) <= 50)) Then
                     inputValue = inputValue - 5
-                ElseIf ((Math.Abs(basis) > 10) And (Math.Abs(basis) < 20)) Then
+                ElseIf ((Math.Abs(basis) > 10) And (Math.Abs(basis) <= 20)) Then
                     inputValue = inputValue - 2
-                ElseIf ((Math.Abs(basis) < 10)) Then
+                ElseIf ((Math.Abs(basis) <= 10)) Then
                     inputValue = inputValue - 1
                 End If
             End If
@@ -202,6 +202,8 @@ Partial Public Class clsPSSTACCalculation
             End If
 
         Catch ex As Exception
+            clsErrorHandler.LogError(ex)
+            clsHeatReclaimOutputFromBL.errorMessage = ex.Message
             clsHeatReclaimOutputFromBL.isHeatReaclaimSuccessful = False
             Return False
         Finally
@@ -335,6 +337,8 @@ Partial Public Class clsPSSTACCalculation
             End If
 
         Catch ex As Exception
+            clsErrorHandler.LogError(ex)
+            clsHeatReclaimOutputForAEERFromBL.errorMessage = ex.Message
             clsHeatReclaimOutputForAEERFromBL.isHeatReaclaimSuccessful = False
             Return False
         Finally
@@ -492,9 +496,10 @@ Partial Public Class clsPSSTACCalculation
 
                 dblEnergyPC = interstageFlashGasRatioPercentage * dblEnergyPC / 100
 
-                ' Dividing by field 0 again passes per-unit flow and power. A count of 0 makes
-                ' these 0/0 = NaN.
-                Dim h_pc_dis_new As Double = calcCO2DischargeTemp(T_ft, T_PC_rg, dblEnergyPC / CInt(PC_BaseCompressorCoeffData(i).Split("|")(0)), dblMFPC / CInt(PC_BaseCompressorCoeffData(i).Split("|")(0)), Model)
+                ' Dividing by field 0 again passes per-unit flow and power. A count of 0 carries
+                ' no flow and skips the call, where 0/0 would give NaN.
+                Dim h_pc_dis_new As Double = 0
+                If CInt(PC_BaseCompressorCoeffData(i).Split("|")(0)) <> 0 Then h_pc_dis_new = calcCO2DischargeTemp(T_ft, T_PC_rg, dblEnergyPC / CInt(PC_BaseCompressorCoeffData(i).Split("|")(0)), dblMFPC / CInt(PC_BaseCompressorCoeffData(i).Split("|")(0)), Model)
 
                 ' The detail record is pipe-delimited and read back by position. Field 3 (mass
                 ' flow) and field 7 (MTAdjDischargeEnthalpy) are used in the weighting loop, so

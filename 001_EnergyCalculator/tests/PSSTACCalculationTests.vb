@@ -84,6 +84,10 @@ Public Class PSSTACCalculationTests
         Dim dicPC As Dictionary(Of String, Double) = Run(True)
         Assert.InRange(dicPC("MT Annual Power"), 0.5 * dblBase, 0.99 * dblBase)
         Assert.InRange(dicPC("%PC Loaded"), 1.0, 100.0)
+        ' A PC model row with no units changes nothing.
+        Dim dicZero As Dictionary(Of String, Double) = Parse(New clsPSSTACCalculation().PerformTACCalculations_PSS(BaseInputs, LTRows, MTRows, MTDefault, BinHrs, "e",
+            IsPC:=True, PCCoefficientsData:={PCRows(0), Row(0, "PC-CO2-Z", {}, {-2175, 30, 3}, {116.5, 15, -0.08})}, ByPassSH:=10))
+        Assert.Equal(dicPC("PC Wt. DLT"), dicZero("PC Wt. DLT"))
     End Sub
 
 End Class
