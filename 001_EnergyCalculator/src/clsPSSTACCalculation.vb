@@ -438,9 +438,11 @@ Partial Public Class clsPSSTACCalculation
                 GetDataTable = dtRes
             End Using
         Catch ex As Exception
-            ' The current date and time is appended to the stored log name before the log object
-            ' is created.
-            Me.eventLog = Me.eventLog + Date.Now.ToString()
+            ' When the event source is already registered, the log it belongs to is used as the
+            ' log name before the log object is created.
+            If System.Diagnostics.EventLog.SourceExists(eventSource) Then
+                Me.eventLog = System.Diagnostics.EventLog.LogNameFromSourceName(eventSource, ".")
+            End If
             appLog = New System.Diagnostics.EventLog(eventLog)
             appLog.Source = eventSource
             ' The event source must exist before WriteEntry. It is registered against the log name
