@@ -1051,7 +1051,7 @@ Public Class clsRefProp8
                     x(5) = 0.0529617395929749
                     nc = 5
                 Case "R449A"
-                    hmxnme = MixturesDirectory & "R448A.mix"
+                    hmxnme = MixturesDirectory & "R449A.mix"
                     hfld = FluidsDirectory & "R32.FLD|" & FluidsDirectory & "R125.FLD|" & FluidsDirectory & "R1234YF.FLD|" & FluidsDirectory & "R134A.FLD|"
                     x(1) = 0.407364566995509
                     x(2) = 0.179481207732065
@@ -1098,7 +1098,7 @@ Public Class clsRefProp8
                     nc = 2
                 Case "R455A"
                     hmxnme = MixturesDirectory & "R455A.mix"
-                    hfld = FluidsDirectory & "CO2.FLD|" & FluidsDirectory & "R125.FLD|" & FluidsDirectory & "R1234YF.FLD|"
+                    hfld = FluidsDirectory & "CO2.FLD|" & FluidsDirectory & "R32.FLD|" & FluidsDirectory & "R1234YF.FLD|"
                     x(1) = 0.059613
                     x(2) = 0.36142
                     x(3) = 0.57897
@@ -1247,9 +1247,13 @@ Public Class clsRefProp8
                 t = UnitConversion.UnitConvert(Temperature, UConversion.CelsiusToKelvin, 9)
             End If
             SATTdll(t, x(1), phase, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
-            ' Enthalpy is taken at the liquid density Dl for either phase value; phase only steers
-            ' SATTdll.
-            ENTHALdll(t, Dl, x(1), h)
+            ' Phase 1 reads the saturated liquid density; any other value reads the vapour
+            ' density.
+            If phase = 1 Then
+                ENTHALdll(t, Dl, x(1), h)
+            Else
+                ENTHALdll(t, Dv, x(1), h)
+            End If
             WMOLdll(x(1), wm)
             ' J/mol divided by g/mol gives J/g, which equals kJ/kg: 20000 J/mol with wm 100 g/mol
             ' gives 200 kJ/kg.
@@ -1284,7 +1288,7 @@ Public Class clsRefProp8
                 If strpressuretype = "A" Then
                     p = Pressure * 1000 / 10
                 Else
-                    p = (Pressure + 0.101325) * 1000 / 10
+                    p = (Pressure + ABSPrtoGaugePrinSI / BARtoMPA) * 1000 / 10
                 End If
             End If
             SATPdll(p, x(1), phase, t, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
@@ -1370,7 +1374,7 @@ ErrorHandler:
                 If strpressuretype = "A" Then
                     p = Pressure * 1000 / 10
                 Else
-                    p = (Pressure + 0.101325) * 1000 / 10
+                    p = (Pressure + ABSPrtoGaugePrinSI / BARtoMPA) * 1000 / 10
                 End If
             End If
             ' Fills t, Dl, Dv, xliq and xvap for later ThermalQuantity and transport calls, the
@@ -1424,11 +1428,10 @@ ErrorHandler:
             PHFLSHdll(dblPressure, dblEnthalpy, x(1), t, d, Dl, Dv, xliq(1), xvap(1), dblQ, dblE, dblS, dblCv, dblCp, dblW, ierr, herr, dblLength)
             dblSpecificHeat = dblCp
             If units = "E" Then
-                dblFactor = 0.002448735717748926
-                dblFactor = dblFactor * dblCp
+                dblFactor = UnitConversion.UnitConvert(dblCp / wm, UConversion.KJPerKgKToBtuPerLbF, 9)
                 dblSpecificHeat = dblFactor
             Else
-                dblSpecificHeat = dblCp
+                dblSpecificHeat = dblCp / wm
             End If
             Return dblSpecificHeat
         Catch ex As Exception
@@ -1538,7 +1541,11 @@ ErrorHandler:
             ' wm is read here, not refreshed, so it must already hold the molar mass of the
             ' current fluid. Results stay in the shared fields t, d, q, s and the others; nothing
             ' is returned.
-            h = enthalpy * wm * 2.32444
+            If units = "E" Then
+                h = enthalpy * wm * 2.32444
+            Else
+                h = enthalpy * wm
+            End If
             PHFLSHdll(p, h, x(1), t, d, Dl, Dv, xliq(1), xvap(1), q, e, s, cvcalc, cpcalc, w, ierr, herr, 255)
         Catch ex As Exception
         End Try
@@ -1580,7 +1587,7 @@ ErrorHandler:
                 If Sat_or_Sup.ToLower = "sh" Then
                     dblEntropy = s
                 Else
-                    dblEntropy = UnitConversion.UnitConvert(s + dblOffset, UConversion.BtuPerLbFToKJPerKgK, 9)
+                    dblEntropy = s + dblOffset
                 End If
             End If
         Catch ex As Exception
@@ -1612,7 +1619,7 @@ ErrorHandler:
                 If Sat_or_Sup.ToLower = "sh" Then
                     dblVolume = d
                 Else
-                    dblVolume = UnitConversion.UnitConvert(1 / d, UConversion.KgPerCubicMeterToLbPerCubicFeet, 9)
+                    dblVolume = 1 / d
                 End If
             End If
         Catch ex As Exception
@@ -1643,7 +1650,7 @@ ErrorHandler:
                 If Sat_or_Sup.ToLower = "sh" Then
                     dblEnthalpy = h
                 Else
-                    dblEnthalpy = UnitConversion.UnitConvert(h + hRef, UConversion.BtuPerLbToKJPerKg, 9)
+                    dblEnthalpy = h + hRef
                 End If
             End If
         Catch ex As Exception
@@ -1768,7 +1775,7 @@ ErrorHandler:
                     strRefrigerant = Ref
                 End If
                 hrf = "ASH"
-                InitializeRefProp10(strStatus)
+                InitializeRefProp(strRefrigerant, strStatus)
                 If strStatus = "success" Then
                     ' Takes the dew-side (phase 2) absolute pressure at the condensing temperature
                     ' CT, then the bubble-side (phase 1) temperature at that pressure. For a blend
