@@ -180,7 +180,7 @@ Public Class clsSELDALIX
                     MyReader.Delimiters = New String() {","}
                     MyReader.ReadLine()
                     Dim i As Integer = 0
-                    While Not MyReader.EndOfData
+                    While Not MyReader.EndOfData AndAlso i < OutputArray.Length
                         Try
                             Dim line = MyReader.ReadFields()
                             If Not line(0).StartsWith("B") Then
