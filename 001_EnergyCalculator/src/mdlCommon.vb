@@ -179,11 +179,11 @@ Public Module mdlCommon
     Public Function SendMailUsingExternalNetwork(ByVal FromAddress As String, ByVal ToReceipient As String, ByVal MailSubject As String, ByVal MailBody As String) As Boolean
         Try
             SendMailUsingExternalNetwork = False
-            Dim objMessage As New System.Net.Mail.MailMessage(FromAddress, ToReceipient) 'From, to)
+            Using objMessage As New System.Net.Mail.MailMessage(FromAddress, ToReceipient) 'From, to)
             objMessage.Subject = MailSubject
             objMessage.Body = MailBody
             objMessage.IsBodyHtml = False
-            Dim smtpClient As New Net.Mail.SmtpClient()
+            Using smtpClient As New Net.Mail.SmtpClient()
             ' Must stay before the Credentials line. Setting UseDefaultCredentials to False clears
             ' Credentials, so reversing the order would send without them.
             smtpClient.UseDefaultCredentials = False
@@ -192,6 +192,8 @@ Public Module mdlCommon
             smtpClient.Host = ExternalSmtpHost
             smtpClient.Port = ExternalSmtpPort
             smtpClient.Send(objMessage)
+            End Using
+            End Using
             SendMailUsingExternalNetwork = True
         Catch ObjSmtpException As System.Net.Mail.SmtpException
             ' An SMTP failure shows only the server message. The result stays False from the first
@@ -213,17 +215,19 @@ Public Module mdlCommon
     Public Function SendMailUsingVelledexNetwork(ByVal FromAddress As String, ByVal ToReceipient As String, ByVal MailSubject As String, ByVal MailBody As String) As Boolean
         Try
             SendMailUsingVelledexNetwork = False
-            Dim objMessage As New System.Net.Mail.MailMessage(FromAddress, ToReceipient) 'From, to)
+            Using objMessage As New System.Net.Mail.MailMessage(FromAddress, ToReceipient) 'From, to)
             objMessage.Subject = MailSubject
             objMessage.Body = MailBody
             objMessage.IsBodyHtml = False
-            Dim smtpClient As New Net.Mail.SmtpClient()
+            Using smtpClient As New Net.Mail.SmtpClient()
             smtpClient.UseDefaultCredentials = False
             smtpClient.Credentials = New System.Net.NetworkCredential("<SMTP_USERNAME>", "<SMTP_PASSWORD>")
             smtpClient.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.Network
             smtpClient.Host = VelledexSmtpHost
             smtpClient.Port = VelledexSmtpPort
             smtpClient.Send(objMessage)
+            End Using
+            End Using
             SendMailUsingVelledexNetwork = True
         Catch ObjSmtpException As System.Net.Mail.SmtpException
             MsgBox(ObjSmtpException.Message.ToString)
