@@ -548,7 +548,7 @@ Public Class clsRefProp8_64
                     k = 1
                     PUREFLDdll(k)
                     x(1) = 1
-                Case "R600a"
+                Case "R600a", "R600A"
                     k = 8
                     PUREFLDdll(k)
                     x(8) = 1
@@ -730,6 +730,7 @@ Public Class clsRefProp8_64
         PSFLSHdll(Pressure, Entropy, x, tmp1, d, Dl, Dv, xliq, xvap, q, e, h, cvcalc, cpcalc, w, ierr, herr, 255)
         If ierr <> 0 Then
             T_ps = -999
+            Exit Function
         End If
         T_ps = UnitConversion.UnitConvert(tmp1, UConversion.K_To_F, 9)
         Exit Function
@@ -975,7 +976,7 @@ L0:
                 If pressuretype = "A" Then
                     SaturationPressure = (p / 1000) * 10
                 Else
-                    SaturationPressure = (p / 1000) * 10
+                    SaturationPressure = (p / 1000) * 10 - ABSPrtoGaugePrinSI / BARtoMPA
                 End If
             End If
         Catch ex As Exception
@@ -1041,8 +1042,9 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Saturation enthalpy at a temperature. Enthalpy is always evaluated at the liquid density Dl
-    ''' returned by SATTdll. It returns 0 on an exception.
+    ''' Saturation enthalpy at a temperature. Enthalpy is evaluated at the vapour density Dv for
+    ''' phase 2 and at the liquid density Dl otherwise, as returned by SATTdll. It returns 0 on an
+    ''' exception.
     ''' </summary>
     Public Function SaturationEnthalpy(ByVal Temperature As Double, ByVal phase As Integer, ByVal units As String) As Double
         Try
@@ -1063,12 +1065,12 @@ L0:
             t = t1
 
             Dim mytemp As Double = t
-            Dim myDensity As Double = Dl
+            Dim myDensity As Double = If(phase = 2, Dv, Dl)
             Dim myEnthalpy As Double = h
             ENTHALdll(mytemp, myDensity, x, myEnthalpy)
 
             h = myEnthalpy
-            Dl = myDensity
+            If phase = 2 Then Dv = myDensity Else Dl = myDensity
             t = mytemp
             WMOLdll(x, wm)
             h = h / wm
@@ -1120,6 +1122,7 @@ L0:
         Next i
         If ierr <> 0 Then
             T_pe = -999
+            Exit Function
         End If
         T_pe = UnitConversion.UnitConvert(tmp1, UConversion.K_To_F, 9)
         Exit Function
@@ -1146,7 +1149,7 @@ L0:
                 Else
                     ' The gauge-to-absolute offset here is added to the pressure before the same
                     ' ×100 scaling used for absolute input.
-                    p = (Pressure + ABSPrtoGaugePrinSI) * 1000 / 10
+                    p = (Pressure + ABSPrtoGaugePrinSI / BARtoMPA) * 1000 / 10
                 End If
             End If
             SATPdll(p, x, phase, t, Dl, Dv, xliq, xvap, ierr, herr, 255)
@@ -1204,7 +1207,7 @@ L0:
                     p = Pressure * 1000 / 10
                 Else
 
-                    p = (Pressure + ABSPrtoGaugePrinSI) * 1000 / 10
+                    p = (Pressure + ABSPrtoGaugePrinSI / BARtoMPA) * 1000 / 10
                 End If
             End If
             p1 = p
@@ -1265,7 +1268,7 @@ L0:
             PHFLSHdll(p1, h1, x, t, d, Dl, Dv, xliq, xvap, q1, e1, s1, Cv, Cp, w1, ierr, herr, i)
             SpecificHeat = Cp
             If units = "E" Then
-                CpFactor = 0.002448735717748926
+                CpFactor = UnitConversion.UnitConvert(1, UConversion.KJKGK_To_BTULBR, 9) / wm
                 CpFactor = CpFactor * Cp
                 SpecificHeat = CpFactor
             Else
@@ -1344,7 +1347,11 @@ L0:
                 End If
             End If
 
-            h = enthalpy * wm * 2.32444
+            If units = "E" Then
+                h = enthalpy * wm * 2.32444
+            Else
+                h = enthalpy * wm
+            End If
             PHFLSHdll(p, h, x, t, d, Dl, Dv, xliq, xvap, q, e, s, cvcalc, cpcalc, w, ierr, herr, 255)
         Catch ex As Exception
 
@@ -1393,7 +1400,7 @@ L0:
                 If Sat_or_Sup.ToLower = "sh" Then
                     SuperHeatEntropy = s
                 Else
-                    SuperHeatEntropy = UnitConversion.UnitConvert(s + SuperHeat, UConversion.BTULBR_To_KJKGK, 9)
+                    SuperHeatEntropy = s + SuperHeat
                 End If
             End If
 
@@ -1428,7 +1435,7 @@ L0:
                 If Sat_or_Sup.ToLower = "sh" Then
                     SuperHeatVolume = d
                 Else
-                    SuperHeatVolume = UnitConversion.UnitConvert((1 / d), UConversion.Ft3LB_To_M3Kg, 9) '(T, P)
+                    SuperHeatVolume = (1 / d) '(T, P)
                 End If
 
             End If
@@ -1464,7 +1471,7 @@ L0:
                 If Sat_or_Sup.ToLower = "sh" Then
                     SuperHeatEnthalpy = h
                 Else
-                    SuperHeatEnthalpy = UnitConversion.UnitConvert(h + hRef, UConversion.BTULB_To_KJKG, 9)
+                    SuperHeatEnthalpy = h + hRef
 
                 End If
 
