@@ -218,6 +218,7 @@ Partial Public Class clsTACLogic
 
         Try
             dblFanPower = 0.0
+            FanPumpPower = 0
             ' "cascadedx" already matches this first test, so it never reaches the cascade branch
             ' below. For cascadedx it gets 10% of NetLTPower only when the type is MT, and 0
             ' otherwise; dx gets 10% for any type.
@@ -266,7 +267,7 @@ Partial Public Class clsTACLogic
             End If
 
             ' A throw above jumps straight to the catch, which skips this line, so FanPumpPower
-            ' keeps its previous value.
+            ' stays at the 0 set above.
             FanPumpPower = Math.Round(dblFanPower, 1)
 
         Catch ex As Exception
