@@ -30,14 +30,14 @@ Partial Public Class clsTACLogic
             End If
 
             Dim strQuery As String
-            ' This comparison is case-sensitive, unlike the ToLower checks elsewhere. If the type
+            ' This comparison ignores case, like the ToLower checks elsewhere. If the type
             ' is neither "LT" nor "MT", dtModels stays an empty table and every coefficient below
             ' becomes 0.
-            If Me.strAppTempType = "LT" Then
+            If Me.strAppTempType.ToUpper = "LT" Then
                 ' Single quotes are doubled so the values stay inside the SQL string literals.
                 strQuery = "Select * from Models where SystemName = '" + Replace(strSystem1, "'", "''") + "' and Refrigerant = '" & Replace(Me.strRef, "'", "''") & "' and Appl IN ('XL','LD','LV')"
                 dtModels = GetSQLDataTable(strQuery)
-            ElseIf Me.strAppTempType = "MT" Then
+            ElseIf Me.strAppTempType.ToUpper = "MT" Then
                 strQuery = "Select * from Models where SystemName = '" + Replace(strSystem1, "'", "''") + "' and Refrigerant = '" & Replace(Me.strRef, "'", "''") & "' and Appl IN ('MT','MD')"
                 dtModels = GetSQLDataTable(strQuery)
             End If
@@ -118,7 +118,7 @@ Partial Public Class clsTACLogic
             Me.lstDesiredRG.Clear()
 
             ' To remember the product type
-            If IsDBNull(dtModels.Rows(0).Item("Product_Type").ToString) Then
+            If dtModels Is Nothing OrElse dtModels.Rows.Count = 0 OrElse IsDBNull(dtModels.Rows(0).Item("Product_Type")) Then
                 Me.strProductType = "Scroll"
                 Me.dblDispFactor = 0
             Else
@@ -150,7 +150,7 @@ Partial Public Class clsTACLogic
 
                 ' dblDesiredReturnGas holds the saturation pressure at dblTe, and dblP converts it
                 ' back to a saturation temperature rounded to a whole degree. Capacity and power
-                ' from this branch are not added to lstDblCompCap or lstdblCompPow.
+                ' from this branch are added to lstDblCompCap and lstdblCompPow like the others.
                 If Me.strSystem.ToLower = "booster" Then
                     dblDesiredReturnGas = Math.Round(objclsrefprop.SaturationPressure(Me.dblTe, 2, strUnits, "A"), 2)
                     dblP = Math.Round(objclsrefprop.SaturationTemperature(dblDesiredReturnGas, 2, strUnits, "A"))
@@ -170,13 +170,15 @@ Partial Public Class clsTACLogic
                     Else
                         ' = RT_C0 + RT_C1*A133+RT_C2*A138+RT_C3*A133^2+(RT_C4*A133*A138+RT_C5*A138^2+RT_C6*A133^3+RT_C7*A138*A133^2+RT_C8*A133*A138^2+RT_C9*A138^3)
                         dblCCorrCoeffSum1 = dblRTC(0) + dblRTC(1) * dblP + dblRTC(2) * Math.Round(lstDblDewPtCondTemp(m)) + dblRTC(3) * (dblP ^ 2)
-                        dblCCorrCoeffSum2 = (dblRTC(4) * Me.dblTe * Math.Round(lstDblDewPtCondTemp(m)) + dblRTC(5) * (Math.Round(lstDblDewPtCondTemp(m)) ^ 2) + dblRTC(6) * (dblP ^ 3) + dblRTC(7) * Math.Round(lstDblDewPtCondTemp(m)) * (dblP ^ 2) + dblRTC(8) * dblP * (Math.Round(lstDblDewPtCondTemp(m)) ^ 2) + dblRTC(9) * (Math.Round(lstDblDewPtCondTemp(m)) ^ 3))
+                        dblCCorrCoeffSum2 = (dblRTC(4) * dblP * Math.Round(lstDblDewPtCondTemp(m)) + dblRTC(5) * (Math.Round(lstDblDewPtCondTemp(m)) ^ 2) + dblRTC(6) * (dblP ^ 3) + dblRTC(7) * Math.Round(lstDblDewPtCondTemp(m)) * (dblP ^ 2) + dblRTC(8) * dblP * (Math.Round(lstDblDewPtCondTemp(m)) ^ 2) + dblRTC(9) * (Math.Round(lstDblDewPtCondTemp(m)) ^ 3))
                         dblCap = dblCCorrCoeffSum1 + dblCCorrCoeffSum2
                         ' = RT_W0 + RT_W1*$E197+RT_W2*$C210+RT_W3*$E197^2+(RT_W4*$E197*$C210+RT_W5*$C210^2+RT_W6*$E197^3+RT_W7*$C210*$E197^2+RT_W8*$E197*$C210^2+RT_W9*$C210^3)
                         dblPWRCorrCoeffSum1 = dblRTW(0) + dblRTW(1) * Me.dblTe + dblRTW(2) * Math.Round(lstDblDewPtCondTemp(m)) + dblRTW(3) * (Me.dblTe ^ 2)
                         dblPWRCorrCoeffSum2 = (dblRTW(4) * Me.dblTe * Math.Round(lstDblDewPtCondTemp(m)) + dblRTW(5) * (Math.Round(lstDblDewPtCondTemp(m)) ^ 2) + dblRTW(6) * (Me.dblTe ^ 3) + dblRTW(7) * Math.Round(lstDblDewPtCondTemp(m)) * (Me.dblTe ^ 2) + dblRTW(8) * Me.dblTe * (Math.Round(lstDblDewPtCondTemp(m)) ^ 2) + dblRTW(9) * (Math.Round(lstDblDewPtCondTemp(m)) ^ 3))
                         dblPWRCorrCoeffSum = dblPWRCorrCoeffSum1 + dblPWRCorrCoeffSum2
                     End If
+                    lstDblCompCap.Add(Math.Round(dblCap, 0))
+                    lstdblCompPow.Add(Math.Round(dblPWRCorrCoeffSum, 0))
                 Else
 
                     ' The secondary evaporating temperature is used for every dx-dist system, and
@@ -279,7 +281,7 @@ Partial Public Class clsTACLogic
 
             Next
 
-            dtModels.Dispose()
+            If dtModels IsNot Nothing Then dtModels.Dispose()
 
         Catch ex As Exception
             ' The exception is discarded. On failure the result lists keep whatever bins were
@@ -296,9 +298,9 @@ Partial Public Class clsTACLogic
             'lstDblTimeSpent holds the time spent in each condensing point
             'Take each bin hours
             For p As Integer = 0 To lstIntMidPtCondTemp.Count - 1
-                ' Bin hours are turned into a fraction of 8670. For example, 867 hours gives 0.1.
+                ' Bin hours are turned into a fraction of 8760. For example, 876 hours gives 0.1.
                 ' The "/" operator yields a Double even though both operands are integers.
-                Me.lstDblTimeSpent.Add(Me.lstIntBinHours.Item(p) / 8670)
+                Me.lstDblTimeSpent.Add(Me.lstIntBinHours.Item(p) / 8760)
             Next
         Catch ex As Exception
             ex.ToString()
@@ -395,7 +397,6 @@ Partial Public Class clsTACLogic
             End Using
 
         Catch ex As Exception
-            Me.eventLog += DateTime.Now.ToString()
             appLog = New System.Diagnostics.EventLog(eventLog)
             appLog.Source = eventSource
             ' The event source is registered on first use. All data-access failures share entry ID
@@ -403,7 +404,7 @@ Partial Public Class clsTACLogic
             If Not System.Diagnostics.EventLog.SourceExists(eventSource) Then
                 System.Diagnostics.EventLog.CreateEventSource(eventSource, eventLog)
             End If
-            appLog.WriteEntry("An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() + " An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
             Return Nothing
         Finally
 
@@ -432,13 +433,12 @@ Partial Public Class clsTACLogic
             Return dtResults
 
         Catch ex As Exception
-            Me.eventLog += DateTime.Now.ToString()
             appLog = New System.Diagnostics.EventLog(eventLog)
             appLog.Source = eventSource
             If Not System.Diagnostics.EventLog.SourceExists(eventSource) Then
                 System.Diagnostics.EventLog.CreateEventSource(eventSource, eventLog)
             End If
-            appLog.WriteEntry("An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() + " An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
             Return Nothing
         Finally
             conn.Dispose()
@@ -481,13 +481,12 @@ Partial Public Class clsTACLogic
             End Using
 
         Catch ex As Exception
-            Me.eventLog += DateTime.Now.ToString()
             appLog = New System.Diagnostics.EventLog(eventLog)
             appLog.Source = eventSource
             If Not System.Diagnostics.EventLog.SourceExists(eventSource) Then
                 System.Diagnostics.EventLog.CreateEventSource(eventSource, eventLog)
             End If
-            appLog.WriteEntry("An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() + " An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
             Return Nothing
 
         Finally
@@ -520,13 +519,12 @@ Partial Public Class clsTACLogic
 
 
         Catch ex As Exception
-            Me.eventLog += DateTime.Now.ToString()
             appLog = New System.Diagnostics.EventLog(eventLog)
             appLog.Source = eventSource
             If Not System.Diagnostics.EventLog.SourceExists(eventSource) Then
                 System.Diagnostics.EventLog.CreateEventSource(eventSource, eventLog)
             End If
-            appLog.WriteEntry("An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() + " An error occurred in the web app" + eventSource + "." + ex.Message, EventLogEntryType.Error, 111)
             Return Nothing
         Finally
             conn.Dispose()
