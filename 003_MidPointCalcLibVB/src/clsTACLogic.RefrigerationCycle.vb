@@ -24,6 +24,7 @@ Partial Public Class clsTACLogic
             Next
         Catch ex As Exception
             ex.ToString()
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -58,13 +59,14 @@ Partial Public Class clsTACLogic
     ''' <returns>bubble point temp</returns>
     ''' <remarks></remarks>
     Private Function GetBubblePtTemp(ByVal pressure As Double) As Double
-        ' Returns 0 if the property lookup throws.
+        ' Passes the exception on if the property lookup throws.
         Dim dblResult As Double
         Try
             Dim dblSatTemp As Double = objclsrefprop.SaturationTemperature(pressure, 1, strUnits, "A")
             dblResult = Math.Round(dblSatTemp, 2)
         Catch ex As Exception
             ex.ToString()
+            Throw
         End Try
         Return dblResult
     End Function
@@ -558,10 +560,11 @@ Partial Public Class clsTACLogic
                 dblGuessEvapTemp = dblGuessEvapTemp - (dblLoopKey / 2)
             End While
             dblResult = dblGuessEvapTemp
-            ' If an exception is thrown, the function falls out of the Try and returns 0.
+            ' If an exception is thrown, it is passed on to the caller.
             Return dblResult
         Catch ex As Exception
             ex.ToString()
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -599,11 +602,12 @@ Partial Public Class clsTACLogic
                 dblGuessCondTemp = dblGuessCondTemp - dblNewCondTemp
             End While
             dblResult = dblBubblePtTemp
-            ' The guessed dew-point temperature is returned, not the bubble point. It is 0 if an
-            ' exception occurs.
+            ' The guessed dew-point temperature is returned, not the bubble point. An exception is
+            ' passed on to the caller.
             dblResult = dblGuessCondTemp
         Catch ex As Exception
             ex.ToString()
+            Throw
         End Try
         Return dblResult
     End Function
