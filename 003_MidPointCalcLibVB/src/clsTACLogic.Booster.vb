@@ -219,7 +219,7 @@ Partial Public Class clsTACLogic
             End If
         Catch ex As Exception
             ex.ToString()
-
+            ClearAllLists()
         End Try
     End Function
     Private Sub FillAmbient_BoosterBinHours()
@@ -251,6 +251,7 @@ Partial Public Class clsTACLogic
             End If
         Catch ex As Exception
             ex.ToString()
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -427,10 +428,10 @@ Partial Public Class clsTACLogic
         tmpOptimumPressure = CalculateOptimalP(dblTe_MT, 100, tmpEvapT_MT, lstdblCompPow_Booster12, lstDblMassFlow_Booster12)
 
         lstOptimumPressure.Add(tmpOptimumPressure)
-        If lstOptimumPressure(0) < tmpCriticalPressure Then
+        If lstOptimumPressure(1) < tmpCriticalPressure Then
             tmpGC_MT = Math.Round(objclsrefprop.SaturationEnthalpy(100, 1, strUnits), 2)
         Else
-            tmpGC_MT = Math.Round(objclsrefprop.SuperHeatEnthalpy(100, lstOptimumPressure(0), strUnits, ""), 2)
+            tmpGC_MT = Math.Round(objclsrefprop.SuperHeatEnthalpy(100, lstOptimumPressure(1), strUnits, ""), 2)
         End If
         lstMTh2a_Booster.Add(tmpGC_MT)
         Return sum
@@ -441,7 +442,7 @@ Partial Public Class clsTACLogic
         Dim dblMeLT As Double, dblMTh2a As Double, dblMT_IntI As Double, dblNetEvap As Double, dblMTh2 As Double, h5 As Double, dblEvap_MT As Double, dblPe_LT As Double
         Dim dblEGF_MT As Double, tmpMT As Double, dblCompCapI As Double
         Dim tmpFlashTankP As Double = dblFlashTankP * 14.5
-        tmpEvapT_MT = dblTe_MT + EvapSuperHeat
+        tmpEvapT_MT = dblTe_MT + EvapSuperHeat * 9 / 5
 
         Dim tmpTc_LT_I As Double = Math.Round(objclsrefprop.SaturationTemperature(tmpFlashTankP, 2, strUnits, "A"), 3)
         h4_LT = Math.Round(objclsrefprop.SaturationEnthalpy(tmpTc_LT_I, 1, strUnits), 2)
