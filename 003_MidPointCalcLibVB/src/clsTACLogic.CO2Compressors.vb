@@ -206,8 +206,8 @@ Partial Public Class clsTACLogic
 
     ''' <summary>
     ''' Returns the pressure at which MassFlow * (DeltaHS - DeltaHT) / CompPower peaks for one
-    ''' booster's pair of curves. Both lists need at least 10 coefficients. On any exception the
-    ''' function returns 0.
+    ''' booster's pair of curves. Both lists need at least 10 coefficients. Any exception is
+    ''' passed on to the caller.
     ''' </summary>
     Function CalculateOptimalP(ByVal Te As Double, ByVal Tgas As Double, ByVal RG As Double, ByVal lstdblCompPow As List(Of Double), ByVal lstDblMassFlow As List(Of Double)) As Double
         Dim AddTemp As Integer = 0
@@ -267,7 +267,7 @@ Partial Public Class clsTACLogic
                 CalculateOptimalP = Optimal
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     ''' <summary>
