@@ -353,6 +353,7 @@ Partial Public Class clsTACLogic
         Catch ex As Exception
             ' The exception is discarded, and the function returns Nothing.
             ex.ToString()
+            ClearAllLists()
         End Try
     End Function
     ''' <summary>
@@ -521,7 +522,7 @@ Partial Public Class clsTACLogic
 
                     End If
 
-                    Me.EnthalpySH = objclsrefprop.SuperHeatEnthalpy(Me.lstDblDewPtEvapTemp(Count) + Me.EvapSuperHeat, SuctionPressure, strUnits, "")
+                    Me.EnthalpySH = objclsrefprop.SuperHeatEnthalpy(Me.lstDblDewPtEvapTemp(Count) + Me.EvapSuperHeat, Me.lstSuctionPressure(Count), strUnits, "")
 
 
                     Dim _cap = Round(Me.lstAdjustedMassFlow(Count) * (Round(EnthalpySH, 2) - Me.dblhNewSC), 3)
