@@ -223,8 +223,8 @@ Partial Public Class clsTACLogic
         Dim dblLoad As Double
         Dim dblMechanicalSubcool As Double = 0
         Try
-            ' A Nothing strSystem throws inside Try, and the function then returns 0. A system
-            ' type not listed below also returns 0.
+            ' A Nothing strSystem throws inside Try, and the exception is passed to the caller. A system
+            ' type not listed below returns 0.
             Select Case strSystem.ToLower
                 Case "dx"
                     '--------------Eqn for dx based on final regression done in May 2016-------------------------------
@@ -251,7 +251,7 @@ Partial Public Class clsTACLogic
 
             Return dblLoad
         Catch ex As Exception
-            ex.ToString()
+            Throw
         End Try
     End Function
 
@@ -303,7 +303,7 @@ Partial Public Class clsTACLogic
             CalculateEER_VI()
 
         Catch ex As Exception
-            ex.ToString()
+            Throw
         End Try
 
     End Function
