@@ -210,7 +210,7 @@ Public Class clsCalc_Ratingvalues
                             Case "TEC" : DetermineVoltageValue = "208/230-3-60       -TEC"
                             Case "TE7" : DetermineVoltageValue = "380-3-60             -TE7"
                             Case "TEE" : DetermineVoltageValue = "575-3-60             -TEE"
-                            Case "TED" : DetermineVoltageValue = "460-3-60             -TEE"
+                            Case "TED" : DetermineVoltageValue = "460-3-60             -TED"
                             Case "TA5" : DetermineVoltageValue = "200/230-3-60       -TA5"
                         End Select
 
