@@ -77,8 +77,11 @@ Partial Public Class clsCalculations
             ' pressure outputs.
             If refr <> "704A" Then
                 If UseMetric = True Then
-                    P_dew_mid_E = objclsRefrigProps.P_Dew(refr, objclsRefrigProps.Cnvrt(Tc, "CtoF"))
-                    P_mid_M = objclsRefrigProps.P_Dew(refr, objclsRefrigProps.Cnvrt(Te, "CtoF"))
+                    Te = objclsRefrigProps.Cnvrt(Te, "CtoF")
+                    Tc = objclsRefrigProps.Cnvrt(Tc, "CtoF")
+                    SC = SC * 9 / 5
+                    P_dew_mid_E = objclsRefrigProps.P_Dew(refr, Tc)
+                    P_mid_M = objclsRefrigProps.P_Dew(refr, Te)
                 Else
                     P_dew_mid_E = objclsRefrigProps.P_Dew(refr, Tc)
                     P_mid_M = objclsRefrigProps.P_Dew(refr, Te)
