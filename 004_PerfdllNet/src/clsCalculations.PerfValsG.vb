@@ -131,11 +131,14 @@ Partial Public Class clsCalculations
 
                 'If metric then assume that Tc and Te are in C
                 If UseMetric Then
+                    ' The message above already holds the Celsius values, so Te, Tc and SC are
+                    ' converted here for all the property lookups that follow.
+                    Te = objclsRefrigProps.Cnvrt(Te, "CtoF")
+                    Tc = objclsRefrigProps.Cnvrt(Tc, "CtoF")
+                    SC = SC * 9 / 5
                     'Get pressures in psig
-                    SatCondP = objclsRefrigProps.P_Dew(refr, objclsRefrigProps.Cnvrt(Tc, "CtoF"))
-                    ' Temperatures are converted only for the lookups. Te and Tc stay in Celsius
-                    ' for the message above.
-                    SatEvapP = objclsRefrigProps.P_Dew(refr, objclsRefrigProps.Cnvrt(Te, "CtoF"))
+                    SatCondP = objclsRefrigProps.P_Dew(refr, Tc)
+                    SatEvapP = objclsRefrigProps.P_Dew(refr, Te)
                 Else
                     'Get pressures in psig
                     SatCondP = objclsRefrigProps.P_Dew(refr, Tc)
