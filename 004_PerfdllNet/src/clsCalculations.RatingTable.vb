@@ -341,8 +341,7 @@ Partial Public Class clsCalculations
                                 If FieldNo = 0 Then
                                     op = CInt(Testr)
                                     ' op 0 stops reading the fields. The row is then written with
-                                    ' the a to f values and pressures that the previous point, or
-                                    ' the header labels, left behind.
+                                    ' blank value columns and blank pressures.
                                     If op = 0 Then
                                         GoTo ElementBottom
                                     End If
@@ -388,9 +387,8 @@ Partial Public Class clsCalculations
                             PreInc_Diff_Superheat = RGSH
                             PreDec_Diff_Superheat = RGSH - To_Random
                         End If
-                        ' CDbl(To_actualStr) reads whatever the header loop last left in
-                        ' To_actualStr, which is the row for TcArray(1), not the current Tc.
-                        PerfValsstr_Rand = PerfVals_CO2_(TestedVolts, Freq, UseVoltCode, Phase, ProdType, RG_File, SH_File, ConstSH, To_Random, Tc_Random, PreDec_Diff_Superheat, PreInc_Diff_Superheat, SC, ww, aa, mm, PreDec_Diff_Superheat, EnvString, RestrictEnvString, IsTranscritical, CDbl(To_actualStr), UseMetric, CapUnits, MFUnits, True, True)
+                        ' The discharge pressure passed in by the caller is used for every point.
+                        PerfValsstr_Rand = PerfVals_CO2_(TestedVolts, Freq, UseVoltCode, Phase, ProdType, RG_File, SH_File, ConstSH, To_Random, Tc_Random, PreDec_Diff_Superheat, PreInc_Diff_Superheat, SC, ww, aa, mm, PreDec_Diff_Superheat, EnvString, RestrictEnvString, IsTranscritical, dblDischargePress, UseMetric, CapUnits, MFUnits, True, True)
                     Else
                         ' This ProdType is the parameter, which hides the field of the same name.
                         ' It is swapped only for this call and restored straight after, so later
@@ -450,7 +448,7 @@ ElementBottom:
                 Else
                     blnAt55Bubb = False
                 End If
-                If op = 2 Then
+                If op = 2 Or op = 0 Then
                     newnumDataPt(jlist_, 1) = CStr(TeArray(i))
                     newnumDataPt(jlist_, 2) = CStr(TcArray(TeTcCount))
                     newnumDataPt(jlist_, 3) = " "
@@ -462,6 +460,10 @@ ElementBottom:
                     newnumDataPt(jlist_, 9) = "False"
                     newnumDataPt(jlist_, 10) = "(" & To_actual & ")"
                     newnumDataPt(jlist_, 11) = "(" & Tc_actual & ")"
+                    If op = 0 Then
+                        newnumDataPt(jlist_, 10) = " "
+                        newnumDataPt(jlist_, 11) = " "
+                    End If
 
                 Else
                     newnumDataPt(jlist_, 1) = CStr(TeArray(i))
