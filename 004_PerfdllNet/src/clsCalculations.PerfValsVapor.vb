@@ -151,6 +151,7 @@ Partial Public Class clsCalculations
 				' it tracks the evaporating point.
 				If UCase(ConstSH) = "Y" Or UCase(ConstSH) = "YES" Then
 					RG_File = Te + SH_File
+					lRatedRG = RG_File
 				Else
 					lRatedRG = RG_File
 				End If
@@ -237,7 +238,6 @@ Partial Public Class clsCalculations
 			If JustOutside = 1 Then
 				If objclsTemplates.outsideEnv_(Te, Tc, JustOutside, RestrictEnvString) = 0 Then
 					envstring_Renamed = EnvelopeRestrictionNotes
-					envstring_Renamed = "Envelope Restrictions will be shown here."
 					outputs(0) = 3
 				Else
 					envstring_Renamed = "Envelope Restrictions will be shown here."
