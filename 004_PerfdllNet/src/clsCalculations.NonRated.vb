@@ -617,7 +617,7 @@ BOX10:
 			' A pivot under 1e-12 forces a row swap with a lower row; if no row up to NP serves,
 			' the function returns Nothing.
 			If Math.Abs(cc(i, i)) <= 0.000000000001 Then
-				m = m + k
+				m = m + 1
 				If m > NP Then
 					bFlag = False
 					GoTo SUit
