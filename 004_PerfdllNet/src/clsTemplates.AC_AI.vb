@@ -281,7 +281,7 @@ Partial Public Class clsTemplates
                         If CheckForSpecter(Model) Then
                             Product_Line = "HFC-" & Refrigerant
                             PRODUCT_TYPE = "VALRERIX SCROLL®"
-                            PRODUCT_SOURCE = "AC_13`4a_SpecterScroll"
+                            PRODUCT_SOURCE = "AC_134a_SpecterScroll"
                         ElseIf Mid(Model, 3, 1) = "V" Or Mid(Model, 4, 1) = "V" Then
                             Product_Line = "HFC-" & Refrigerant
                             PRODUCT_TYPE = "VALRERIX SCROLL®"
