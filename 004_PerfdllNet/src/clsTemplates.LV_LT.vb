@@ -344,7 +344,7 @@ Partial Public Class clsTemplates
                                 If Model.ToUpper().StartsWith("ZB") And InStr(2, Model, "KCU") > 1 Then
                                     Title = "HC-" & Refrigerant
                                     Subtitle = "VALRERIX SCROLL" & ChrW(174)
-                                    Template = " LT_290_Scroll"
+                                    Template = "LT_290_Scroll"
                                 End If
                             Case Else
 
