@@ -204,7 +204,7 @@ Partial Public Class clsTemplates
                         ElseIf UCase(Mid(Model, 1, 6)) = "ZB95KC" Or UCase(Mid(Model, 1, 7)) = "ZB114KC" Then
                             TempVersion = "MT_404A_Scroll_KC_S"
                         ElseIf UCase(Mid(Model, 1, 3)) = "ZBD" And UCase(Mid(Model, 6, 3)) = "KQE" Then
-                            If UCase(Mid(Model, 3, 2)) = "29" Then
+                            If UCase(Mid(Model, 4, 2)) = "29" Then
                                 TempVersion = "MT_404A_Scroll_29KQE"
                             Else
                                 TempVersion = "MT_404A_Scroll_KQE"
@@ -220,7 +220,11 @@ Partial Public Class clsTemplates
                             TempVersion = "MT_404A_Scroll"
                         End If
                     Case "407A", "407F", "448A", "449A"
-                        If Application = "MV" Then
+                        If (z_Refrigerant = "448A" Or z_Refrigerant = "449A") And UCase(Left(Model, 2)) = "ZB" And InStr(1, Model, "K5") > 1 Then
+                            Manufacturer = "HFO-" + Refrigerant
+                            ProductType = "VALRERIX SCROLL®"
+                            TempVersion = "MT_448_Scroll"
+                        ElseIf Application = "MV" Then
                             If UCase(Left(Model, 4)) = "ZF25" Or UCase(Left(Model, 4)) = "ZF34" Or UCase(Left(Model, 4)) = "ZF41" Then
                                 Manufacturer = "HFC-" + Refrigerant
                                 ProductType = "VALRERIX SCROLL®"
