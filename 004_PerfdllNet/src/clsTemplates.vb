@@ -263,7 +263,7 @@ Partial Public Class clsTemplates
                         ' least 2 when found, so "ZH13KCE" gives 5 and passes.
                         If Model.ToUpper.StartsWith("ZH") And InStr(2, Model, "KCE") > 1 Then
 
-                            sTitle = "HCFC-" & Refrigerant
+                            sTitle = "HFC-" & Refrigerant
                             sSubTitle = "VALRERIX SCROLL®"
 
                             template = "HR_134a_Scroll"
