@@ -58,7 +58,7 @@ Partial Public Class clsCompressorSelector
                     ' A candidate is kept only when element 2 (capacity) is numeric and above
                     ' zero. Any other result is skipped without adding a row or advancing the
                     ' counter.
-                    If exCapacity.Length > 2 And IsNumeric(exCapacity(2)) Then
+                    If exCapacity.Length > 2 AndAlso IsNumeric(exCapacity(2)) Then
                         If exCapacity(2) > 0 Then
                             ' Economizer results use a different index layout from the plain
                             ' branch: evaporator capacity is at 18 instead of 11, injection flow
