@@ -894,13 +894,13 @@ Partial Public Class clsCompressorSelector
             If LCase(CompressorSearchCriteria.Availability) = "all" Then
                 If clsCommonUtility.IsPreliminaryModels Then
                     ' The exact text " 1=1 " marks that obsolete rows are allowed, so 'O' is kept
-                    ' in the code list. Any other availability text means obsolete rows are
-                    ' already excluded, and 'O' is left out. The preliminary codes are listed only
+                    ' in the code list. Any other availability text already decides which obsolete
+                    ' rows pass, so 'O' is kept here as well. The preliminary codes are listed only
                     ' when preliminary models are enabled.
                     If szWhere_Availability = " 1=1 " Then
                         szWhere_Availability &= " AND FC_PubCode in ('PRE','Pre','P','O','Y','R','N','W','E','C','A','F','X', 'Z') "
                     Else
-                        szWhere_Availability &= " AND FC_PubCode in ('PRE','Pre','P','Y','R','N','W','E','C','A','F','X', 'Z') "
+                        szWhere_Availability &= " AND FC_PubCode in ('PRE','Pre','P','O','Y','R','N','W','E','C','A','F','X', 'Z') "
                     End If
                 Else
                     If szWhere_Availability = " 1=1 " Then
