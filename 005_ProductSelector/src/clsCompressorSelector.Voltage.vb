@@ -51,9 +51,9 @@ Partial Public Class clsCompressorSelector
 
     Public Function ConvertVoltageRange(ByVal strVoltageRange As String) As String
         Try
+            If strVoltageRange.IndexOf("200/220-380") >= 0 Or strVoltageRange.IndexOf("200/220/380") >= 0 Then Return "200-220/380"
             ' Only the text before the first hyphen is kept, so "208/230-3-60" becomes "208/230".
             strVoltageRange = strVoltageRange.Split(Convert.ToChar("-"))(0)
-            If strVoltageRange.IndexOf("200/220-380") >= 0 Or strVoltageRange.IndexOf("200/220/380") >= 0 Then Return "200-220/380"
             If strVoltageRange.IndexOf("200/220") >= 0 Then Return "200-220"
             If strVoltageRange.IndexOf("200/230") >= 0 Then Return "200-230"
             If strVoltageRange.IndexOf("200/240") >= 0 Then Return "200-240"

@@ -131,6 +131,8 @@ Public Class ProductSelectorTests
     Public Sub VoltageModulationAndDiscusHelpers()
         Dim objSelector As clsCompressorSelector = NewSelector("non modulated", "", 0)
         Assert.Equal("208-230/460", objSelector.ConvertVoltageRange("208/230/460-3-60"))
+        ' The 380 part follows a hyphen in the ES8 code, so it is read before the text is cut at the first hyphen.
+        Assert.Equal("200-220/380", objSelector.ConvertVoltageRange("200/220-380-3-60   -ES8"))
         Assert.Equal("Modulated", clsCompressorSelector.GetModulationType("ZQD180-TFD", 0))
         Assert.Equal("Non Modulated", clsCompressorSelector.GetModulationType("ZQ180-TFD", 0))
         ' Non modulated: a model of neither modulated family list passes, a listed one does not.
