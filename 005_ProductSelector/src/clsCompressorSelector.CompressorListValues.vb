@@ -19,7 +19,7 @@ Partial Public Class clsCompressorSelector
 
     ''' <summary>
     ''' Condenser heat rejection is capacity plus compressor power in capacity units, less heat lost
-    ''' to the machine room. Any exception returns 0, which callers cannot tell from a real zero.
+    ''' to the machine room. Any exception is passed on to the caller.
     ''' </summary>
     Private Function GetCHRValue(ByVal CompCapacity As Double, ByVal CompPower As Double, ByVal Tc As Double) As Double
         Try
@@ -87,7 +87,7 @@ Partial Public Class clsCompressorSelector
 
             Return dblTotalCHR
         Catch ex As Exception
-            Return 0
+            Throw
         End Try
     End Function
 
