@@ -161,6 +161,7 @@ Partial Public Class clsCompressorSelector
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
