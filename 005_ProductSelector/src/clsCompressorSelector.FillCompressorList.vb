@@ -51,24 +51,24 @@ Partial Public Class clsCompressorSelector
             drNewRow("ReturnGas") = _structCompressorList(mintRecordCounter).ReturnGas.ToString("N1", CultureInfo.InvariantCulture)
 
             drNewRow("RT_ConstSuperHeat") = mdrRowFromSearchResults("RT_ConstSuperHeat")
-            ' IIf always evaluates both arguments, so CDbl and UnitConvert run even when Unit is
-            ' SI. RT_SuperHeat must hold a value that CDbl accepts. Otherwise the exception lands
+            ' The If operator evaluates only the chosen argument, so CDbl and UnitConvert run only
+            ' when Unit is not SI. Then RT_SuperHeat must hold a value that CDbl accepts. Otherwise the exception lands
             ' in the empty Catch and this whole row is dropped. The same applies to
             ' RT_ReturnGasTemp, RT_Ambient and RT_Subcool below.
-            drNewRow("RT_SuperHeat") = IIf(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_SuperHeat"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_SuperHeat")), UConversion.Temperature_dTR, EnumUnit.SI))
-            drNewRow("RT_ReturnGasTemp") = IIf(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_ReturnGasTemp"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_ReturnGasTemp")), UConversion.Temperature_dTF, EnumUnit.SI))
+            drNewRow("RT_SuperHeat") = If(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_SuperHeat"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_SuperHeat")), UConversion.Temperature_dTR, EnumUnit.SI))
+            drNewRow("RT_ReturnGasTemp") = If(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_ReturnGasTemp"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_ReturnGasTemp")), UConversion.Temperature_dTF, EnumUnit.SI))
             drNewRow("RT_ApprVoltageCodes") = mdrRowFromSearchResults("RT_ApprVoltageCodes")
             drNewRow("RT_RoundingMethod") = mdrRowFromSearchResults("RT_RoundingMethod")
             drNewRow("RT_Booster") = mdrRowFromSearchResults("RT_Booster")
             drNewRow("RT_DemCool") = mdrRowFromSearchResults("RT_DemCool")
             drNewRow("RT_TwoStg") = mdrRowFromSearchResults("RT_TwoStg")
             drNewRow("RT_TwoStgwSC") = mdrRowFromSearchResults("RT_TwoStgwSC")
-            drNewRow("RT_Ambient") = IIf(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_Ambient"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_Ambient")), UConversion.Temperature_dTF, EnumUnit.SI))
+            drNewRow("RT_Ambient") = If(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_Ambient"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_Ambient")), UConversion.Temperature_dTF, EnumUnit.SI))
             drNewRow("RT_PubPerfNo") = mdrRowFromSearchResults("RT_PubPerfNo")
             drNewRow("RT_MidDew") = mdrRowFromSearchResults("RT_MidDew")
             drNewRow("RT_TestedVolts_Database") = mdrRowFromSearchResults("RT_TestedVolts")
             ' The source column is RT_Subcool, while the target column is RT_Subcooling.
-            drNewRow("RT_Subcooling") = IIf(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_Subcool"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_Subcool")), UConversion.Temperature_dTR, EnumUnit.SI))
+            drNewRow("RT_Subcooling") = If(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_Subcool"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_Subcool")), UConversion.Temperature_dTR, EnumUnit.SI))
             drNewRow("FC_Application") = mdrRowFromSearchResults("FC_Application")
 
             ' The " (Max)" suffix is appended whenever EVIFlag is True and EconomizerSettings
