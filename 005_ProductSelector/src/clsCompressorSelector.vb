@@ -324,7 +324,7 @@ Partial Public Class clsCompressorSelector
     ''' <summary>
     ''' Loads all four envelope tables from the envelope database, one query after another. If a
     ''' later query fails, the earlier tables already hold new data while the later ones keep their
-    ''' old contents. Errors are rethrown to the caller, but Search itself catches them.
+    ''' old contents. Errors are rethrown to the caller, and Search passes them on.
     ''' </summary>
     Public Sub GetEnvelopeRestriction() 'Contains Envelope Restricted Points 
         Try
@@ -394,20 +394,18 @@ Partial Public Class clsCompressorSelector
             strQuery = strQuery & " ((CompressorList INNER JOIN (dbo_Rating INNER JOIN ProductType ON dbo_Rating.RT_ProdType = ProductType.Product_Type_ID) ON CompressorList.FC_RatingRefNo = dbo_Rating.RT_RatingRefNo) "
             strQuery = strQuery & " INNER JOIN PublicationCode ON CompressorList.FC_PubCode = PublicationCode.Pub_code) "
             strQuery = strQuery & " INNER JOIN Application ON dbo_Rating.RT_Application = Application.ApplicationCode"
-            ' The field is replaced with an empty table before the query runs. Because the Catch
-            ' below ignores errors, a failed query leaves an empty table rather than the previous
-            ' data.
-            _dtCompressorList_CapacityStepping = New DataTable
+            ' The field is replaced only after the query succeeds. A failed query keeps the
+            ' previous data and the error is passed to the caller.
             _dtCompressorList_CapacityStepping = GetDatatable(ConnectionStringCPSEC, CommandType.Text, strQuery)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
     ''' <summary>
     ''' The order matters here. CompleteSearch fills _dtCompressorFullSearch before anything reads
     ''' it, and GetEnvelopeRestriction loads the envelope tables before the results are filtered.
-    ''' Any exception ends the search silently, leaving the fields as the failing step left them.
+    ''' Any exception ends the search and is passed to the caller, leaving the fields as the failing step left them.
     ''' </summary>
     Public Sub Search()
         Try
@@ -423,13 +421,13 @@ Partial Public Class clsCompressorSelector
             _dtCompressorFullSearch.TableName = "CompressorFullSearch"
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
 
     ''' <summary>
-    ''' Errors are swallowed. If the query fails, _dtCompressorFullSearch keeps whatever it held
+    ''' Errors are passed to the caller. If the query fails, _dtCompressorFullSearch keeps whatever it held
     ''' before, which may be Nothing on the first call.
     ''' </summary>
     Public Sub CompleteSearch()
@@ -439,7 +437,7 @@ Partial Public Class clsCompressorSelector
             _dtCompressorFullSearch = GetDatatable(ConnectionStringCPSEC, CommandType.Text, strQuery)
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
