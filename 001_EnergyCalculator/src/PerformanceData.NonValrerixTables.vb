@@ -150,7 +150,7 @@ Partial Public Class PerformanceData
             For i = 0 To 9
                 StrCC = StrCC & CC(i) & "|"
             Next
-            arrTeString = TeString.Split("|")
+            arrTeString = If(intEvapStep > 0 And intCondStep > 0, strTempTeString, TeString).Split("|")
             objTeCol = New ArrayList
             For i = 0 To arrTeString.Length - 1
                 If arrTeString(i) <> "" Then
@@ -159,8 +159,8 @@ Partial Public Class PerformanceData
             Next
             objTeCol.Sort()
             StrHTeString = "|"
-            ' This is built from TeString as it stands before the step override below, so the
-            ' header list can differ from the Te list passed to RatingTable. Numbers are parsed,
+            ' This is built from the Te list that the step override below passes to RatingTable:
+            ' strTempTeString when both steps are positive, else TeString. Numbers are parsed,
             ' blanks skipped and sorted as Doubles, so "|20||-10|0|" gives "|-10|0|20|". A
             ' non-numeric entry makes CDbl throw.
             For i = 0 To (objTeCol.Count - 1)
@@ -251,7 +251,7 @@ Partial Public Class PerformanceData
             Dim R407C As Boolean = IIf(InputData.Refrigerant.Contains("407C"), True, False)
             ' The trailing comma stops "12" matching inside "123,". Every entry in
             ' NewSITRatingRefNumbers, including the last, must therefore end with a comma.
-            If CommonUtility.clsCommonUtility.NewSITRatingRefNumbers.Contains(InputData.RatingRefNo & ",") Then
+            If ("," & CommonUtility.clsCommonUtility.NewSITRatingRefNumbers).Contains("," & InputData.RatingRefNo & ",") Then
                 CommonUtility.clsCommonUtility.objPerfDll.UseNewSITEquation = True
             Else
                 CommonUtility.clsCommonUtility.objPerfDll.UseNewSITEquation = False
@@ -429,7 +429,7 @@ Partial Public Class PerformanceData
             Dim cmd As OleDbCommand
 
             ' Both report tables are emptied so this run's notes and rows start fresh. A failure
-            ' here is ignored, and the insert below then adds to whatever rows remain.
+            ' here is passed on, and the insert below does not run.
             Try
                 If cn.State = ConnectionState.Closed Then cn.Open()
                 cmd = cn.CreateCommand
@@ -439,6 +439,9 @@ Partial Public Class PerformanceData
                 cmd.ExecuteNonQuery()
                 cn.Close()
             Catch
+                Throw
+            Finally
+                cn.Close()
             End Try
 
 
@@ -499,11 +502,11 @@ Partial Public Class PerformanceData
                 If InputData.EnvRestrictFlag Then
 
                     If (InputData.EnvRestrictNotes.ToLower.Contains("border")) Then
-                        Footernote = InputData.EnvRestrictNotes.Replace("Border", "Blue")
+                        Footernote = Replace(InputData.EnvRestrictNotes, "Border", "Blue", 1, -1, CompareMethod.Text)
                     ElseIf (InputData.EnvRestrictNotes.ToLower.Contains("boxed")) Then
-                        Footernote = InputData.EnvRestrictNotes.Replace("Boxed", "Blue")
+                        Footernote = Replace(InputData.EnvRestrictNotes, "Boxed", "Blue", 1, -1, CompareMethod.Text)
                     ElseIf (InputData.EnvRestrictNotes.ToLower.Contains("bold")) Then
-                        Footernote = InputData.EnvRestrictNotes.Replace("Bold", "Blue")
+                        Footernote = Replace(InputData.EnvRestrictNotes, "Bold", "Blue", 1, -1, CompareMethod.Text)
                     Else
                         Footernote = InputData.EnvRestrictNotes
                     End If
@@ -567,8 +570,8 @@ Partial Public Class PerformanceData
             End Try
 
 
-            ' InitData takes TcString after the step override, but the sorted Te header built
-            ' earlier.
+            ' InitData takes TcString after the step override and the sorted Te header of the
+            ' same Te list.
             InitData(TcString, StrHTeString, strVariables)
 
 
