@@ -208,7 +208,7 @@ Partial Public Class PerformanceData
             ' The list is comma-terminated; appending "," keeps one number from matching the start
             ' of a longer one. For listed numbers this linear formula replaces the polynomial,
             ' e.g. te=-10, Tc=40 gives -8+20-21=-9 °C.
-            If NewSITRatingRefNumbers.Contains(RatingRefNo + ",") Then
+            If ("," + NewSITRatingRefNumbers).Contains("," + RatingRefNo + ",") Then
                 SITRating = (0.8 * te) + (0.5 * Tc) - 21
             End If
 

@@ -72,6 +72,9 @@ Public Class RatingTableTests
         Dim dblLinear As Double = objPerf.CalculateSITForLiquidTempVoilation("RR30101", -30, 40, 10)
         Assert.Equal(dblMetric * 1.8 + 32, dblEnglish, 0.1)
         Assert.Equal(-15.0, dblLinear, 1)
+        ' A listed number that only ends with this one leaves the polynomial in use.
+        clsCommonUtility.NewSITRatingRefNumbers = "XRR30101,"
+        Assert.Equal(dblMetric, objPerf.CalculateSITForLiquidTempVoilation("RR30101", -30, 40, 10), 1)
     End Sub
 
     <Fact>
