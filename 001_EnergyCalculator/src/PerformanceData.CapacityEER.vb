@@ -156,7 +156,7 @@ Partial Public Class PerformanceData
                     ' for example "12," does not match inside "123,". The flag lives on the shared
                     ' dll object, so it is set on every call and the previous model's value does
                     ' not carry over.
-                    If clsCommonUtility.NewSITRatingRefNumbers.Contains(InputData.RatingRefNo & ",") Then
+                    If ("," & clsCommonUtility.NewSITRatingRefNumbers).Contains("," & InputData.RatingRefNo & ",") Then
                         clsCommonUtility.objPerfDll.UseNewSITEquation = True
                     Else
                         clsCommonUtility.objPerfDll.UseNewSITEquation = False
