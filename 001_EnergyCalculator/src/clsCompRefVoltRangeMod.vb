@@ -676,7 +676,7 @@ Public Class clsCompRefVoltRangeMod
                     ' NewSITRatingRefNumbers must therefore end in a comma. The flag is set on the
                     ' shared objPerfDll, so it stays in effect for later callers until the next
                     ' call here changes it.
-                    If clsCommonUtility.NewSITRatingRefNumbers.Contains(InputSystem.RatingRefNo & ",") Then
+                    If ("," & clsCommonUtility.NewSITRatingRefNumbers).Contains("," & InputSystem.RatingRefNo & ",") Then
                         clsCommonUtility.objPerfDll.UseNewSITEquation = True
                     Else
                         clsCommonUtility.objPerfDll.UseNewSITEquation = False
@@ -1035,7 +1035,7 @@ Public Class clsCompRefVoltRangeMod
             Dim LineNumber2 As Integer = 1
             dt2 = DataAccessLayer.clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringEnvelopes, CommandType.Text, " Select * from EnvRestrictionsNotes Where Template='" & Replace(Template, "'", "''") & "' and Metric=" & IIf(Metric.ToString() = "True", 1, 0).ToString())
             ' The database path takes the notes from the first matching row.
-            If dt2.Rows.Count > 0 Then strEnvRestrictNotes = dt2.Rows(0)("Notes")
+            If dt2.Rows.Count > 0 Then strEnvRestrictNotes = dt2.Rows(0)("Notes").ToString()
 
 
             DictNormalEnvelope.Add("EnvRestrictNotes", strEnvRestrictNotes)
