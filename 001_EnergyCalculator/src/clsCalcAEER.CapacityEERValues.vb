@@ -191,7 +191,7 @@ Partial Public Class clsCalcAEER
                     End If
                     ' Each entry in the list must be followed by a comma, including the last, or
                     ' the number is not matched.
-                    If clsCommonUtility.NewSITRatingRefNumbers.Contains(InputSystem.RatingRefNo + ",") Then
+                    If ("," + clsCommonUtility.NewSITRatingRefNumbers).Contains("," + InputSystem.RatingRefNo + ",") Then
                         clsCommonUtility.objPerfDll.UseNewSITEquation = True
                     Else
                         clsCommonUtility.objPerfDll.UseNewSITEquation = False
@@ -302,7 +302,7 @@ Partial Public Class clsCalcAEER
 
             ' For listed rating references this linear form replaces the polynomial. For example,
             ' Te 20 and Tc 100 give 16 + 50 - 21 = 45 °F.
-            If clsCommonUtility.NewSITRatingRefNumbers.Contains(RRNo + ",") Then
+            If ("," + clsCommonUtility.NewSITRatingRefNumbers).Contains("," + RRNo + ",") Then
                 LiquidTempBeforeSITCorrection = 0.8 * EvaporatorTempInF + 0.5 * CondensingTempInF - 21
             End If
             If clsCommonUtility.Unit() = EnumUnit.English Then
