@@ -342,7 +342,7 @@ Public Class clsMechanicalRoomVentilation
                     ' The list is matched with a comma appended, so every entry, including the
                     ' last, must be followed by a comma. The flag is set on the shared objPerfDll
                     ' and stays set for later calls.
-                    If clsCommonUtility.NewSITRatingRefNumbers.Contains(InputSystem.RatingRefNo & ",") Then
+                    If ("," & clsCommonUtility.NewSITRatingRefNumbers).Contains("," & InputSystem.RatingRefNo & ",") Then
                         clsCommonUtility.objPerfDll.UseNewSITEquation = True
                     Else
                         clsCommonUtility.objPerfDll.UseNewSITEquation = False
@@ -603,7 +603,7 @@ Public Class clsMechanicalRoomVentilation
             intDataOrder = 1
             dtEnvelopeRestrictionNotes = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringEnvelopes, CommandType.Text, " Select * from EnvRestrictionsNotes Where Template='" & Replace(Template, "'", "''") & "' and Metric=" & IIf(Metric.ToString = "True", 1, 0).ToString)
             If dtEnvelopeRestrictionNotes.Rows.Count > 0 Then
-                strEnv = dtEnvelopeRestrictionNotes.Rows(0)("Notes")
+                strEnv = dtEnvelopeRestrictionNotes.Rows(0)("Notes").ToString
             End If
             dictEnvData.Add("EnvRestrictNotes", strEnv)
         Else
