@@ -114,6 +114,8 @@ Partial Public Class clsPSSTACCalculation
         Dim dblTotal As Double = 0
         Try
             Dim dblMTPower, dblPCPower As Double
+            ' The first MT row's fits, copied because the passes below refill the lists row by row.
+            Dim lstDblPow As New List(Of Double)(lstdblCompPow_BoosterMT), lstDblFlow As New List(Of Double)(lstDblMassFlow_BoosterMT)
             ' MT evaporators: fed with flash tank liquid, leaving at dblTe_MT plus the superheat.
             Dim dblPFlash As Double = dblFlashTankP * 14.5
             Dim hFlash As Double = Math.Round(objPerfDll.Enthalpy_L_("R744", objPerfDll.T_Dew_("R744", dblPFlash)), 2)
@@ -127,7 +129,7 @@ Partial Public Class clsPSSTACCalculation
             For intBin As Integer = 0 To lstIntBinHours.Count - 1
                 ' Gas cooler outlet: bin temperature plus its approach, floored at dblMinCond.
                 tmpMTGasCooler = Math.Max(lstIntMidPtCondTemp(intBin) + lstCondDeltaT(intBin), dblMinCond)
-                tmpOptimumPressure = If(OptimumPressureAsInput, dblOptimumPressure, CalculateOptimalP(dblTe_MT, tmpMTGasCooler, dblTe_MT + EvapSuperHeat, lstdblCompPow_BoosterMT, lstDblMassFlow_BoosterMT))
+                tmpOptimumPressure = If(OptimumPressureAsInput, dblOptimumPressure, CalculateOptimalP(dblTe_MT, tmpMTGasCooler, dblTe_MT + EvapSuperHeat, lstDblPow, lstDblFlow))
 
                 CalcBoosterPoint(tmpMTGasCooler, tmpOptimumPressure, hLineMT, dblPMT, dblMTPower, dblPCPower)
                 dblTotal += (dblMTPower + dblPCPower) * lstIntBinHours(intBin)

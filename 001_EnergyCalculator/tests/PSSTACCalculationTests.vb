@@ -72,6 +72,7 @@ Public Class PSSTACCalculationTests
         Dim dicZero As Dictionary(Of String, Double) = Parse(New clsPSSTACCalculation().PerformTACCalculations_PSS(BaseInputs, LTRows,
             {MTRows(0), MTRows(1), Row(0, "MT-CO2-C", {}, {700, 55, 5.2}, {760, 28, -0.1})}, MTDefault, BinHrs, "e", ByPassSH:=10))
         Assert.Equal(dicResult("MT Wt. DLT"), dicZero("MT Wt. DLT"))
+        Assert.Equal(dicResult("Annual Fan Power"), dicZero("Annual Fan Power"))
     End Sub
 
     ''' <summary>
