@@ -1526,7 +1526,7 @@ ByRef ps As Double, ByRef ws As Double, ByRef ierr As Integer, _
                     ' kPa to bar: 500 kPa / 1000 × 10 = 5.
                     Return p / 1000.0 * 10.0
                 Else ' Then pressure in gauge
-                    Return p / 1000.0 * 10.0
+                    Return p / 1000.0 * 10.0 - Me.ABSPrtoGaugePrinSI / BARtoMPA
                 End If
             End If
         Catch ex As Exception
@@ -1627,7 +1627,11 @@ ByRef ps As Double, ByRef ws As Double, ByRef ierr As Integer, _
             ' Phase picks bubble (1) or dew (2) conditions at this temperature.
             SATTdll(t, x(1), phase, p, Dl, Dv, xliq(1), xvap(1), ierr, herr, 255)
             'Calculate Enthalpy
-            ENTHALdll(t, Dl, x(1), h)
+            If phase = 2 Then
+                ENTHALdll(t, Dv, x(1), h)
+            Else
+                ENTHALdll(t, Dl, x(1), h)
+            End If
             ' molecular weight
             WMOLdll(x(1), wm)
             ' convert to kJ/kg
@@ -1731,7 +1735,7 @@ Err_Router:
                     p = Pressure * 1000.0 / 10.0
                 Else
                     ' Then pressure in gauge
-                    p = (Pressure + Me.ABSPrtoGaugePrinSI) * 1000.0 / 10.0
+                    p = (Pressure + Me.ABSPrtoGaugePrinSI / BARtoMPA) * 1000.0 / 10.0
                 End If
 
             End If
@@ -1789,7 +1793,7 @@ Err_Router:
                     p = Pressure * 1000.0 / 10.0
                 Else
                     ' Then pressure in gauge
-                    p = (Pressure + Me.ABSPrtoGaugePrinSI) * 1000.0 / 10.0
+                    p = (Pressure + Me.ABSPrtoGaugePrinSI / BARtoMPA) * 1000.0 / 10.0
                 End If
 
             End If
@@ -1854,7 +1858,7 @@ Err_Router:
             End If
             PHFLSHdll(pkpa, hkg, x(1), t, d, Dl, Dv, xliq(1), xvap(1), q, energy, entropy, cvm, cpm, w, ierr, herr, ln)
             If units = "E" Then
-                conv = 0.002448735717748926
+                conv = UnitConversion.UnitConvert(1, UConversion.KJKGK_To_BTULBR, 9) / wm
                 conv *= cpm
                 Return conv
             Else
@@ -1999,7 +2003,11 @@ Err_Router:
                 End If
             End If
 
-            h = enthalpy * wm * 2.32444
+            If units = "E" Then
+                h = enthalpy * wm * 2.32444
+            Else
+                h = enthalpy * wm
+            End If
             '
 
             PHFLSHdll(p, h, x(1), t, d, Dl, Dv, xliq(1), xvap(1), q, e, s, cvcalc, cpcalc, w, ierr, herr, 255)
@@ -2067,7 +2075,7 @@ Err_Router:
                 If Sat_or_Sup.ToLower = "sh" Then
                     ts = s
                 Else
-                    ts = UnitConversion.UnitConvert((s + dt), UConversion.BTULBR_To_KJKGK, 9)
+                    ts = s + dt
                 End If
             End If
             '
@@ -2110,7 +2118,7 @@ Err_Router:
                 If Sat_or_Sup.ToLower = "sh" Then
                     Return d
                 Else
-                    Return UnitConversion.UnitConvert(1.0 / d, UConversion.Ft3LB_To_M3Kg, 9)
+                    Return 1.0 / d
                 End If
             End If
 
@@ -2151,7 +2159,7 @@ Err_Router:
                 If Sat_or_Sup.ToLower = "sh" Then
                     Return h
                 Else
-                    Return UnitConversion.UnitConvert((h) + hRef, UConversion.BTULB_To_KJKG, 9)
+                    Return (h) + hRef
                 End If
             End If
 
