@@ -528,13 +528,12 @@ Public Class clsPSSLogic
             End Using
             Return dtTAC
         Catch objException As Exception
-            eventLogName = eventLogName & DateTime.Now.ToString()
             appLog = New EventLog(eventLogName)
             appLog.Source = eventSource
             If Not EventLog.SourceExists(eventSource) Then
                 EventLog.CreateEventSource(eventSource, eventLogName)
             End If
-            appLog.WriteEntry("An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() & " An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
             Return Nothing
         End Try
     End Function
@@ -555,13 +554,12 @@ Public Class clsPSSLogic
             daadapDataAdapter.Fill(dtaDataTable)
             Return dtaDataTable
         Catch objException As Exception
-            eventLogName = eventLogName & DateTime.Now.ToString()
             appLog = New EventLog(eventLogName)
             appLog.Source = eventSource
             If Not EventLog.SourceExists(eventSource) Then
                 EventLog.CreateEventSource(eventSource, eventLogName)
             End If
-            appLog.WriteEntry("An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() & " An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
             Return Nothing
         Finally
             cnSQLConn.Dispose()
@@ -600,13 +598,12 @@ Public Class clsPSSLogic
             End Using
             Return dtTAC
         Catch objException As Exception
-            eventLogName = eventLogName & DateTime.Now.ToString()
             appLog = New EventLog(eventLogName)
             appLog.Source = eventSource
             If Not EventLog.SourceExists(eventSource) Then
                 EventLog.CreateEventSource(eventSource, eventLogName)
             End If
-            appLog.WriteEntry("An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() & " An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
             Return Nothing
         End Try
     End Function
@@ -635,13 +632,12 @@ Public Class clsPSSLogic
             daadapDataAdapter.Fill(dtaDataTable)
             Return dtaDataTable
         Catch objException As Exception
-            eventLogName = eventLogName & DateTime.Now.ToString()
             appLog = New EventLog(eventLogName)
             appLog.Source = eventSource
             If Not EventLog.SourceExists(eventSource) Then
                 EventLog.CreateEventSource(eventSource, eventLogName)
             End If
-            appLog.WriteEntry("An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
+            appLog.WriteEntry(DateTime.Now.ToString() & " An error occurred in the web app" & eventSource & "." & objException.Message, EventLogEntryType.Error, 111)
             Return Nothing
         Finally
             cnSQLConn.Dispose()
@@ -1934,7 +1930,7 @@ exit_function:
     ''' <summary>
     ''' Returns the gas cooler pressure for one set of coefficients: ten power terms, then ten
     ''' mass-flow terms, in that argument order. Both lists need at least 10 entries. Any exception
-    ''' ends in the empty Catch and the result is 0.
+    ''' is passed on to the caller.
     ''' </summary>
     Public Function CalculateOptimalP(ByVal Te As Double, ByVal Tgas As Double, ByVal RG As Double, ByVal lstdblCompPow As List(Of Double), ByVal lstDblMassFlow As List(Of Double)) As Double
         Dim MaxPcEvap As Double
@@ -2013,6 +2009,7 @@ exit_function:
                 CalculateOptimalP = SelectedP
             End If
         Catch
+            Throw
         End Try
     End Function
 
