@@ -119,11 +119,14 @@ Partial Public Class clsCalculations
 
 
             If refr <> "704A" Then
-                ' The pressure functions are fed °F here, so metric temperatures are converted
-                ' before the lookup. Te and Tc themselves stay in the caller's units on this path.
+                ' The pressure functions are fed °F here, so metric Te, Tc and SC are converted
+                ' for all the lookups below; the message above already holds the caller's values.
                 If UseMetric = True Then
-                    Pi_dew = objclsRefrigProps.P_Dew(refr, objclsRefrigProps.Cnvrt(Tc, "CtoF"))
-                    pressure = objclsRefrigProps.P_Dew(refr, objclsRefrigProps.Cnvrt(Te, "CtoF"))
+                    Te = objclsRefrigProps.Cnvrt(Te, "CtoF")
+                    Tc = objclsRefrigProps.Cnvrt(Tc, "CtoF")
+                    SC = SC * 9 / 5
+                    Pi_dew = objclsRefrigProps.P_Dew(refr, Tc)
+                    pressure = objclsRefrigProps.P_Dew(refr, Te)
                     ' Always set to Dew for off envelope because there really isn't a mid pressure value.
                 Else
                     Pi_dew = objclsRefrigProps.P_Dew(refr, Tc)
