@@ -40,8 +40,7 @@ Partial Public Class clsCompressorSelector
         Dim dblEvapEER As Double
         Dim ECONORestriction() As String
         Dim Capacity As Double
-        ' Any exception is swallowed here, so the caller gets Nothing instead of a partial table;
-        ' the Finally block still resets the shared flags.
+        ' Any exception is passed to the caller; the Finally block still resets the shared flags.
         Try
             _strUnit = IIf(clsCommonUtility.Unit = EnumUnit.Eng, "E", "S")
             perf = New PerformanceData()
@@ -95,7 +94,7 @@ Partial Public Class clsCompressorSelector
                 If Not (ECONORestriction Is Nothing) Then
                     ' Index 2 holds capacity, 3 power and 4 current. A row is kept only when
                     ' capacity and power are positive and current is not negative.
-                    If ECONORestriction.Length > 2 And IsNumeric(ECONORestriction(2)) Then
+                    If ECONORestriction.Length > 2 AndAlso IsNumeric(ECONORestriction(2)) Then
                         If (CDbl(ECONORestriction(2)) > 0 And CDbl(ECONORestriction(4)) >= 0 And CDbl(ECONORestriction(3)) > 0) Then
                             ' Added for JIRA-6695
                             If InputData.EVIFlag Then
@@ -280,6 +279,7 @@ Partial Public Class clsCompressorSelector
             _intNoOfCompressorsFound = i
             Return _dtCompressorList
         Catch ex As Exception
+            Throw
         Finally
             ' These flags are shared, so they are cleared even after cancellation or an exception.
             ' Otherwise the next search would inherit forced calculation.
