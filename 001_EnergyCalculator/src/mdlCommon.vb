@@ -191,6 +191,7 @@ Public Module mdlCommon
             smtpClient.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.Network
             smtpClient.Host = ExternalSmtpHost
             smtpClient.Port = ExternalSmtpPort
+            smtpClient.EnableSsl = True
             smtpClient.Send(objMessage)
             End Using
             End Using
@@ -210,7 +211,8 @@ Public Module mdlCommon
     End Function
 
     ''' <summary>
-    ''' Same steps as the method above. Only the host and port differ: port 25 here, port 80 there.
+    ''' Same steps as the method above. The host and port differ (port 25 here, port 80 there), and
+    ''' this one sends without TLS.
     ''' </summary>
     Public Function SendMailUsingVelledexNetwork(ByVal FromAddress As String, ByVal ToReceipient As String, ByVal MailSubject As String, ByVal MailBody As String) As Boolean
         Try

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Security.Cryptography.X509Certificates
 Imports CommonUtility
 
 Public Class UtilityJobsTests
@@ -67,20 +68,32 @@ Public Class UtilityJobsTests
         mdlCommon.ExternalSmtpHost = "127.0.0.1" : mdlCommon.ExternalSmtpPort = intPort
         mdlCommon.VelledexSmtpHost = "127.0.0.1" : mdlCommon.VelledexSmtpPort = intPort
         mdlCommon.PingHost = "127.0.0.1"
-
-        Assert.True(mdlCommon.SendMailUsingExternalNetwork("tool@example.com", "help@example.com", "AEER report", "Body one"))
+        ' The listener's certificate is made for this test, so the client is told to accept it.
+        ServicePointManager.ServerCertificateValidationCallback = Function(sender, cert, chain, errors) True
+        Try
+            Assert.True(mdlCommon.SendMailUsingExternalNetwork("tool@example.com", "help@example.com", "AEER report", "Body one"))
+        Finally
+            ServicePointManager.ServerCertificateValidationCallback = Nothing
+        End Try
         Assert.True(mdlCommon.SendMailUsingVelledexNetwork("tool@example.com", "help@example.com", "Rating table", "Body two"))
         objServer.Join(10000)
         objListener.Stop()
-        Assert.Contains(lstReceived, Function(s) s.Contains("Subject: AEER report"))
+        ' The external server is reached over the public network, so that message goes over TLS.
+        Assert.Contains(lstReceived, Function(s) s.StartsWith("TLS") AndAlso s.Contains("Subject: AEER report"))
         Assert.Contains(lstReceived, Function(s) s.Contains("Subject: Rating table"))
         Assert.True(mdlCommon.IsConnected())
     End Sub
 
-    ''' <summary>A minimal SMTP server: answers each command and keeps each message's data.</summary>
+    ''' <summary>
+    ''' A minimal SMTP server: answers each command, offers STARTTLS with the self-signed
+    ''' localhost.pfx (CN=localhost, no password) and keeps each message's data, marked "TLS" when
+    ''' the session was encrypted.
+    ''' </summary>
     Private Shared Sub ServeSmtp(ByVal objListener As TcpListener, ByVal intMessages As Integer, ByVal lstReceived As List(Of String))
+        Dim objCertificate As New X509Certificate2(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "localhost.pfx"), "")
         For i As Integer = 1 To intMessages
-            Using objClient As TcpClient = objListener.AcceptTcpClient(), objStream As NetworkStream = objClient.GetStream()
+            Using objClient As TcpClient = objListener.AcceptTcpClient()
+                Dim objStream As Stream = objClient.GetStream(), strSecured As String = ""
                 Dim objReader As New StreamReader(objStream), objWriter As New StreamWriter(objStream) With {.AutoFlush = True, .NewLine = vbCrLf}
                 objWriter.WriteLine("220 localhost")
                 Do
@@ -88,7 +101,14 @@ Public Class UtilityJobsTests
                     If strLine Is Nothing Then Exit Do
                     Dim strCommand As String = strLine.ToUpperInvariant()
                     If strCommand.StartsWith("EHLO") Then
-                        objWriter.WriteLine("250 localhost")
+                        objWriter.WriteLine("250-localhost")
+                        objWriter.WriteLine("250 STARTTLS")
+                    ElseIf strCommand.StartsWith("STARTTLS") Then
+                        objWriter.WriteLine("220 ready")
+                        Dim objSsl As New Net.Security.SslStream(objStream)
+                        objSsl.AuthenticateAsServer(objCertificate)
+                        objStream = objSsl : strSecured = "TLS"
+                        objReader = New StreamReader(objStream) : objWriter = New StreamWriter(objStream) With {.AutoFlush = True, .NewLine = vbCrLf}
                     ElseIf strCommand.StartsWith("DATA") Then
                         objWriter.WriteLine("354 go on")
                         Dim strData As New Text.StringBuilder()
@@ -97,7 +117,7 @@ Public Class UtilityJobsTests
                             If strLine Is Nothing OrElse strLine = "." Then Exit Do
                             strData.AppendLine(strLine)
                         Loop
-                        lstReceived.Add(strData.ToString())
+                        lstReceived.Add(strSecured & strData.ToString())
                         objWriter.WriteLine("250 queued")
                     ElseIf strCommand.StartsWith("QUIT") Then
                         objWriter.WriteLine("221 bye")
