@@ -140,7 +140,7 @@ Partial Public Class clsCalcAEER
                     For i = 0 To 35
                         ' Neighbouring bins with the same condensing temperature reuse the
                         ' previous EER, capacity and power and skip the lookup.
-                        If dblCondTemp <> CalcCondensingTemp(i) Then
+                        If i = 0 OrElse dblCondTemp <> CalcCondensingTemp(i) Then
                             dblCondTemp = CalcCondensingTemp(i)
                             PublishedEER(i) = ViewCapacity_Power(dblEvapTemp, dblCondTemp, i)
                         Else

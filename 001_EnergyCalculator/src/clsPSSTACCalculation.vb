@@ -411,7 +411,7 @@ Partial Public Class clsPSSTACCalculation
 
         Try
 
-            Dim connectionString As String = "Data Source=db-server.example;Initial Catalog=LifeCyclePerfToolDB;User ID=<user>;Password=<password>"
+            Dim connectionString As String = System.Configuration.ConfigurationManager.ConnectionStrings("tacDataConnStr")?.ConnectionString
             ' Using disposes the connection on the exception path too, so a failed query does not
             ' leave it open.
             Using conn As New SqlClient.SqlConnection(connectionString)

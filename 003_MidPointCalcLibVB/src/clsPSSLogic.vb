@@ -13,8 +13,8 @@ Public Class clsPSSLogic
 #Region "Variable Declaration"
 
     Private strConnString As String = "Provider=Microsoft.Jet.Oledb.4.0;Data Source=" & AppDomain.CurrentDomain.BaseDirectory & "data\Data.mdb;"
-    Private CPIDConnStr As String = "Data Source=203.0.113.10;Initial Catalog=CPID;User ID=reportuser;Password=<password>"
-    Private strSQLConnString As String = "Data Source=db-server.example;Initial Catalog=LifeCyclePerfToolDB;User ID=appuser;Password=<password>"
+    Private CPIDConnStr As String = ConfigurationManager.ConnectionStrings("CPIDConnStr")?.ConnectionString
+    Private strSQLConnString As String = ConfigurationManager.ConnectionStrings("tacDataConnStr")?.ConnectionString
 
     ''' <summary>
     ''' Parallel lists: lstIntMidPtCondTemp(i) and lstIntBinHours(i) describe the same bin. The

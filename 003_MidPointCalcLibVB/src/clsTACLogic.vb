@@ -5,8 +5,8 @@ Imports System.Web
 Partial Public Class clsTACLogic
 
     Dim strConnString As String = "Provider=Microsoft.Jet.Oledb.4.0;Data Source=" & System.AppDomain.CurrentDomain.BaseDirectory & "data\Data.mdb;"
-    Dim CPIDConnStr As String = "Data Source=203.0.113.70;Initial Catalog=CPID;User ID=CPIDRead;Password=<password>"
-    Dim strSQLConnString As String = "Data Source=sqlserver.example;Initial Catalog=LifeCyclePerfToolDB;User ID=appuser;Password=<password>"
+    Dim CPIDConnStr As String = System.Configuration.ConfigurationManager.ConnectionStrings("CPIDConnStr")?.ConnectionString
+    Dim strSQLConnString As String = System.Configuration.ConfigurationManager.ConnectionStrings("tacDataConnStr")?.ConnectionString
 
     Dim lstIntMidPtCondTemp As New List(Of Integer)
     Dim lstDblDewPtCondTemp As New List(Of Double)
