@@ -68,7 +68,7 @@ Partial Public Class clsCompressorSelector
                     ' compared.
                     Dim iModelEndLen As Integer = ModelNameLike.Length - (iModelEndIndex - 1)
                     Dim sModelEndPart As String = Mid(ModelNameLike, iModelEndIndex)
-                    sModelFilter = sModelFilter & "  AND  mid(FC_Model," & iModelEndIndex & "," & iModelEndLen & ")='" & sModelEndPart.Replace("'", "''") & "'"
+                    sModelFilter = If(bModelPrefix, sModelFilter & "  AND  ", " ") & "mid(FC_Model," & iModelEndIndex & "," & iModelEndLen & ")='" & sModelEndPart.Replace("'", "''") & "'"
                     bModelPrefix = True
                 End If
 
