@@ -29,9 +29,9 @@ Partial Public Class PerformanceData
     ''' <param name="strTempTcString">The string temp tc string.</param>
     ''' <param name="IsEvapcondStepsCommitted">if set to <c>true</c> [is evapcond steps committed].</param>
     Public Sub CreateTablesWithRatingRefNoForChangedSettings(ByVal ChangedPerfConditions As PerformanceData.ChangedPerformanceConditions, Optional ByVal intEvapStep As Integer = 0, Optional ByVal intCondStep As Integer = 0, Optional ByVal strTempTeString As String = "", Optional ByVal strTempTcString As String = "", Optional ByVal IsEvapcondStepsCommitted As Boolean = False)
-        ' Any exception raised below, including the one rethrown after the notes insert, ends here
-        ' and never reaches the caller, so a failed step leaves whatever was already written or
-        ' cleared in place.
+        ' Any exception raised below, including the one rethrown after the notes insert, is passed
+        ' on to the caller, and a failed step leaves whatever was already written or cleared in
+        ' place.
         Try
             Dim varZero As Boolean = False
             Dim SH_RG As String = ""
@@ -511,7 +511,7 @@ Partial Public Class PerformanceData
             TransferDataToAccess(CoeffString, ChangedPerfConditions.Model, ChangedPerfConditions.ModelType)
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub

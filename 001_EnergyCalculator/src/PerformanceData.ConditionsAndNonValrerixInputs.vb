@@ -373,7 +373,7 @@ Partial Public Class PerformanceData
                     Case "E" : Return 500
                     Case "F" : Return 115
                     Case "G" : Return 230
-                    Case "I" : Return 220
+                    Case "I" : Return 208
                     Case "J" : Return 220
                     Case "Z" : Return 220
                     Case "K" : Return 200

@@ -39,8 +39,8 @@ Partial Public Class PerformanceData
         Dim nheaderLabel1, nheaderLabel2, nmischeaderLabel1, nmischeaderLabel2 As String
         Dim strAccy As String
         Dim strSQL As String
-        ' Any exception anywhere in this method ends up in the empty Catch at the bottom. The
-        ' method then returns with no error, and InitData and TransferDataToAccess are skipped.
+        ' Any exception anywhere in this method is passed on to the caller by the Catch at the
+        ' bottom, and InitData and TransferDataToAccess are skipped.
         Try
             ' The compressor's catalogue row joined with its rating fills InputData and UseTemplate.
             Dim daRating As New OleDbDataAdapter(New OleDbCommand("SELECT * FROM CompressorList INNER JOIN dbo_Rating ON CompressorList.FC_RatingRefNo = dbo_Rating.RT_RatingRefNo WHERE FC_RatingRefNo = ? AND FC_Model = ?", New OleDbConnection(clsCommonUtility.ConnectionStringRatings)))
@@ -564,8 +564,8 @@ Partial Public Class PerformanceData
                 rowsAffected = DataAccessLayer.clsDataAccessLayer.ExecuteNonQuery(clsCommonUtility.ConnectionStringReports, CommandType.Text, strSQL)
 
             Catch Exp As Exception
-                ' This rethrow reaches the outer Catch, which discards it. A failed insert
-                ' therefore ends the method silently without filling the table data.
+                ' This rethrow reaches the outer Catch, which passes it on. A failed insert
+                ' therefore ends the method without filling the table data.
                 Throw Exp
             End Try
 
@@ -581,6 +581,7 @@ Partial Public Class PerformanceData
 
 
         Catch e As Exception
+            Throw
         End Try
 
     End Sub

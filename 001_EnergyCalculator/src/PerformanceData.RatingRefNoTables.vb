@@ -9,8 +9,8 @@ Partial Public Class PerformanceData
 
 	''' <summary>
 	''' Builds one rating table: it sets superheat or return gas, subcooling and voltage, calls the
-	''' engine, then rewrites SampleRate1 and SampleRate1_Notes. Any exception ends the sub through
-	''' the outer Catch without telling the caller.
+	''' engine, then rewrites SampleRate1 and SampleRate1_Notes. Any exception is passed on to the
+	''' caller by the outer Catch.
 	''' </summary>
 	Public Sub CreateTablesWithRatingRefNo(ByVal PerfConditions As PerformanceConditions, Optional ByVal intEvapStep As Integer = 0, Optional ByVal intCondStep As Integer = 0, Optional ByVal strTempTeString As String = "", Optional ByVal strTempTcString As String = "", Optional ByVal IsEvapcondStepsCommitted As Boolean = False, Optional ByVal NewModel As Boolean = False)
 
@@ -608,6 +608,7 @@ Partial Public Class PerformanceData
 			InitData(TcString, strTCValue, TeTc)
 			TransferDataToAccess(TeTc, PerfConditions.Model, PerfConditions.ModelType)
 		Catch ex As Exception
+			Throw
 		End Try
 
 	End Sub

@@ -391,8 +391,8 @@ Partial Public Class clsCalcAEER
             ' Both branches give "E".
             Units = IIf(Unit = EnumUnit.IP, "E", "E")
             ' The performance library is switched to non-metric units and to the rack refrigerant
-            ' for the calculation. Both are restored before returning; an exception jumps to the
-            ' Catch and skips the restore.
+            ' for the calculation. Both are restored before returning, and by the Finally after an
+            ' exception.
             If (Unit = EnumUnit.SI) Then
                 objPerfDll.MetricUnits = False
             End If
@@ -471,6 +471,9 @@ Partial Public Class clsCalcAEER
         Catch ex As Exception
             ' Unlike the other load functions, a failure here returns "0" and not "--".
             Return "0"
+        Finally
+            objPerfDll.SetRefrigerant(strProjectDetailsRefrigerant)
+            If (Unit = EnumUnit.SI) Then objPerfDll.MetricUnits = True
         End Try
     End Function
     ''' <summary>

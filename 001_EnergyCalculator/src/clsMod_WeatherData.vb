@@ -121,7 +121,7 @@ Public Class clsMod_WeatherData
             Dim Tempy As String
             ReadFilename(StationNumber)
             ' With no matching file, FileName is "" and ReadTextVal returns Nothing, so the Split
-            ' throws and GetAER ends early.
+            ' throws and the error reaches the caller.
             Tempy = ReadTextVal(FileName)
             sBuffer = Tempy.Split(",")
 
@@ -235,13 +235,14 @@ Public Class clsMod_WeatherData
                 s += 7
                 i += 1
             Loop Until i > 8759
-            ' WeatherData is Nothing from here on, so a later GetAER on the same instance stops at
+            ' WeatherData is Nothing from here on, so a later GetAER on the same instance throws at
             ' its first record. Buckets are never cleared, so counts from repeated calls add up.
             WeatherData = Nothing
             sBuffer = Nothing
 
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub

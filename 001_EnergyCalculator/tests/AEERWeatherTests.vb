@@ -137,6 +137,8 @@ Public Class AEERWeatherTests
             File.Delete(Path.Combine(strFolder, "99001.aer"))
             If blnNewFolder Then Directory.Delete(strFolder)
         End Try
+        ' A station without a file is reported to the caller.
+        Assert.ThrowsAny(Of Exception)(Sub() Call New clsMod_WeatherData().GetAER("99002"))
         Assert.Equal(8760, clsMod_WeatherData.TotalHours)
         Assert.Equal(122.5F, clsMod_WeatherData.MaxTemperature)
         Assert.Equal(244, objWeather.BucketData(1))       ' -55 F..-50 F

@@ -140,6 +140,13 @@ Public Class RatingTableTests
         Call New PerformanceData().CreateTables_NonValrerix(New PerformanceData.PerformanceConditions With {.Model = "D3M-0500-TFD", .RatingRefNo = "RR20101",
             .SuctionCondition = PerformanceData.enumSuctionCondition.ConstantReturnGas}, NewModel:=True)
         Assert.Equal(Poly(Rating("D3M-0500-TFD"), "C"c, 20, 120), Val(Reports("SELECT * FROM SampleRate1 WHERE TableEnvTe = 20 AND TableEnvTc = 120").Rows(0)("Capacity").ToString.Replace(",", "")), 500.0)
+
+        ' A model that the ratings do not hold is reported to the caller by each builder.
+        Dim conNone As New PerformanceData.PerformanceConditions With {.Model = "NONE", .RatingRefNo = "RR0"}
+        PerformanceData.ChangedPerfConditions = New PerformanceData.ChangedPerformanceConditions With {.Model = "NONE", .RatingRefNo = "RR0"}
+        Assert.ThrowsAny(Of Exception)(Sub() Call New PerformanceData().CreateTablesWithRatingRefNo(conNone))
+        Assert.ThrowsAny(Of Exception)(Sub() Call New PerformanceData().CreateTablesWithRatingRefNoForChangedSettings(PerformanceData.ChangedPerfConditions))
+        Assert.ThrowsAny(Of Exception)(Sub() Call New PerformanceData().CreateTables_NonValrerix(conNone))
     End Sub
 
     <Fact>
@@ -211,6 +218,7 @@ Public Class RatingTableTests
         Assert.Equal("Error-3-60", objPerf.GetVolts("LT", , , dtRating))
         Assert.Equal(460, objPerf.GetVoltageValue("TFD", "60", "Z"))
         Assert.Equal(380, objPerf.GetVoltageValue("TFD", "50", "Z"))
+        Assert.Equal(208, objPerf.GetVoltageValue("TFI", "50", "Z"))
         Assert.Equal(-1, objPerf.GetVoltageValue("TFD", "60.0", "Z"))
     End Sub
 

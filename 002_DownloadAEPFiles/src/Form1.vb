@@ -39,22 +39,23 @@ Public Class Form1
         ProgressBar1.Value = Integer.Parse(Math.Truncate(percentage).ToString())
         strpercentage = ProgressBar1.Value
         lblpercentage.Text = strpercentage & "% Completed"
-        If strpercentage = "100" Then
-            ProgressBar1.Value = 100
-            lblpercentage.Text = "100% Completed"
-            UnzipFile(strInstalledpathAEP, Application.StartupPath + "\CommonFiles\")
-            System.Threading.Thread.Sleep(4000)
-            DeleteZipfiles()
-            AebDB_Correction()
-            End
-        Else
-            Exit Sub
-        End If
+    End Sub
 
+    ' The archive is unpacked once, after the download has finished and the file is closed.
+    Private Sub client_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing OrElse e.Cancelled Then Exit Sub
+        ProgressBar1.Value = 100
+        lblpercentage.Text = "100% Completed"
+        UnzipFile(strInstalledpathAEP, Application.StartupPath + "\CommonFiles\")
+        System.Threading.Thread.Sleep(4000)
+        DeleteZipfiles()
+        AebDB_Correction()
+        End
     End Sub
     Sub DownloadFiles()
         Try
             AddHandler client.DownloadProgressChanged, AddressOf client_ProgressChanged
+            AddHandler client.DownloadFileCompleted, AddressOf client_DownloadFileCompleted
             client.DownloadFileAsync(URIAEP, strInstalledpathAEP)
         Catch ex As Exception
             Me.Close()

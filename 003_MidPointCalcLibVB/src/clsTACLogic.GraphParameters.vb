@@ -345,8 +345,8 @@ Partial Public Class clsTACLogic
             ' even, so 2.5 becomes 2.
             strGraphPar = Round(annualNetPower, 0) & "~:~" & Round(co2TotalLeakage, 0) & "~:~" & Round(co2Power, 0) & "~:~" & Round(Peak, 0)
 
-            ' Lists grow by Add and are read by index, so each call needs them emptied here. The
-            ' early exit and the Catch path do not reach this line.
+            ' Lists grow by Add and are read by index, so each call needs them emptied here and in
+            ' the Catch. The early exit comes before any list is filled.
             ClearAllLists()
             Return strGraphPar
 
@@ -593,6 +593,7 @@ Partial Public Class clsTACLogic
 
         Catch ex As Exception
             ex.ToString()
+            ClearAllLists()
         End Try
 
     End Function

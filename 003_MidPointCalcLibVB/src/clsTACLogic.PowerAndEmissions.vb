@@ -478,12 +478,20 @@ Partial Public Class clsTACLogic
 
     Private Sub ClearAllLists()
         Try
-            ' This must run before strAppTempType is reset below. For any other type these three
-            ' lists keep their contents.
+            ' This must run before strAppTempType is reset below. For any other type these lists
+            ' keep their contents, as the MT pass reads what the LT pass before it left.
             If (strAppTempType.ToLower = "mt") Then
                 lstDesiredSCForLT.Clear()
                 lstAdjustedMassFlowLT.Clear()
                 lstEvapCapacityLT.Clear()
+                lsth4a_Booster.Clear()
+                lsthESH_Booster.Clear()
+                lstMeLT_Booster.Clear()
+                lstMTh2_Booster.Clear()
+                lstMTh2a_Booster.Clear()
+                lstMTh3_Booster.Clear()
+                lstMTGasCooler_Booster.Clear()
+                lstT2a_Booster.Clear()
             End If
             strCountry = ""
             strCity = ""

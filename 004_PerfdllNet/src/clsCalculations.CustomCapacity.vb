@@ -422,9 +422,11 @@ Partial Public Class clsCalculations
             ' OA-2053 - End
 
             If strProductType.ToLower() = "h" And (Model.ToLower().StartsWith("cr") Or Model.ToLower().StartsWith("cs") Or Model.ToLower().StartsWith("cf") Or Model.ToLower().StartsWith("cp")) Then
-                ' This return comes before the unit conversions below, so this path receives the
-                ' mass flow as passed and answers in F.
+                ' This return comes before the unit conversions below, so a metric mass flow is
+                ' turned into lb/h here and the answer into whole degrees C, as they do.
+                If blnIsMetricForDischargeTemp Then dblRefrigerantMassFlowRate = Math.Round(objclsRefrigProps.Cnvrt(dblRefrigerantMassFlowRate, If(MFUnitsForDischargeTemp.ToLower().Contains("kg/hr"), "KGHtoLBH", "GStoLBH")), 0)
                 strResult = CalcDischargeTemp_Hermetic(strRefrigerant, dblEvapTemp, dblCondTemp, dblRG, dblRefrigerantMassFlowRate, intPower)
+                If blnIsMetricForDischargeTemp Then strResult = FormatNumber(Math.Round(objclsRefrigProps.Cnvrt(CDbl(strResult), "FtoC"), 0), 1)
 
                 Return strResult
             End If

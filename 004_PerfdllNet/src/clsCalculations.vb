@@ -542,7 +542,8 @@ Partial Public Class clsCalculations
         Dim tmpVLN As String
 
         ' Only the first three characters of the code are inspected. A third character of K, N, 8
-        ' or L selects the fixed table below. Any other code goes through the voltage lookup.
+        ' or L selects the fixed table below, where a code it does not list leaves the amps
+        ' unscaled. Any other code goes through the voltage lookup.
         CutVoltageType = Microsoft.VisualBasic.Left(UseVoltCode, 3)
         If Microsoft.VisualBasic.Right(CutVoltageType, 1) = "K" Or Microsoft.VisualBasic.Right(CutVoltageType, 1) = "N" Or Microsoft.VisualBasic.Right(CutVoltageType, 1) = "8" Or Microsoft.VisualBasic.Right(CutVoltageType, 1) = "L" Then
                 '208/230-3-60
@@ -639,7 +640,8 @@ Partial Public Class clsCalculations
                         DetermineAmpFactor_ = TestedVoltage / 460
                     Case "EWL    460-1-50"
                         DetermineAmpFactor_ = TestedVoltage / 460
-
+                    Case Else
+                        DetermineAmpFactor_ = 1
                 End Select
         Else
                 tmpVolt = objclsTemplates.DetermineVoltageValue_(CutVoltageType, CStr(Freq), CStr(Phase), ProdType)

@@ -1099,7 +1099,7 @@ strReturn:
         Dim temp_LiqTemp As Double
         ' MetricUnits is switched off so that LiquidTemp, Enthalpy_L_, P_Dew_ and T_pe work in °F
         ' and US units inside the iteration. The saved value is restored before the result is
-        ' converted back.
+        ' converted back, or by the Catch after an error.
         blnMetric = MetricUnits
         If MetricUnits = True Then
             MetricUnits = False
@@ -1149,6 +1149,7 @@ strReturn:
             ' Result format: "evap dew|cond dew", each rounded to one decimal.
             CalcDewPtCondEvapTemp = Math.Round(temp_TeDew, 1) & "|" & Math.Round(dblDelta, 1)
         Catch ex As Exception
+            If blnMetric = True Then MetricUnits = True
         End Try
     End Function
 
@@ -1234,6 +1235,7 @@ strReturn:
             ' Result format: "evap midpoint|cond midpoint".
             CalcMidPtCondEvapTemp = dblMidPtEvapTemp & "|" & dblTcMeanBubble
         Catch ex As Exception
+            If blnMetric = True Then MetricUnits = True
         End Try
     End Function
     Public Function CalcDischargeTemp(ByVal strRefrigerant As String, ByVal dblEvapTemp As Double, ByVal dblCondTemp As Double, ByVal dblRG As Double, ByVal dblSubcooling As Double, ByVal dblRefrigerantMassFlowRate As Double, ByVal intCapacity As Integer, ByVal intPower As Integer, ByVal strProductType As String, ByVal dblAmbientTemp As String, ByVal strAppCode As String, ByVal Model As String, Optional ByVal IsEVI As Boolean = False, Optional ByVal dblSET As Double = 0, Optional ByVal dblCondenserExitSubcooling As Double = 0, Optional ByVal dblInjectionFlowRate As Double = 0, Optional ByVal dblInjectionPressure As Double = 0) As String

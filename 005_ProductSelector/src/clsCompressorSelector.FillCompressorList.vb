@@ -9,8 +9,8 @@ Partial Public Class clsCompressorSelector
     ''' <summary>
     ''' Builds one display row from the matched compressor at mintRecordCounter and the
     ''' search-result row. It adds that row to a schema copy of _dtCompressorList, reports progress
-    ''' with the row as user state, and returns the copy. Any exception is swallowed. If it occurs
-    ''' before the row is added, the returned table is empty.
+    ''' with the row as user state, and returns the copy. Any exception is passed on to the
+    ''' caller.
     ''' </summary>
     Private Function FillCompressorListTable(mintRecordCounter As Integer, mdrRowFromSearchResults As DataRow) As DataTable
         Dim drNewRow As DataRow
@@ -25,7 +25,7 @@ Partial Public Class clsCompressorSelector
 
         Try
             ' mintRecordCounter must be a valid index into _structCompressorList. An out-of-range
-            ' index throws into the empty Catch, and the empty clone is returned.
+            ' index throws, and the error is passed on to the caller.
             drNewRow("FC_Model") = _structCompressorList(mintRecordCounter).CompressorModelNo
             drNewRow("FC_Refrigerant") = _structCompressorList(mintRecordCounter).CompressorRefrigerant.RefrigerantName
             drNewRow("FC_Frequency") = _structCompressorList(mintRecordCounter).CompressorFrequency
@@ -52,8 +52,8 @@ Partial Public Class clsCompressorSelector
 
             drNewRow("RT_ConstSuperHeat") = mdrRowFromSearchResults("RT_ConstSuperHeat")
             ' The If operator evaluates only the chosen argument, so CDbl and UnitConvert run only
-            ' when Unit is not SI. Then RT_SuperHeat must hold a value that CDbl accepts. Otherwise the exception lands
-            ' in the empty Catch and this whole row is dropped. The same applies to
+            ' when Unit is not SI. Then RT_SuperHeat must hold a value that CDbl accepts. Otherwise the exception is
+            ' passed on to the caller. The same applies to
             ' RT_ReturnGasTemp, RT_Ambient and RT_Subcool below.
             drNewRow("RT_SuperHeat") = If(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_SuperHeat"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_SuperHeat")), UConversion.Temperature_dTR, EnumUnit.SI))
             drNewRow("RT_ReturnGasTemp") = If(Unit = EnumUnit.SI, mdrRowFromSearchResults("RT_ReturnGasTemp"), CommonUtility.UnitConversion.UnitConvert(CDbl(mdrRowFromSearchResults("RT_ReturnGasTemp")), UConversion.Temperature_dTF, EnumUnit.SI))
@@ -467,7 +467,7 @@ Partial Public Class clsCompressorSelector
             drNewRow("Modulated") = _structCompressorList(mintRecordCounter).ModulatedDisplay
             drNewRow("EconoSubcooling") = _structCompressorList(mintRecordCounter).EconoSubcooling
 
-            ' CDbl must accept HorsePower, or the row is dropped by the Catch. HP_Sort keeps the
+            ' CDbl must accept HorsePower, or the exception is passed on. HP_Sort keeps the
             ' raw value, including 0, while HorsePower shows "NA".
             If CDbl(_structCompressorList(mintRecordCounter).HorsePower) = 0 Then
                 drNewRow("HorsePower") = "NA"
@@ -503,18 +503,17 @@ Partial Public Class clsCompressorSelector
 
             ' This uses the _recordCounter field, not the mintRecordCounter argument. VB "/" is
             ' floating division and CInt rounds half to even. For example, 37 * 100 / 200 = 18.5
-            ' gives 18. If _totalRecords is 0, the result is NaN or Infinity and CInt throws. The
-            ' Catch swallows that, so the row is already added and returned but no progress is
-            ' reported.
+            ' gives 18. If _totalRecords is 0, the result is NaN or Infinity and CInt throws, and
+            ' the error is passed on after the row was added.
             progress = CInt(_recordCounter * 100 / _totalRecords)
 
             Worker.ReportProgress(progress, drNewRow)
 
         Catch ex As Exception
+            Throw
         End Try
 
-        ' The result is empty if an exception occurred before the row was added. Otherwise it
-        ' holds exactly the new row.
+        ' The result holds exactly the new row.
         Return dtCloneTable
     End Function
 #End Region

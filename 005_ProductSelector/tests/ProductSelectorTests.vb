@@ -89,6 +89,9 @@ Public Class ProductSelectorTests
         ' Capacity grows with displacement (480 and 680 cfh).
         Dim dblRatio As Double = CDbl(colRows(1)("RatedCapacity")) / CDbl(colRows(0)("RatedCapacity"))
         Assert.InRange(dblRatio, 1.3, 1.55)
+        ' A row that can't be shown is reported to the caller, not dropped.
+        objSelector.FilteredResults.Rows(0)("RT_SuperHeat") = DBNull.Value
+        Assert.ThrowsAny(Of Exception)(Sub() objSelector.FilterSearchResults_SearchByModel(objSelector.FilteredResults))
     End Sub
 
     <Fact>
