@@ -6,7 +6,7 @@ Partial Public Class PerformanceData
     ''' Parses one comma-separated rating record into the shared InputData and CC, picks a report
     ''' template and loads the envelope limits. Fields are read by fixed position, so a record needs
     ''' at least 90 fields (0 to 89) and at most 101, the size of Data. Any conversion or index
-    ''' failure goes to the Catch, which logs it and returns with InputData only partly updated.
+    ''' failure goes to the Catch, which logs it and passes it on to the caller.
     ''' </summary>
     Private Sub Performance_FromCPIDRate(ByVal strCommand As String)
         Try
@@ -316,6 +316,7 @@ Partial Public Class PerformanceData
 
         Catch ex As Exception
             ErrorManager.clsErrorHandler.LogError(ex)
+            Throw
         End Try
     End Sub
 

@@ -239,6 +239,7 @@ Partial Public Class clsCalcAEER
             Dim intTempC As Integer = 0
             Dim intTempI As Integer = 0
             Dim dtRatings As New DataTable
+            Array.Clear(CC, 0, CC.Length)
             ' Quotes in the rating number are doubled so the value stays inside the SQL string
             ' literal.
             dtRatings = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text, "Select * from dbo_RatingVapor where RV_RatingRefNo='" & Replace(RatingRefNo, "'", "''") & "'")

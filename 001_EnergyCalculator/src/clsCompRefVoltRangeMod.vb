@@ -605,8 +605,8 @@ Public Class clsCompRefVoltRangeMod
                 InputSystem.UseVoltCode = "TA5    230-3-60"
             End If
 
-            ' CC is a field, so it keeps its values from earlier calls unless
-            ' GetVaporInjectionCoefficients finds a row. With CC(0) to CC(9) holding 1 to 10 this
+            ' CC is a field. GetVaporInjectionCoefficients empties it and refills it only when it
+            ' finds a row. With CC(0) to CC(9) holding 1 to 10 this
             ' builds "|1|2|3|4|5|6|7|8|9|10|". Empty or Nothing entries add just "|".
             Dim CoeFList As String = "|"
             For I As Integer = 0 To 9
@@ -787,9 +787,8 @@ Public Class clsCompRefVoltRangeMod
             dtTempRestrict = New DataTable
 
             InputSystem.Application = Applicationtemp
-            ' If no row matches, indexing (0) throws and the handler below swallows it.
-            ' InputSystem then keeps only Application from this call, and everything else stays
-            ' from the previous one.
+            ' If no row matches, indexing (0) throws and the handler below passes it on to the
+            ' caller.
             TempRow = dtModulation.Select("FC_RatingRefNo = '" & RatingRefNoTemp & "'")(0)
             InputSystem.Model = TempRow("fc_Model")
 
@@ -943,7 +942,7 @@ Public Class clsCompRefVoltRangeMod
             InputSystem.CFH = TempRow("FC_CFH")
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -958,7 +957,9 @@ Public Class clsCompRefVoltRangeMod
             ci_count = 0
             cc_count = 0
             odt = DataAccessLayer.clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text, "Select * from dbo_RatingVapor where RV_RatingRefNo='" & Replace(RatingRefNo, "'", "''") & "'")
-            ' With no row, CC, CI and EconBaseRRNo keep their values from an earlier rating.
+            ' With no row, CC is left empty, and CI and EconBaseRRNo keep their values from an
+            ' earlier rating.
+            Array.Clear(CC, 0, CC.Length)
             If odt.Rows.Count > 0 Then
                 For Each vdata As DataColumn In odt.Columns
                     dataChk = vdata.ColumnName

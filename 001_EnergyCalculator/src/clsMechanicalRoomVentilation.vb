@@ -347,11 +347,9 @@ Public Class clsMechanicalRoomVentilation
                     Else
                         clsCommonUtility.objPerfDll.UseNewSITEquation = False
                     End If
-                    ' CC is a class field. GetVaporInjectionCoefficients writes it only when a
-                    ' dbo_RatingVapor row exists and never clears it, so a rating without a row
-                    ' reuses the previous rating's values. This fixed set is used only when
-                    ' nothing has been loaded on this instance. In that case the joined string is
-                    ' exactly eleven pipes.
+                    ' CC is a class field. GetVaporInjectionCoefficients empties it and refills it
+                    ' only when a dbo_RatingVapor row exists. This fixed set is used for a rating
+                    ' without that row. In that case the joined string is exactly eleven pipes.
                     If strVaporInjectionCoefficientsC6toC10 = "|||||||||||" Then
                         strVaporInjectionCoefficientsC6toC10 = "|129.4159195|1.617544326|-3.216978152|0.011476326|-0.012565001|0.031184344|-1.08035E-05|-0.000135449|3.84099E-05|-8.67616E-05|"
                         If blnForceEnglish Then
@@ -429,8 +427,7 @@ Public Class clsMechanicalRoomVentilation
     End Function
     ''' <summary>
     ''' Fills InputSystem from dbo_rating. Any exception, such as no matching row or a model shorter
-    ''' than three characters, is swallowed. InputSystem then keeps the earlier rating's values
-    ''' except Application, which is already set.
+    ''' than three characters, is passed on to the caller.
     ''' </summary>
     Public Sub FillResultBoxData(ByVal RatingRefNoTemp As String, ByVal Applicationtemp As String, Optional ByVal blnForceEnglishUnit As Boolean = False)
         Try
@@ -539,7 +536,7 @@ Public Class clsMechanicalRoomVentilation
                 InputSystem.CFH = GetCFH(InputSystem.RatingRefNo)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     Private Sub GetVaporInjectionCoefficients(ByVal RatingRefNo As String)
@@ -547,6 +544,7 @@ Public Class clsMechanicalRoomVentilation
             Dim dtVaporInjectionCoefficients As New DataTable, ConvertedColumnName As String
             Dim C_Count, I_Count As Integer
             C_Count = 0 : I_Count = 0
+            Array.Clear(CC, 0, CC.Length)
             dtVaporInjectionCoefficients = clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringRatings, CommandType.Text, "Select * from dbo_RatingVapor where RV_RatingRefNo='" & Replace(RatingRefNo, "'", "''") & "'")
             If dtVaporInjectionCoefficients.Rows.Count > 0 Then
                 Dim dr As DataColumn

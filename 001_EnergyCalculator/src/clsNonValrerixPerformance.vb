@@ -203,8 +203,7 @@ Public Class clsNonValrerixPerformance
                 End If
             End If
 
-            ' This reads back the "TFD" code written by FillResultBoxData; when that method
-            ' returns early, the code from the previous model stays in place.
+            ' This reads back the "TFD" code written by FillResultBoxData for this model.
             Dim voltCode As String = InputSystem.UseVoltCode
 
             If voltCode Is Nothing Then
@@ -351,11 +350,9 @@ Public Class clsNonValrerixPerformance
             Else
                 InputSystem.EnvRestrictFlag = True
             End If
-            ' LV with product type B returns here, so CFH and UseVoltCode are not set and dt is
-            ' not disposed.
-            If InputSystem.Application = "LV" And InputSystem.ProdType = "B" Then Return
-
-            InputSystem.CFH = GetCFH(InputSystem.RatingRefNo)
+            ' LV with product type B skips only the CFH lookup and keeps any earlier CFH, as the
+            ' other rating classes do.
+            If Not (InputSystem.Application = "LV" And InputSystem.ProdType = "B") Then InputSystem.CFH = GetCFH(InputSystem.RatingRefNo)
             ' For a model ending "TFD" this is "TFD    460-3-60     ", four spaces before the voltage
             ' and five after.
             Dim voltCode As String = InputSystem.TestedVolts.ToString & "-" & InputSystem.Phase.ToString & "-" & InputSystem.Frequency.ToString

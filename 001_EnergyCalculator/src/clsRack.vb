@@ -493,15 +493,18 @@ Public Class clsRack
         If CommonUtility.clsCommonUtility.CompManufacture.ToLower.Contains("user") Then
             For i = 1 To NumberOfCompressors
                 j = i
-                Compressors(i).CalcCapacity_NonValrerix(EvapTemp, CondTemp, j)
-                Compressors(i).CalcPower_NonValrerix(EvapTemp, CondTemp, j)
-                Compressors(i).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, j)
-                Compressors(i).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, j)
-                ' Mass flow and subcooling are summed from index 0 for every compressor, whatever
-                ' combination is later chosen.
-                CommonUtility.clsCommonUtility.ModTotalMassFlowRateatEachBin = CommonUtility.clsCommonUtility.ModTotalMassFlowRateatEachBin + Compressors(i).MassFlowRate(0)
+                ' A model the loaded table does not hold is skipped, as in the branch below.
+                If Not Compressors(i) Is Nothing Then
+                    Compressors(i).CalcCapacity_NonValrerix(EvapTemp, CondTemp, j)
+                    Compressors(i).CalcPower_NonValrerix(EvapTemp, CondTemp, j)
+                    Compressors(i).CalcMassFlowRate_NonValrerix(EvapTemp, CondTemp, j)
+                    Compressors(i).CalcEconoSubcooling_NonValrerix(EvapTemp, CondTemp, j)
+                    ' Mass flow and subcooling are summed from index 0 for every compressor, whatever
+                    ' combination is later chosen.
+                    CommonUtility.clsCommonUtility.ModTotalMassFlowRateatEachBin = CommonUtility.clsCommonUtility.ModTotalMassFlowRateatEachBin + Compressors(i).MassFlowRate(0)
 
-                CommonUtility.clsCommonUtility.TotalAutomaticSubcooling = CommonUtility.clsCommonUtility.TotalAutomaticSubcooling + Compressors(i).EconoSubcooling(0)
+                    CommonUtility.clsCommonUtility.TotalAutomaticSubcooling = CommonUtility.clsCommonUtility.TotalAutomaticSubcooling + Compressors(i).EconoSubcooling(0)
+                End If
             Next i
         Else
             For i = 1 To NumberOfCompressors

@@ -69,6 +69,8 @@ Public Class HeatRejectionVentilationDischargeTests
         Dim intPower As Integer = objVent.CalculatePower(20, 110, "RR10101")
         Assert.InRange(intPower, 2000, 2400)
         Assert.Equal(intPower, CDbl(objVent.GetCapacity_Power_EER(20, 110, "RR10101", "R-404A", True)), 10.0)
+        ' A rating number with no rating row gives no result, not the previous rating's.
+        Assert.Null(objVent.GetCapacity_Power_EER(20, 110, "RR0", "R-404A", True))
 
         Dim dblRoomHeat As Double = intPower * RoomHeatFraction(110) * 3.413   ' Btu/h
         Dim intForced10 As Integer = objVent.CalculateForcedConvectionMethod(20, 110, "RR10101", 95, 85)

@@ -57,6 +57,10 @@ Public Class RackTests
         Assert.Equal(dblCap26, objCPID.CalcCapacity("ZQ26M", "404A", "TFD", "MT", 1, 20, 120, "RR10101", "MT", dtModulation, Nothing, Nothing, Nothing), 100.0)
         ' Both together when the load exceeds either.
         Assert.Equal(dblCap26 + dblCap38, objRack.FindCombo(30000, 95, 0, "1")(21), 200.0)
+        ' A rating that the modulation table lacks is rated from its own coefficients, not from the previous rating.
+        Dim dtOnly26 As DataTable = dtModulation.Clone()
+        dtOnly26.ImportRow(dtModulation.Rows(0))
+        Assert.Equal(dblCap38, objCPID.CalcCapacity("ZQ26M", "404A", "TFD", "MT", 1, 20, 120, "RR10102", "MT", dtOnly26, Nothing, Nothing, Nothing), 100.0)
     End Sub
 
     <Fact>
@@ -83,6 +87,10 @@ Public Class RackTests
         Dim dblCapMT As Double = RatingTableTests.Poly(dtUser, "C"c, 20, 120)
         Dim dblCapLT As Double = RatingTableTests.Poly(clsDataAccessLayer.GetDatatable(clsCommonUtility.ConnectionStringReports, CommandType.Text, "SELECT * FROM NonValrerixRating WHERE rt_Model = 'UC-LT15-TFD'"), "C"c, 20, 120)
         Assert.Equal(dblCapMT + dblCapLT, objRack.FindCombo(dblCapMT * 1.2, 95, 0, "1")(21), 100.0)
+        Assert.Equal(dblCapMT, objRack.Compressor(1).Capacity(), 100.0)
+        ' A user model the table does not hold is left out.
+        objRack.UploadComps(objCPID, {"", "UC-MT30-TFD", "UC-XX99-TFD"}, 2)
+        objRack.CalcCap_Power(20, 120, "R-404A", "MT", "TFD", 65, 15, dtUser, Nothing, Nothing, Nothing)
         Assert.Equal(dblCapMT, objRack.Compressor(1).Capacity(), 100.0)
     End Sub
 

@@ -35,6 +35,8 @@ Public Class Form1
         Dim strpercentage As String
         Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
         Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+        ' A server that sends no length gives no percentage; the completed handler shows 100%.
+        If totalBytes <= 0 Then Exit Sub
         Dim percentage As Double = bytesIn / totalBytes * 100
         ProgressBar1.Value = Integer.Parse(Math.Truncate(percentage).ToString())
         strpercentage = ProgressBar1.Value

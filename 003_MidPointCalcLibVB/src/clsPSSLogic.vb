@@ -655,7 +655,7 @@ Public Class clsPSSLogic
     ''' <summary>
     ''' Runs the LT pass and then the MT pass on this instance, and returns six "label:value" pairs
     ''' joined by "|". It returns Nothing if units is not "e" or "s" (in any casing), or if either
-    ''' step throws.
+    ''' step fails and gives Nothing.
     ''' </summary>
     Public Function PerformTACCalculations_PSS(ByVal BaseInputs As String, ByVal LTCoefficientsData() As String, ByVal MTCoefficientsData() As String, ByVal MT_DefaultCoefficientsData() As String, ByVal BinHrs() As String, ByVal units As String) As String
         Dim strMsgArr(2) As String
@@ -671,6 +671,7 @@ Public Class clsPSSLogic
             ' lstMeLT_Booster that the LT pass left behind.
             strMsgArr(0) = GetBaseAnnualPowerLT_PSS(BaseInputs, LTCoefficientsData, BinHrs)
             strMsgArr(1) = GetBaseAnnualPowerMT_PSS(BaseInputs, MTCoefficientsData, MT_DefaultCoefficientsData, BinHrs)
+            If strMsgArr(0) Is Nothing Or strMsgArr(1) Is Nothing Then Return Nothing
             ' tmpLTLoaded comes from the LT pass and the other values from the MT pass. Numbers
             ' are formatted with the current culture.
             strBaseOutput = "Optimal Gas Cooler P:" & dblOptimumPressure & "|MT RG Calculated:" & tmpNewRG & "|MT SH @ Compressor:" & tmpMTSuperheat & "|Sub Crit SH @ Compressor:" & tmpSubCriticalSH & "|% Loaded MT:" & tmpTransLoaded & "|% Loaded LT:" & tmpLTLoaded
@@ -1042,6 +1043,14 @@ Public Class clsPSSLogic
             If strAppTempType.ToLower() = "lt" Then
                 lstIntMidPtCondTemp.Clear()
                 lstIntBinHours.Clear()
+                ' A run starts with its LT pass, so the per-bin lists an earlier run left for its
+                ' MT pass are emptied here too.
+                lsth4a_Booster.Clear()
+                lsthESH_Booster.Clear()
+                lstMeLT_Booster.Clear()
+                lstMTh2_Booster.Clear()
+                lstMTh2a_Booster.Clear()
+                lstMTGasCooler_Booster.Clear()
                 ' Row 0 holds the bin mid-point temperatures and row 1 the hours. Both are
                 ' pipe-separated and converted with CInt, which rounds halves to even. Row 1 needs
                 ' at least as many fields as row 0. Only the LT pass refills these lists; the MT

@@ -86,7 +86,7 @@ Error_Handler:
         ' returns about 0.01335 ft3/lb.
         Dl = Dl * wm
         If ierr <> 0 Then
-            Dv = -999
+            Return -999
         End If
         Return Cnvrt(1 / Dl, "M3KGtoCUFTLB")
 

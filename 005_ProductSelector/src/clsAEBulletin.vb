@@ -183,7 +183,9 @@ Public Class clsAEBulletin
         Next
 
         ' All LIKE conditions test the same joined index row, so every keyword must appear within
-        ' one IndexText for its bulletin title to be returned.
+        ' one IndexText for its bulletin title to be returned. With no keyword at all the
+        ' condition is false, so no title is returned.
+        If sbSearch.Length = 0 Then sbSearch.Append("1 = 0")
         strSQL = "SELECT DISTINCT ABT.BulletinTitle FROM AEBulletinTitle AS ABT,AEBulletinIndex AS ABI WHERE (" & sbSearch.ToString & ") AND ABT.BulletinNo = ABI.BulletinNo"
         Me._dtTopicsByKeyWords = GetDatatable(ConnectionStringCPSEC, CommandType.Text, strSQL)
 

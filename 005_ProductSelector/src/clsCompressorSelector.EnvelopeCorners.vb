@@ -122,15 +122,14 @@ Partial Public Class clsCompressorSelector
 
     ''' <summary>
     ''' Sets AutomaticSubcooling from the bubble point and the injection limit siTemp. Some branches
-    ''' leave it unchanged, and any exception is swallowed, which also leaves the earlier value in
-    ''' place.
+    ''' leave it unchanged. Any exception is passed on to the caller.
     ''' </summary>
     Private Sub SetAutomaticSubcoolingValue(ByVal Perf As EnergyCalculator.PerformanceData, ByVal ReturnValues_7 As String, ByVal ReturnValues_16 As String, ByVal Refrigerant As String, ByVal units As String)
         Try
             Dim bubblePointTemp As Double = 0
             Dim siTemp As Double = 0
             ' The string is converted to Double for this comparison. A negative value becomes "0",
-            ' and a non-numeric value throws and ends the method.
+            ' and a non-numeric value throws to the caller.
             If ReturnValues_16 < 0 Then
                 ReturnValues_16 = 0
             End If
@@ -240,7 +239,7 @@ Partial Public Class clsCompressorSelector
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 #End Region

@@ -133,11 +133,10 @@ Partial Public Class clsCompressorSelector
                     End If
 
                 Else
-                    ' When the lookup returns no rows, the code still goes on to the library
-                    ' lookup below with the blank defaults and zero ratings, so this value is
-                    ' replaced by whatever that lookup returns.
+                    ' When the lookup returns no rows, there is no refrigerant to pass to the
+                    ' library lookup below, so the template is left as not available.
                     _strCompressorTemplate = strNA
-
+                    Exit Sub
                 End If
 
                 ' Convert.ToString turns a DBNull voltage code into "", so an empty approved-codes

@@ -99,6 +99,9 @@ Public Class ProductSelectorTests
         Dim objSelector As clsCompressorSelector = NewSelector("all", "", 0)
         objSelector.GetTemplate("PS90106", "", "N", "NA", 1)
         Assert.Equal("ZQ_LT_404A", objSelector.CompressorTemplate)
+        ' A reference number with no rating row leaves the template not available.
+        objSelector.GetTemplate("NONE", "", "N", "NA", 1)
+        Assert.Equal("NA", objSelector.CompressorTemplate)
 
         objSelector.CompleteSearch()
         objSelector.GetTemplate(objSelector.FilteredResults.Rows(0), "", "N", "NA", 2)
@@ -168,6 +171,8 @@ Public Class ProductSelectorTests
         Assert.Equal("Discharge temperature limits of medium temperature systems", objBulletin.SearchTopicsByKeyWords("medium,discharge").Rows(0)("BulletinTitle"))
         ' A leading empty piece no longer opens the condition with AND.
         Assert.Equal("Suction line superheat and liquid floodback", objBulletin.SearchTopicsByKeyWords(",superheat").Rows(0)("BulletinTitle"))
+        ' No keyword at all finds no title.
+        Assert.Equal(0, objBulletin.SearchTopicsByKeyWords(",").Rows.Count)
     End Sub
 
     <Fact>

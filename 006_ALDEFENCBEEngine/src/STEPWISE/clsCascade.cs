@@ -196,22 +196,22 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                 if(InputCascade.VChannelOption==VChannelOptionType.VaryFlowFractions)
                     LMTDEngine.AnnularTubeML1(HTCLM1, wall.WallProp.Thickness, wall.WallProp.ThermalConductivity, wall.WallProp.SlitResistance, fluidprimary.MassFlow/MassFlux[i],true);
 
-                // Both halves of channel item 0 get row 0 (the secondary-side value) scaled by the
-                // primary ChargeFactor / 2. Item 1 gets row 1 scaled by the secondary factor. Each
+                // Both halves of channel item 0 get row 0 (the secondary-side value) scaled back by
+                // the secondary ChargeFactor / 2. Item 1 gets row 1 scaled by the primary factor. Each
                 // half carries half the step's coefficient.
-                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[0].Alpha = HTCLM1[0, 1] * fluidprimary.ChargeFactor / 2.0;
-                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[1].Alpha = HTCLM1[0, 1] * fluidprimary.ChargeFactor / 2.0;
-                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[0].Alpha = HTCLM1[1, 1] * fluidsecondary.ChargeFactor / 2.0;
-                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[1].Alpha = HTCLM1[1, 1] * fluidsecondary.ChargeFactor / 2.0;
+                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[0].Alpha = HTCLM1[0, 1] * fluidsecondary.ChargeFactor / 2.0;
+                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[1].Alpha = HTCLM1[0, 1] * fluidsecondary.ChargeFactor / 2.0;
+                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[0].Alpha = HTCLM1[1, 1] * fluidprimary.ChargeFactor / 2.0;
+                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[1].Alpha = HTCLM1[1, 1] * fluidprimary.ChargeFactor / 2.0;
 
 
                 // The clean coefficient puts the half-channel coefficient in series with the wall:
                 // 1 / (1/h + Rw). For h = 1000 and Rw = 0.0002 this gives 1 / (0.001 + 0.0002) ≈
                 // 833.
-                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[0].HTCClean = 1/(1 / (HTCLM1[0, 1] * fluidprimary.ChargeFactor / 2.0)  + WallResistance);
-                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[1].HTCClean = 1 / (1 / (HTCLM1[0, 1] * fluidprimary.ChargeFactor / 2.0) + WallResistance);
-                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[0].HTCClean = 1 / (1 / (HTCLM1[1, 1] * fluidsecondary.ChargeFactor / 2.0) + WallResistance);
-                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[1].HTCClean = 1 / (1 / (HTCLM1[1, 1] * fluidsecondary.ChargeFactor / 2.0) + WallResistance);
+                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[0].HTCClean = 1/(1 / (HTCLM1[0, 1] * fluidsecondary.ChargeFactor / 2.0)  + WallResistance);
+                Topology.ChannelSteps[i].ChannelItems[0].FluidElements[1].HTCClean = 1 / (1 / (HTCLM1[0, 1] * fluidsecondary.ChargeFactor / 2.0) + WallResistance);
+                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[0].HTCClean = 1 / (1 / (HTCLM1[1, 1] * fluidprimary.ChargeFactor / 2.0) + WallResistance);
+                Topology.ChannelSteps[i].ChannelItems[1].FluidElements[1].HTCClean = 1 / (1 / (HTCLM1[1, 1] * fluidprimary.ChargeFactor / 2.0) + WallResistance);
 
                 // The primary mass flow is stored here so that the next pass can form its flow
                 // fraction above.
