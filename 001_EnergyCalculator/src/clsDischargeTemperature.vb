@@ -301,8 +301,9 @@ Public Class clsDischargeTemperature
             End If
             Return Math.Round(UnitConversion.UnitConvert(dblMyLMTD, CommonUtility.UConversion.TemperatureToSI, 1), 1)
         Catch ex As Exception
-            ' No value is returned after the log, so a failure yields 0, the Double default.
+            ' The failure is logged and passed on, so that no 0 is taken for a temperature.
             LogError(ex)
+            Throw
         Finally
             If clsCommonUtility.Unit = CommonUtility.EnumUnit.SI Then clsCommonUtility.objPerfDll.MetricUnits = True
         End Try
@@ -364,8 +365,9 @@ Public Class clsDischargeTemperature
             End If
             Return Math.Round(UnitConversion.UnitConvert(TempDischarge, CommonUtility.UConversion.TemperatureToSI, 1), 1)
         Catch ex As Exception
-            ' A failure returns 0, the Double default.
+            ' The failure is logged and passed on, so that no 0 is taken for a temperature.
             LogError(ex)
+            Throw
         Finally
             If clsCommonUtility.Unit = CommonUtility.EnumUnit.SI Then clsCommonUtility.objPerfDll.MetricUnits = True
         End Try

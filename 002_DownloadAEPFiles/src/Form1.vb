@@ -48,7 +48,12 @@ Public Class Form1
         If e.Error IsNot Nothing OrElse e.Cancelled Then Exit Sub
         ProgressBar1.Value = 100
         lblpercentage.Text = "100% Completed"
-        UnzipFile(strInstalledpathAEP, Application.StartupPath + "\CommonFiles\")
+        ' An archive that can't be unpacked stays, and the database is left as it was.
+        Try
+            UnzipFile(strInstalledpathAEP, Application.StartupPath + "\CommonFiles\")
+        Catch ex As Exception
+            Exit Sub
+        End Try
         System.Threading.Thread.Sleep(4000)
         DeleteZipfiles()
         AebDB_Correction()
@@ -56,6 +61,7 @@ Public Class Form1
     End Sub
     Sub DownloadFiles()
         Try
+            client.Credentials = New NetworkCredential(UserName, Password)
             AddHandler client.DownloadProgressChanged, AddressOf client_ProgressChanged
             AddHandler client.DownloadFileCompleted, AddressOf client_DownloadFileCompleted
             client.DownloadFileAsync(URIAEP, strInstalledpathAEP)
@@ -83,7 +89,7 @@ Public Class Form1
 
         Catch ex As Exception
             Me.Close()
-            Exit Sub
+            Throw
         End Try
     End Sub
     Sub DeleteZipfiles()

@@ -25,7 +25,46 @@ Public Class Form1Tests
         End Using
         Assert.Equal("bulletin", File.ReadAllText(Path.Combine(strTarget, "AEB001.pdf")))
         Assert.False(File.Exists(Path.Combine(strRoot, "escaped.txt")))
+        ' An archive that can't be read is reported to the caller, which then keeps it and the database.
+        File.WriteAllText(strZip, "not an archive")
+        Using frm As New Form1()
+            Assert.ThrowsAny(Of Exception)(Sub() frm.UnzipFile(strZip, strTarget))
+        End Using
         Directory.Delete(strRoot, True)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadSendsTheUserNameAndPassword()
+        ' A local server that asks for Basic authentication stands in for the download server.
+        Dim tcpPort As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
+        tcpPort.Start()
+        Dim intPort As Integer = CType(tcpPort.LocalEndpoint, System.Net.IPEndPoint).Port
+        tcpPort.Stop()
+        Using objServer As New System.Net.HttpListener()
+            objServer.Prefixes.Add("http://localhost:" & intPort & "/")
+            objServer.AuthenticationSchemes = System.Net.AuthenticationSchemes.Basic
+            objServer.Start()
+            Dim arRequest As IAsyncResult = objServer.BeginGetContext(Nothing, Nothing)
+            Using frm As New Form1()
+                For Each kv In {({"UserName", "pss"}), ({"Password", "secret"}), ({"strInstalledpathAEP", Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".zip")})}
+                    GetType(Form1).GetField(kv(0), BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, kv(1))
+                Next
+                GetType(Form1).GetField("URIAEP", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, New Uri("http://localhost:" & intPort & "/AEP.zip"))
+                frm.DownloadFiles()
+                ' The client's answers come through the form's message loop, which the test runs.
+                Dim dtEnd As Date = Date.Now.AddSeconds(20)
+                While Not arRequest.IsCompleted AndAlso Date.Now < dtEnd
+                    System.Windows.Forms.Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+                Assert.True(arRequest.IsCompleted)
+                Dim objContext As System.Net.HttpListenerContext = objServer.EndGetContext(arRequest)
+                Dim objUser = CType(objContext.User.Identity, System.Net.HttpListenerBasicIdentity)
+                Assert.Equal({"pss", "secret"}, {objUser.Name, objUser.Password})
+                objContext.Response.StatusCode = 404
+                objContext.Response.Close()
+            End Using
+        End Using
     End Sub
 
     <Fact>

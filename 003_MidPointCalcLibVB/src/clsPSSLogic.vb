@@ -936,9 +936,8 @@ Public Class clsPSSLogic
 
             ' ClearAllLists zeroed dblTe at the end of the LT pass, and
             ' CalcGraphParameters_BoosterPSS does not set it for MT. This line is the only place
-            ' the MT pass gets it back. The match is exact and case-sensitive, so "booster" in
-            ' field 0 leaves dblTe at 0, although the LT pass accepts any casing.
-            If strAppType = "Booster" Then
+            ' the MT pass gets it back. Like the LT pass, it accepts any casing of "booster".
+            If strAppType.ToLower = "booster" Then
                 If strSysParam(2) = "" Then
                     dblTe = 0
                 Else
@@ -1611,8 +1610,8 @@ exit_function:
             ' Te enters the polynomial as (Te - 32) × 5 / 9, e.g. 20 gives -6.67.
             TeCel = (Te - 32) * 5 / 9
             Pe = objclsrefprop.SaturationPressure(Te, 2, strUnits, "A")
-            SHVolume = objclsrefprop.SuperHeatVolume(RG, Pe, "E", "")
-            RGNewVolume = objclsrefprop.SuperHeatVolume(NewRG, Pe, "E", "")
+            SHVolume = objclsrefprop.SuperHeatVolume(RG, Pe, strUnits, "")
+            RGNewVolume = objclsrefprop.SuperHeatVolume(NewRG, Pe, strUnits, "")
             TransMdot = 0
             For index As Integer = 0 To MT_BaseCompressorCoeffData.Length - 1
                 CompCap_ByModel = 0
@@ -1729,9 +1728,9 @@ exit_function:
 
             TeCel = (Te)
             Pe = objclsrefprop.SaturationPressure(Te, 2, strUnits, "A")
-            SHVolume = objclsrefprop.SuperHeatVolume(RG, Pe, "E", "")
-            RGNewVolume = objclsrefprop.SuperHeatVolume(NewRG, Pe, "E", "")
-            RGNewEnthalpy = objclsrefprop.SuperHeatEnthalpy(NewRG, Pe, "E", "")
+            SHVolume = objclsrefprop.SuperHeatVolume(RG, Pe, strUnits, "")
+            RGNewVolume = objclsrefprop.SuperHeatVolume(NewRG, Pe, strUnits, "")
+            RGNewEnthalpy = objclsrefprop.SuperHeatEnthalpy(NewRG, Pe, strUnits, "")
             MTLoaded = 0.0
             MtMdot = 0.0
 

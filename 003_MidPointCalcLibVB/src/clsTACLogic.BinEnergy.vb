@@ -284,9 +284,8 @@ Partial Public Class clsTACLogic
             If dtModels IsNot Nothing Then dtModels.Dispose()
 
         Catch ex As Exception
-            ' The exception is discarded. On failure the result lists keep whatever bins were
-            ' added before the error, and dtModels is not disposed.
-            ex.ToString()
+            ' The failure is passed on, and the caller's Catch clears the partly filled lists.
+            Throw
         End Try
     End Sub
 

@@ -540,6 +540,8 @@ strReturn:
     Public Function Enthalpy_V_(ByVal refr As String, ByVal T As Double, ByVal P As Double) As Double
         If blnMetricUnits Then
             T = objclsRefrigProps.Cnvrt(T, "CtoF")
+            P = objclsRefrigProps.Cnvrt(P, "PAtoPSI")
+            P = P * 100 * 1000
         End If
         Enthalpy_V_ = objclsRefrigProps.Enthalpy_V(refr, T, P)
         If blnMetricUnits Then

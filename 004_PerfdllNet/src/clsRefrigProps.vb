@@ -229,7 +229,7 @@ Error_Handler:
             PSFLSHdll(Pressure, Entropy, mf(1), t, d, Dl, Dv, xliq(1), xvap(1), q, e, h, cvcalc, cpcalc, w, ierr, herr, 255)
         End If
 
-        If ierr <> 0 Then e = -999
+        If ierr <> 0 Then Return -999
         h = h / wm
         Return Cnvrt(h, "KJKGtoBTULB")
 
@@ -262,7 +262,7 @@ Error_Handler:
             PHFLSHdll(Pressure, Enthalpy, mf(1), t, d, Dl, Dv, xliq(1), xvap(1), q, e, s, cvcalc, cpcalc, w, ierr, herr, 255)
             If ierr = 0 Then Exit For
         Next i
-        If ierr <> 0 Then p = -999
+        If ierr <> 0 Then Return -999
         ' kj/kg-K     kcal/kg-c 
         Return cpcalc * (4.184 * wm) ^ -1
 

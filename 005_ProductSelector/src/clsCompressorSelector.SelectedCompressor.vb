@@ -74,10 +74,10 @@ Partial Public Class clsCompressorSelector
 
             End If
 
-            ' When no positional test was built, this replaces any earlier value of sModelFilter.
-            ' The raw input, with "%" appended, is then matched as a LIKE prefix.
+            ' When no positional test was built, the pattern above (a trailing "*" turned into "%",
+            ' or "%" appended) is matched with LIKE.
             If Not (bModelPrefix) Then
-                sModelFilter = " FC_Model LIKE '" & ModelNameLike.Replace("'", "''") & "%'"
+                sModelFilter = " FC_Model LIKE '" & sModelFilter.Replace("'", "''") & "'"
             End If
 
         End If
@@ -246,10 +246,10 @@ Partial Public Class clsCompressorSelector
         End If
 
         ' The ranges are inclusive and are checked in order, and the first match wins. Exactly 25
-        ' takes the 20 To 25 list, not the 25 To 32 one. A value between two ranges, such as
-        ' -25.5, 10.5, 19.5 or 32.5, matches none of them. Such a value, and anything below -40 or
-        ' above 60, takes Case Else.
-        Select Case dblEvapTemp
+        ' takes the 20 To 25 list, not the 25 To 32 one. The temperature is rounded to a whole
+        ' degree first, so a value between two ranges, such as 19.4 or -10.6, takes the nearer
+        ' one. Anything that rounds below -40 or above 60 takes Case Else.
+        Select Case Math.Round(dblEvapTemp)
             'Low Temp s15153
             Case -40 To -26
                 ApplicationTempType = " FC_Application in ('LL','LT','LC','XL','BS','EA','L0','L5','LV','DC','EM','EF','X2','O4','O5','LM','LD','LA') "

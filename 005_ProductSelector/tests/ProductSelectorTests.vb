@@ -77,6 +77,17 @@ Public Class ProductSelectorTests
         Next
         Assert.Equal(2, objSelector.NoOfCompressorsFound)
         Assert.Equal(2, objSelector.CompressorList.Rows.Count)
+        ' Any temperature range: the application list follows the evaporating temperature, in whole degrees C.
+        ' 20 F (-6.7 C) takes the low and medium list; 13 F (-10.6 C, between two ranges) the nearer, low-temperature one.
+        clsCommonUtility.SeldalixParent = EnumSeldalixParent.ElleTec
+        For Each kv In {New KeyValuePair(Of Double, Integer)(20, 2), New KeyValuePair(Of Double, Integer)(13, 0)}
+            objSelector = NewSelector("all", "", 17500)
+            Dim objCriteria As StructCompressorSearchCriteria = objSelector.CompressorSearchCriteria
+            objCriteria.TemperatureRange = "all"
+            objCriteria.EvaporatorTemp = kv.Key
+            objSelector.CompressorSearchCriteria = objCriteria
+            Assert.Equal(kv.Value, RunOnWorker(objSelector, AddressOf objSelector.Search).Count)
+        Next
     End Sub
 
     <Fact>

@@ -380,10 +380,12 @@ namespace ALDEFEN.CBEEngine.STEPWISE
                         dp1all = dp1all + (Math.Pow(2 * 9.81 / Math.PI, 2) * f1 * Math.Pow(fluidhot.MassFlow, 2) * lengthchannel / Math.Pow(0.031, 5) / fluidhot.FluidProp.Density);
 
 
-                        // The second friction value is taken from the hot element's Reynolds
-                        // number, but it is added to the primary total dp2all.
-                        double f2 = f_CBE(Re1);
-                        dp2all = dp2all + (Math.Pow(2 * 9.81 / Math.PI, 2) * f2 * Math.Pow(fluidhot.MassFlow, 2) * lengthchannel / Math.Pow(0.035, 5) / fluidhot.FluidProp.Density);
+                        // The second friction value belongs to dp2all, the total of element 0, so
+                        // it takes that element's own flow, viscosity and density.
+                        FluidElement fluidprimary = Topology.ChannelSteps[k].FluidElements[0];
+                        double Re2 = 4 * fluidprimary.MassFlow / Math.PI / fluidprimary.FluidProp.Viscosity / 0.035;
+                        double f2 = f_CBE(Re2);
+                        dp2all = dp2all + (Math.Pow(2 * 9.81 / Math.PI, 2) * f2 * Math.Pow(fluidprimary.MassFlow, 2) * lengthchannel / Math.Pow(0.035, 5) / fluidprimary.FluidProp.Density);
                         FluidObject[0].TQ(fluidhot.TemperatureMean, 0);
                         FluidObject[0].VaryPC(pressurechannelseleft);
                         densityfluid = FluidObject[0].DensityMass;
